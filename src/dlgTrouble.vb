@@ -143,7 +143,7 @@ Err_Handler:
         SB.Items(0).Text = "Problem sending report!"
         Cursor.Current = Cursors.Default
         intMsgBox = MsgBox(Err.Description & vbNewLine & ErrMessageTotal, MsgBoxStyle.Exclamation)
-        strError2 = SaveErrorInfo(Err.Description, ErrMessageTotal, Me.Name, "OK_Button_Click")
+        SaveErrorInfo(Err.Description, ErrMessageTotal, Me.Name, "OK_Button_Click")
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click

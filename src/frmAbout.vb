@@ -71,7 +71,7 @@ Friend Class frmAbout
     End Sub
 
     Private Sub frmAbout_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
-        If e.KeyCode = vbKeyEscape Then Me.Close()
+        If e.KeyCode = Keys.Escape Then Me.Close()
     End Sub
 
     Private Sub frmAbout_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load

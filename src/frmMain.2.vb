@@ -66,7 +66,7 @@ Partial Public Class frmMain
         sDate = currentdate.ToShortDateString
         ' Timer counts seconds since midnight, so 13:30 gives 48600 / 3600 = 13.5, which is
         ' afternoon.
-        hours = Timer / 3600
+        hours = DateAndTime.Timer / 3600
         If hours < 12 Then
             daynightmsg = "morning"
         ElseIf hours < 18 Then
@@ -118,6 +118,10 @@ Partial Public Class frmMain
             ' empty or unrelated to ErrLoc.
             MsgBox(Err.Description & vbCrLf & ErrLoc) 'exit on error, display error
         End If
+        'internet timeout, total station port and timeout: settings the user can change
+        gblTimeOut = Val(GetSetting(My.Application.Info.Title, "Settings", "Timeout", "30"))
+        gblComPort = GetSetting(My.Application.Info.Title, "Settings", "ComPort", "COM1")
+        gblTSTimeOut = Val(GetSetting(My.Application.Info.Title, "Settings", "TSTimeout", "10"))
 
         '-------------------------------------------------------
         Dim regName As String = GetSetting(My.Application.Info.Title, "Settings", "Registered", "")
@@ -197,10 +201,10 @@ Partial Public Class frmMain
         SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", tempstring)
         ' Strips a four-character extension, so "C:\b\line.des" gives "C:\b\line.hdr",
         ' "C:\b\line.inx", "C:\b\line_des.err" and "C:\b\line_poi.csv".
-        HdrFile = Left(DesFile, Len(DesFile) - 4) & ".hdr"
-        InxFile = Left(DesFile, Len(DesFile) - 4) & ".inx"
-        ErrFile = Left(DesFile, Len(DesFile) - 4) & "_des.err"
-        POIFile = Left(DesFile, Len(DesFile) - 4) & "_poi.csv"
+        HdrFile = Strings.Left(DesFile, Len(DesFile) - 4) & ".hdr"
+        InxFile = Strings.Left(DesFile, Len(DesFile) - 4) & ".inx"
+        ErrFile = Strings.Left(DesFile, Len(DesFile) - 4) & "_des.err"
+        POIFile = Strings.Left(DesFile, Len(DesFile) - 4) & "_poi.csv"
 
         If DesFile = "" Then
             Beep()

@@ -145,8 +145,8 @@ Partial Public Class frmMain
             Call StartGoogleEarth(GEKMLFileName, strError)
 
             Dim SaveTime As Single
-            SaveTime = Timer   ' Remember time.
-            Do While Timer - SaveTime < 12
+            SaveTime = DateAndTime.Timer   ' Remember time.
+            Do While DateAndTime.Timer - SaveTime < 12
                 'wait for 12 seconds
             Loop
 

@@ -20,7 +20,6 @@ Partial Public Class frmMain
         Dim sngInvPt, sngScDist, sngCr, sngSumD2, sngBypCorr, sngsumDR, sngBypDzsq As Double
         Dim sngT, sngDF, sngMeanDiff, sngTConst As Double
         Dim sngCn(210) As Double
-        Dim strLine As String = ""
         Dim strMsg As String = ""
         Dim strInstl As String = ""
         Dim strSpec As String = ""

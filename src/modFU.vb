@@ -578,7 +578,7 @@ errorHandler:
         fi = FreeFile()
         'determine file type
         If LCase(Right$(strFileName, 3)) = "dsc" Then     'binary
-            sngDelim = Timer                            'begin binary conversion
+            sngDelim = DateAndTime.Timer                            'begin binary conversion
             FileOpen(fi, strFileName, OpenMode.Binary)
             fi2 = FreeFile()
             FileOpen(fi2, strTempFile, OpenMode.Binary)
@@ -607,10 +607,10 @@ errorHandler:
             FileClose(fi, fi2)
             Kill(strFileName)
             Rename(strTempFile, strFileName)
-            sngDelim = Timer - sngDelim             'end binary conversion
+            sngDelim = DateAndTime.Timer - sngDelim             'end binary conversion
         Else
             'assume file is sequential
-            sngDelim = Timer                        'begin text conversion
+            sngDelim = DateAndTime.Timer                        'begin text conversion
             If strFileName <> "" Then
                 FileOpen(fi, strFileName, OpenMode.Input)
                 strFileCon = InputString(fi, LOF(fi))
@@ -624,7 +624,7 @@ errorHandler:
                 FilePut(fi, strFileCon)
                 FileClose(fi)
             End If
-            sngDelim = Timer - sngDelim             'end text conversion
+            sngDelim = DateAndTime.Timer - sngDelim             'end text conversion
         End If
         Exit Sub
 errorHandler:

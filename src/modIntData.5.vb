@@ -337,9 +337,9 @@ Partial Module modIntData
                 Do
                     intCnt2 = intCnt2 + 10  ' 10, 20, 30, 40
                     frmMain.sbStatusBar.Items(0).Text = "Unable to connect.  Retrying in " & intCnt2.ToString & " secs."
-                    dbl_timing = Timer + intCnt2
+                    dbl_timing = DateAndTime.Timer + intCnt2
                     ' This busy wait blocks the UI thread for the whole delay.
-                    Do While Timer < dbl_timing
+                    Do While DateAndTime.Timer < dbl_timing
                     Loop
                     ' Each retry passes 0 to GetIntData where the first request passes 3.
                     GetIntData(strURL, strHidden, gblTimeOut, 0, ErrMsg)

@@ -191,7 +191,7 @@ Partial Module modIntData
                 ElseIf InStr(1, UCase$(strRXD), "UNABLE TO CONNECT TO THE REMOTE SERVER") > 0 Then
                     ErrMsg = "Unable to connect to the remote server!"
 
-                ElseIf strRXD = Chr$(0) Then
+                ElseIf strRXD = Chr(0) Then
                     GoTo Retry
 
                 ElseIf Right(strRXD, 1) = Chr(0) Then
@@ -222,8 +222,8 @@ Retry:
                 ' messages until the wait ends.
                 frmMain.Refresh()
                 ' Timer counts seconds since midnight.
-                sngTime = Timer + intSleepTime
-                Do While Timer < sngTime
+                sngTime = DateAndTime.Timer + intSleepTime
+                Do While DateAndTime.Timer < sngTime
                 Loop
             Next
 
