@@ -1,13 +1,12 @@
 #!/usr/bin/env bash
-# The README start command: builds the program, starts the stand-ins of stubs/ and runs
-# Calibrate under Mono, on $DISPLAY or, where there is none, under Xvfb.
+# The README start command: builds the program and runs Calibrate under Mono with the stand-ins
+# of stubs/ started in a private network (stubs/with-stubs.sh), on $DISPLAY or, where there is
+# none, under Xvfb.
 set -eu
 cd "$(dirname "$0")"
-export MONO_IOMAP=all
 dotnet build src/Calibrate.vbproj -nologo -v q
-for s in stubs/*/start.sh; do [ -f "$s" ] && . "$s"; done
 if [ -n "${DISPLAY:-}" ]; then
-    mono src/bin/Debug/net48/Calibrate.exe
+    bash stubs/with-stubs.sh mono src/bin/Debug/net48/Calibrate.exe
 else
-    xvfb-run -a mono src/bin/Debug/net48/Calibrate.exe
+    bash stubs/with-stubs.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono src/bin/Debug/net48/Calibrate.exe
 fi

@@ -94,11 +94,11 @@ Public Class dlgTrouble
         End If
 
         'Add error info
-        strError = "Last error description: " & GetSetting(My.Application.Info.Title, "Settings", "LastErrDesc", "") & vbNewLine
-        strError = strError & "Last error message: " & GetSetting(My.Application.Info.Title, "Settings", "LastErrMsg", "") & vbNewLine
-        strError = strError & "Last error date: " & GetSetting(My.Application.Info.Title, "Settings", "LastErrDt", "") & vbNewLine
-        strError = strError & "Last error form: " & GetSetting(My.Application.Info.Title, "Settings", "LastErrForm", "") & vbNewLine
-        strError = strError & "Last error procedure: " & GetSetting(My.Application.Info.Title, "Settings", "LastErrProc", "") & vbNewLine
+        strError = "Last error description: " & GetSetting(My.Application.Info.Title, "ErrorInfo", "LastErrDesc", "") & vbNewLine
+        strError = strError & "Last error message: " & GetSetting(My.Application.Info.Title, "ErrorInfo", "LastErrMsg", "") & vbNewLine
+        strError = strError & "Last error date: " & GetSetting(My.Application.Info.Title, "ErrorInfo", "LastErrDt", "") & vbNewLine
+        strError = strError & "Last error form: " & GetSetting(My.Application.Info.Title, "ErrorInfo", "LastErrForm", "") & vbNewLine
+        strError = strError & "Last error procedure: " & GetSetting(My.Application.Info.Title, "ErrorInfo", "LastErrProc", "") & vbNewLine
 
         SB.Items(0).Text = "Sending trouble report..."
         ServerFileName = "trouble.txt"

@@ -1,0 +1,36 @@
+' Test helper: while a job runs, answers each modal dialog it opens (message boxes and forms shown
+' with ShowDialog) and records what each one said, so a job's own code can be driven by a test.
+Public Class ModalCloser
+    Implements IDisposable
+
+    Private WithEvents tmr As New Timer With {.Interval = 150}
+    ''' <summary>Caption and message of each dialog answered, in order.</summary>
+    Public ReadOnly Seen As New List(Of String)
+    ''' <summary>Decides the answer for a dialog; the default answers Yes/OK where it can.</summary>
+    Public Answer As Func(Of Form, DialogResult) = Function(f) DialogResult.Yes
+
+    Public Sub New()
+        tmr.Start()
+    End Sub
+
+    Public Shared Function MessageOf(ByVal f As Form) As String
+        Dim fld = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return If(fld Is Nothing, "", CStr(fld.GetValue(f)))
+    End Function
+
+    Private Sub tmr_Tick(sender As Object, e As EventArgs) Handles tmr.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.Modal AndAlso f.Visible Then
+                Seen.Add(f.Text & ": " & MessageOf(f))
+                Dim result As DialogResult = Answer(f)
+                Dim btn = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = result)
+                If btn IsNot Nothing Then btn.PerformClick() Else f.DialogResult = result
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        tmr.Stop()
+        tmr.Dispose()
+    End Sub
+End Class
