@@ -392,6 +392,10 @@ Err_Handler:
         e.Handled = True
     End Sub
 
+    Private Sub mnuCalHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCalHelp.Click
+        Help.ShowHelp(Me, My.Application.Info.DirectoryPath & "\Calibrate.chm")
+    End Sub
+
     Private Sub mnuHelpRegister_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelpRegister.Click
         Dim StrHold As String = ""
         On Error GoTo Err_Handler

@@ -7,6 +7,7 @@ set -eu
 cd "$(dirname "$0")/.."
 export CALIBRATE_STATE=${CALIBRATE_STATE:-/tmp/calibrate-stubs}
 export MONO_IOMAP=all
+export MONO_HELP_VIEWER=xchm
 mkdir -p "$CALIBRATE_STATE"
 exec unshare -mn bash -c '
     . stubs/net.sh

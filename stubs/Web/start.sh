@@ -9,5 +9,5 @@ if [ ! -f "$calibrate_tls/server.pem" ]; then
         -keyout "$calibrate_tls/server.key" -out "$calibrate_tls/server.pem" 2>/dev/null
     cert-sync --quiet --user "$calibrate_tls/server.pem" >/dev/null
 fi
-/usr/bin/python3 "$calibrate_web/server.py" "$calibrate_web/www" "$calibrate_tls/server.pem" "$calibrate_tls/server.key" &
+/usr/bin/python3 "$calibrate_web/server.py" "$calibrate_web/www" "$calibrate_tls/server.pem" "$calibrate_tls/server.key" >/dev/null 2>&1 &
 echo $! > "${CALIBRATE_STATE:-/tmp/calibrate-stubs}/web.pid"
