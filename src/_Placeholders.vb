@@ -1,7 +1,7 @@
 ' TEMPORARY placeholders so the build runs while the real code is written; each region goes
 ' when its area lands. Not part of the program.
 #Region "PH-A modCalcs"
-Module modCalcs
+Partial Module modCalcs
     Public Function CheckKeyPress(ParamArray a() As Object) As Object
         Return Nothing
     End Function
@@ -33,21 +33,6 @@ Module modCalcs
         Return Nothing
     End Function
     Public Function FirstWord(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function Fmt(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function Fmt2(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function Fmt3(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function Fmt4(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function Fmt5(ParamArray a() As Object) As Object
         Return Nothing
     End Function
     Public Function FtoC(ParamArray a() As Object) As Object
@@ -110,9 +95,6 @@ Module modCalcs
     Public Function MnStdDev(ParamArray a() As Object) As Object
         Return Nothing
     End Function
-    Public Function NumDec(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
     Public Function PSIToMB(ParamArray a() As Object) As Object
         Return Nothing
     End Function
@@ -129,9 +111,6 @@ Module modCalcs
         Return Nothing
     End Function
     Public Function RemLeadZeros(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function RemNull(ParamArray a() As Object) As Object
         Return Nothing
     End Function
     Public Function SortStringList(ParamArray a() As Object) As Object
