@@ -932,7 +932,8 @@ Module modCalibrate
                         ' same azimuth. The points are assumed to lie on one straight line from
                         ' point 1.
                         GetDistance(arrTraFile, intInstJSI, 10, intSSN, "U", dblDist, dblDist2, dblDist3, ErrMsg)
-                        GeoFwd2(dblLat1, dblLon1, dblLat2, dblLon2, dblAzFromPt1, dblAzFromPt2, dblDist)
+                        GeoFwd2(dblLat1, -dblLon1, dblLat2, dblLon2, dblAzFromPt1, dblAzFromPt2, dblDist)
+                        dblLon2 = -dblLon2 'GeoFwd2 takes longitudes positive east
                         RadToDMS(dblLat2, Desc.Latitude, 4, 1, False, False)
                         RadToDMS(dblLon2, Desc.Longitude, 4, 1, False, True)
                         Desc.HSource = "O"
