@@ -167,45 +167,6 @@ Module modCalcs
 End Module
 #End Region
 
-#Region "PH-B des"
-Module modDesPH
-    Public Desc As Object
-    Public Function ClearDescVariable(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GetHighestSSN(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GetLatLonLimits(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function ReIndex(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function ReadRecord(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function WriteRecord(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GoogleHdr(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GoogleLookAt(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GooglePlacePt(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function GooglePlotLine(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-    Public Function StartGoogleEarth(ParamArray a() As Object) As Object
-        Return Nothing
-    End Function
-End Module
-#End Region
-
 #Region "PH-C forms"
 Public Class frmDataSet
     Inherits System.Windows.Forms.Form
