@@ -1,0 +1,2 @@
+Public Class frmOptions
+End Class

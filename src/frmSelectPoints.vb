@@ -1,0 +1,2 @@
+Public Class frmSelectPoints
+End Class

@@ -1,0 +1,2 @@
+Public Class frmTreeView
+End Class

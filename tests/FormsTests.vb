@@ -1,0 +1,109 @@
+' The forms other jobs lean on: the on-screen keyboard of the record editors, the download
+' dialog of Update Program and the registration sent by FTP.
+Imports System.Net.Sockets
+
+Public Class FormsTests
+
+    ' Starts one of Debian's servers (python3 -m ...) on a free port of this machine and waits
+    ' until it answers.
+    Private Shared Function StartServer(args As String, ByRef port As Integer) As Process
+        Dim l As New TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start()
+        port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
+        l.Stop()
+        Dim p As Process = Process.Start(New ProcessStartInfo("/usr/bin/python3", String.Format(args, port)) With {.UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True})
+        For i As Integer = 1 To 100
+            Try
+                Using c As New TcpClient("127.0.0.1", port)
+                End Using
+                Return p
+            Catch
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Return p
+    End Function
+
+    Private Shared Function NewTempDir() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "calforms" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub KeyBdGivesBackTheEditOnOkAndTheOriginalOnCancel()
+        ' the editors copy Tag into the cell whatever button closed the dialog
+        Using f As New dlgKeyBd
+            f.txtEntry.Text = "12.345"
+            f.Show()
+            f.txtEntry.Text = "99"
+            f.btnCancel.PerformClick()
+            Assert.Equal("12.345", f.Tag)
+        End Using
+        Using f As New dlgKeyBd
+            f.txtEntry.Text = "AB"
+            f.Show()
+            f.pnlKeys.Controls.Cast(Of Button).First(Function(b) b.Text = "7").PerformClick()
+            f.btnOK.PerformClick()
+            Assert.Equal("AB7", f.Tag)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HttpDownloadFetchesAFileAndLeavesNoneOnFailure()
+        Dim dir As String = NewTempDir()
+        Dim dest As String = Path.Combine(NewTempDir(), "Temp")
+        File.WriteAllText(Path.Combine(dir, "update.txt"), "Inst.par, 01/01/2020, 242, 1.00" & vbLf)
+        Dim port As Integer
+        Dim srv As Process = StartServer("-m http.server {0} --bind 127.0.0.1 --directory " & dir, port)
+        Try
+            Using f As New dlgHttp
+                f.strHttpFile = dest
+                f.strURL = "http://127.0.0.1:" & port & "/missing.txt"
+                Assert.False(f.StartHttpDownload())
+                Assert.False(File.Exists(dest))
+
+                f.strURL = "HTTP://127.0.0.1:" & port & "/update.txt"
+                Assert.True(f.StartHttpDownload())
+                Assert.Equal("Inst.par, 01/01/2020, 242, 1.00" & vbLf, File.ReadAllText(dest))
+            End Using
+        Finally
+            srv.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegisterSendsNameAndEmailByFtpAndSavesTheSetting()
+        Dim title As String = Calibrate.My.MyProject.Application.Info.Title
+        Dim keys() As String = {"Registered", "SubmitterName", "Email"}
+        Dim saved() As String = keys.Select(Function(k) GetSetting(title, "Settings", k, "")).ToArray()
+        Dim root As String = NewTempDir()
+        Directory.CreateDirectory(Path.Combine(root, "INCOMING"))
+        Dim local As String = NewTempDir() & "/"
+        Dim port As Integer
+        Dim srv As Process = StartServer("-m pyftpdlib -i 127.0.0.1 -p {0} -w -d " & root, port)
+        Try
+            ' as CheckLoadFiles leaves it: upper case
+            BaseFtp = "FTP://127.0.0.1:" & port & "/INCOMING/"
+            gblAppDataFolder = local
+            gblArrLogFName(2) = local & "FTP.log"
+            Dim ErrMsg As String = ""
+            Using f As New frmRegister
+                f.txtName.Text = "PAT R. SURVEYOR"
+                f.txtEmail.Text = "pat@survey.example"
+                f.SendRegistration(ErrMsg)
+            End Using
+            Assert.Equal("", ErrMsg)
+            Dim sent() As String = Directory.GetFiles(Path.Combine(root, "INCOMING"), "*-register.txt")
+            Assert.Single(sent)
+            Assert.Contains("Name: PAT R. SURVEYOR" & vbCrLf & "Email: pat@survey.example", File.ReadAllText(sent(0)))
+            Assert.Equal("PAT R. SURVEYOR", GetSetting(title, "Settings", "Registered", ""))
+            Assert.False(File.Exists(local & "register.txt"))
+        Finally
+            srv.Kill()
+            For i As Integer = 0 To keys.Length - 1
+                SaveSetting(title, "Settings", keys(i), saved(i))
+            Next
+        End Try
+    End Sub
+End Class
