@@ -74,7 +74,7 @@ Partial Class dlgKeyBd
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "dlgKeyBd"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Keyboard"
         Me.ResumeLayout(False)
         Me.PerformLayout()

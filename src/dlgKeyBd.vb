@@ -5,7 +5,8 @@ Public Class dlgKeyBd
 
     Private Sub dlgKeyBd_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim btn As Button
-        ' One button per key; Load runs once per instance, so the keys are made once.
+        ' One button per key, made once: Mono raises Load again on each ShowDialog.
+        If pnlKeys.Controls.Count > 0 Then Exit Sub
         For Each strKey As String In Split("1 2 3 4 5 6 7 8 9 0 Q W E R T Y U I O P A S D F G H J K L - Z X C V B N M . / : Space Back", " ")
             btn = New Button
             btn.Text = strKey

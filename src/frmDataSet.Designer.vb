@@ -252,7 +252,7 @@ Partial Class frmDataSet
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmDataSet"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Data Set"
         Me.ResumeLayout(False)
         Me.PerformLayout()

@@ -41,7 +41,7 @@ Partial Class frmOptions
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmOptions"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Options"
         Me.ResumeLayout(False)
 

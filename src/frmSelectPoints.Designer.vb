@@ -37,7 +37,7 @@ Partial Class frmSelectPoints
         Me.ClientSize = New System.Drawing.Size(284, 261)
         Me.Controls.Add(Me.lstPoints)
         Me.Name = "frmSelectPoints"
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Select Points"
         Me.ResumeLayout(False)
 
