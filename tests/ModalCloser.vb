@@ -6,8 +6,10 @@ Public Class ModalCloser
     Private WithEvents tmr As New Timer With {.Interval = 150}
     ''' <summary>Caption and message of each dialog answered, in order.</summary>
     Public ReadOnly Seen As New List(Of String)
-    ''' <summary>Decides the answer for a dialog; the default answers Yes/OK where it can.</summary>
-    Public Answer As Func(Of Form, DialogResult) = Function(f) DialogResult.Yes
+    ''' <summary>Decides the answer for a dialog; the default answers OK to an InputBox and Yes to the rest.</summary>
+    Public Answer As Func(Of Form, DialogResult) = Function(f) If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes)
+    ''' <summary>Text typed, in order, into the text box of each dialog that has one (InputBox).</summary>
+    Public ReadOnly Inputs As New Queue(Of String)
 
     Public Sub New()
         tmr.Start()
@@ -22,6 +24,8 @@ Public Class ModalCloser
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible Then
                 Seen.Add(f.Text & ": " & MessageOf(f))
+                Dim txt = f.Controls.OfType(Of TextBox).FirstOrDefault()
+                If txt IsNot Nothing AndAlso Inputs.Count > 0 Then txt.Text = Inputs.Dequeue()
                 Dim result As DialogResult = Answer(f)
                 Dim btn = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = result)
                 If btn IsNot Nothing Then btn.PerformClick() Else f.DialogResult = result
