@@ -27,4 +27,27 @@ Public Class WebTests
             Assert.Single(closer.Seen)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub UpdateProgramReplacesAnOlderSupportFileAndLeavesACurrentOne()
+        Dim frm As New frmMain
+        Dim strIni As String = ""
+        frm.CheckLoadFiles(strIni)
+        Dim appDir As String = My.Application.Info.DirectoryPath & "/"
+        Dim served As String = File.ReadAllText(Path.Combine(appDir, "../../../../stubs/Web/www/web/tools/updates/calibrate/Towns.txt"))
+        File.WriteAllText(appDir & "Towns.txt", "OLD TOWNS")
+        File.SetLastWriteTime(appDir & "Towns.txt", New Date(2026, 1, 1))
+        Dim zonesTime As Date = Now.AddMinutes(-5)
+        File.SetLastWriteTime(appDir & "zones.txt", zonesTime)
+        Dim savedDir As String = CurDir()
+        Using closer As New ModalCloser
+            frm.mnuWebToolsUpdateProg.PerformClick()
+            Assert.Equal(served, File.ReadAllText(appDir & "Towns.txt"))
+            Assert.Equal(zonesTime, File.GetLastWriteTime(appDir & "zones.txt"))
+            frm.mnuWebToolsUpdateProg.PerformClick()
+            Assert.Equal(New String() {"Calibrate: Supporting files updated.", "Calibrate: No files needed updating."}, closer.Seen.ToArray)
+        End Using
+        ChDir(savedDir)
+        frm.Dispose()
+    End Sub
 End Class
