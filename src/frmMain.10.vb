@@ -32,6 +32,8 @@ Partial Public Class frmMain
                 ' for again next time.
                 gblIJSI = Command   'set value
             End If
+        Else
+            GetEquipData(gblIJSI, TSType, ErrMsg)
         End If
 
         ' The make is read from fixed positions in the equipment record: characters 4 to 11,

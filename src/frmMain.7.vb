@@ -260,6 +260,8 @@ bottom:
                 GoTo bottom
             End If
             gblIJSI = InstPtr
+        Else
+            Call modTSInterface.GetEquipData(gblIJSI, wildinstname, ErrMsg)
         End If
         wildpom = Trim(Mid(wildinstname, 4, 8))
         wildmodel = Trim(Mid(wildinstname, 22, 8))

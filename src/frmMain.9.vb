@@ -38,6 +38,8 @@ Partial Public Class frmMain
             Else
                 gblIJSI = intJSI
             End If
+        Else
+            GetEquipData(gblIJSI, strEquipData, strResult)
         End If
 
         'Determine the make of the instrument

@@ -852,6 +852,7 @@ Module modTravFile
             If strVis <> "" Then Print(F1, TAB(43), "V")
             Print(F1, TAB(45), Fmt(intOpt, "0000"))
             Print(F1, TAB(50), strWC)
+            Print(F1, TAB(56), Format$(intJSI, "000"))
             Print(F1, TAB(61), strObsDate)
             Print(F1, TAB(72), strObsTime)
             Print(F1, TAB(80), strTZCcode)
