@@ -15,12 +15,14 @@ Public Class frmShootDist
     Private strReflRec As String = ""
     Private ReadOnly lstShots As New List(Of Double)
 
-    Private Sub frmShootDist_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
-        ' Each showing starts a new series; mnuMeas has set the boxes and the layout.
-        If Me.Visible Then
-            lstShots.Clear()
-            If blnManager Then lblDistance.Text = "CORRECTED SLOPE DIST"
-        End If
+    ''' <summary>
+    ''' mnuMeas sets the boxes and the layout and shows the form for every measurement, whether it
+    ''' is already showing or not: each showing starts a new series.
+    ''' </summary>
+    Public Shadows Sub Show()
+        lstShots.Clear()
+        If blnManager Then lblDistance.Text = "CORRECTED SLOPE DIST"
+        MyBase.Show()
     End Sub
 
     Private Sub btnShoot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnShoot.Click
@@ -88,7 +90,7 @@ Public Class frmShootDist
         dblMean = System.Linq.Enumerable.Average(lstShots)
         ' The manager sees the mean corrected for the weather entered so far.
         If blnManager Then dblMean = dblMean + dblMean * AtmPPM() * 10 ^ -6
-        txtCorrSlopeDist.Text = Fmt(dblMean, "###0.0000")
+        txtCorrSlopeDist.Text = Trim(Fmt(dblMean, "###0.0000"))
         lblDistance.Visible = True
         txtCorrSlopeDist.Visible = True
         btnOK.Visible = True

@@ -13,16 +13,19 @@ Public Class TotalStationTests
             "0010S0001MM" & ht.PadRight(6) & "M  0.0000  " & refIdx.PadRight(6) & " 01.0 01.0 " & wave.PadRight(6)
     End Function
 
-    ''' <summary>A fresh folder with Inst.par as the support folder and the stand-in as the port.</summary>
-    Private Shared Function NewSupportDir() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "ts-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(dir)
-        File.WriteAllLines(Path.Combine(dir, "Inst.par"), InstPar)
-        SupportFilePath = dir & "/"
+    ''' <summary>
+    ''' Inst.par in the program's folder (the support folder, with the program's own support
+    ''' files), the stand-in as the port, no JSI chosen yet, and a fresh folder for the job.
+    ''' </summary>
+    Private Shared Function UseStandIn() As String
+        SupportFilePath = AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c) & "/"
+        File.WriteAllLines(SupportFilePath & "Inst.par", InstPar)
         gblComPort = GetSetting("Calibrate", "Settings", "ComPort", "")
         gblTSTimeOut = 5
         gblIJSI = 0
         gblRJSI = 0
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "ts-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
         Return dir
     End Function
 
@@ -35,22 +38,25 @@ Public Class TotalStationTests
     End Sub
 
     ''' <summary>
-    ''' A job folder as after File > New: .tra with J, P and U (Celsius, mm Hg) and a .des with the
-    ''' header and stations 10 and 20, 100 m apart at the same elevation.
+    ''' A job as after File > New and Open: .tra with J, P and U (Celsius, mm Hg), a .des with the
+    ''' header and stations 10 and 20, 100 m apart at the same elevation, in Maryland.
     ''' </summary>
     Private Shared Sub NewJob(dir As String)
         Dim err As String = ""
+        gblCountry = "US"
+        gblState = "MD"
+        gblCounty = ""
         TraFileName = Path.Combine(dir, "job.tra")
-        Dim f As Integer = FreeFile()
-        FileOpen(f, TraFileName, OpenMode.Output)
-        PrintJRec(f, "TEST CBL", err)
-        PrintPRec(f, "PAT SURVEYOR", "NGS", "24", "", err)
-        PrintURec(f, "METERS", "1900", "NAD83", "NAVD88", "C", "MM", "KPH", err)
-        FileClose(f)
+        ' (file numbers belong to the assembly that opens them, so the lines are written here)
+        File.WriteAllLines(TraFileName, {
+            "J " & "TEST CBL".PadRight(38) & " CALIBRATE 01.00.00 " & Now.ToString("MM-dd-yyyy HH:mm:ss") & "R",
+            "P     PAT SURVEYOR                       NGS              MD",
+            "U     METERS 1900 NAD83  NAVD88 C MM KPH"})
+        ReadTravFile(err, "")
         DesFile = Path.Combine(dir, "job.des")
         ClearDescVariable()
         Desc.SSNum = "0000"
-        Desc.State = "24"
+        Desc.State = "MD"
         WriteRecord(DesFile, 0, True, err)
         For Each st In {New With {.Ssn = 10, .Lon = "0770000.00000"}, New With {.Ssn = 20, .Lon = "0770004.16600"}}
             ClearDescVariable()
@@ -107,7 +113,7 @@ Public Class TotalStationTests
 
     <Fact>
     Public Sub GetEquipDataFindsTheJsiOrTheSerialAndTellsWhenMissing()
-        NewSupportDir()
+        UseStandIn()
         Dim rec As String = "", err As String = ""
         Dim jsi As Short = 2
         GetEquipData(jsi, rec, err)
@@ -129,7 +135,7 @@ Public Class TotalStationTests
 
     <Fact>
     Public Sub WildTSPutsRepliesAtTheirIndexesAndTimesOutWhenTheDeviceIsSilent()
-        NewSupportDir()
+        UseStandIn()
         Dim commands = {"GET/I/WI12" & vbCrLf, "", "CONF/90" & vbCrLf, "GET/I/WI58" & vbCrLf, "BAD" & vbCrLf}
         Dim replies(4) As String, err As String = ""
         WildTS(gblComPort, "9600,E,7,1", gblTSTimeOut, commands, replies, err)
@@ -167,7 +173,7 @@ Public Class TotalStationTests
 
     <Fact>
     Public Sub GetBattLevelShowsTheLevelInTheTitleAndConfigurationListsTheSettings()
-        NewSupportDir()
+        UseStandIn()
         gblIJSI = 1
         Dim frm As New frmMain
         frm.mnuGetBatLvl.PerformClick()
@@ -185,7 +191,7 @@ Public Class TotalStationTests
     End Sub
 
     Private Shared Sub NewJobFolderTra()
-        Dim dir = NewSupportDir()
+        Dim dir As String = UseStandIn()
         TraFileName = Path.Combine(dir, "job.tra")
         File.WriteAllText(TraFileName, "")
     End Sub
@@ -194,7 +200,7 @@ Public Class TotalStationTests
     ' these two pass once those are merged.
     <Fact>
     Public Sub MeasureAsManagerWritesRecordsThatCorrectSlopeDistReadsBack()
-        NewJob(NewSupportDir())
+        NewJob(UseStandIn())
         blnManager = True
         Dim frm As New frmMain
         Dim shoot = Global.Calibrate.My.MyProject.Forms.frmShootDist
@@ -251,7 +257,7 @@ Public Class TotalStationTests
 
     <Fact>
     Public Sub MeasureAsBaselineUserWritesAnERecordThatGetDistanceReadsBack()
-        NewJob(NewSupportDir())
+        NewJob(UseStandIn())
         blnManager = False
         Dim frm As New frmMain
         Dim shoot = Global.Calibrate.My.MyProject.Forms.frmShootDist
