@@ -157,7 +157,8 @@ Public Class TotalStationTests
 
     <Fact>
     Public Sub GetInstSettingsShowsTheInstrumentAndAppendsTheNLine()
-        NewJobFolderTra()
+        TraFileName = Path.Combine(UseStandIn(), "job.tra")
+        File.WriteAllText(TraFileName, "")
         Dim frm As New frmMain
         Using dlg As New DialogAnswerer(New Dictionary(Of String, String) From {{"Instrument JSI", "1"}})
             frm.mnuGetInstSet.PerformClick()
@@ -174,7 +175,7 @@ Public Class TotalStationTests
     <Fact>
     Public Sub GetBattLevelShowsTheLevelInTheTitleAndConfigurationListsTheSettings()
         UseStandIn()
-        gblIJSI = 1
+        gblIJSI = 1     ' chosen before: its Inst.par record is read again
         Dim frm As New frmMain
         frm.mnuGetBatLvl.PerformClick()
         Assert.EndsWith("Battery level: 70%", frm.Text)
@@ -188,12 +189,6 @@ Public Class TotalStationTests
         Assert.Contains("DISTANCE DISPLAYED DECIMALS: 4", viewer.txtEdit.Text)
         viewer.Close()
         frm.Dispose()
-    End Sub
-
-    Private Shared Sub NewJobFolderTra()
-        Dim dir As String = UseStandIn()
-        TraFileName = Path.Combine(dir, "job.tra")
-        File.WriteAllText(TraFileName, "")
     End Sub
 
     ' Measure needs the .des layer (branch des) and the helpers of modCalcs (branch calcs):
@@ -235,10 +230,10 @@ Public Class TotalStationTests
             Assert.Equal("IIHDWW", String.Concat(tra.Skip(3).Select(Function(l) l(0))))
             Assert.Equal({"001", "002"}, tra.Skip(3).Take(2).Select(Function(l) Mid(l, 46, 3)))
             Assert.Equal(" 3 0.1", Mid(tra(6), 81, 6))
-            ' the W lines name the instrument (columns 56-58), as ChkTravFile asks of them
+            ' Adjust's check finds nothing (the W lines name the instrument in columns 56-58)
             Dim rpt As String = "", errCount As Integer
             ChkTravFile(tra, rpt, errCount, err)
-            Assert.DoesNotContain("JSI of weather", rpt)
+            Assert.Equal("", rpt)
 
             Dim inst(999), desig(9999) As String, elev(9999) As Double, bl As String = "", errRpt As String = ""
             CorrectSlopeDist(tra, inst, desig, elev, 1, bl, errRpt)
