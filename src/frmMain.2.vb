@@ -205,6 +205,7 @@ Partial Public Class frmMain
         InxFile = Strings.Left(DesFile, Len(DesFile) - 4) & ".inx"
         ErrFile = Strings.Left(DesFile, Len(DesFile) - 4) & "_des.err"
         POIFile = Strings.Left(DesFile, Len(DesFile) - 4) & "_poi.csv"
+        BbkObsFile = Strings.Left(DesFile, Len(DesFile) - 4) & "_cbl.bbk"
 
         If DesFile = "" Then
             Beep()

@@ -6,7 +6,8 @@ Public Class ModalCloser
     Private WithEvents tmr As New Timer With {.Interval = 150}
     ''' <summary>Caption and message of each dialog answered, in order.</summary>
     Public ReadOnly Seen As New List(Of String)
-    ''' <summary>Decides the answer for a dialog; the default answers OK to an InputBox and Yes to the rest.</summary>
+    ''' <summary>Decides the answer for a dialog; the default answers OK to an InputBox and Yes to the rest;
+    ''' None when the function has answered the dialog itself.</summary>
     Public Answer As Func(Of Form, DialogResult) = Function(f) If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes)
     ''' <summary>Text typed, in order, into the text box of each dialog that has one (InputBox).</summary>
     Public ReadOnly Inputs As New Queue(Of String)
@@ -24,9 +25,18 @@ Public Class ModalCloser
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible Then
                 Seen.Add(f.Text & ": " & MessageOf(f))
+                ' a file dialog gets the next input as its file name
+                Dim nameBox = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(cb) cb.GetType Is GetType(ComboBox) AndAlso cb.DropDownStyle = ComboBoxStyle.DropDown)
+                Dim fileBtn = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save" OrElse b.Text = "Open")
+                If nameBox IsNot Nothing AndAlso fileBtn IsNot Nothing AndAlso Inputs.Count > 0 Then
+                    nameBox.Text = Inputs.Dequeue()
+                    fileBtn.PerformClick()
+                    Continue For
+                End If
                 Dim txt = f.Controls.OfType(Of TextBox).FirstOrDefault()
                 If txt IsNot Nothing AndAlso Inputs.Count > 0 Then txt.Text = Inputs.Dequeue()
                 Dim result As DialogResult = Answer(f)
+                If result = DialogResult.None Then Continue For ' the Answer function did the work
                 Dim btn = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = result)
                 If btn IsNot Nothing Then btn.PerformClick() Else f.DialogResult = result
             End If

@@ -1,0 +1,74 @@
+' File > New, File > Open and File > Recent, from the start of the program.
+Public Class FileTests
+
+    ' Answers the start prompts as a manager who does not register, and the data set and units
+    ' forms of File > New.
+    Private Shared Function Answer(ByVal f As Form) As DialogResult
+        If TypeOf f Is frmDataSet Then
+            Dim ds = DirectCast(f, frmDataSet)
+            ds.txtProjTitle.Text = "TEST CBL"
+            ds.txtCOPName.Text = "PAT SURVEYOR"
+            ds.btnOK.PerformClick()
+            Return DialogResult.None
+        ElseIf TypeOf f Is dlgUnits Then
+            Dim du = DirectCast(f, dlgUnits)
+            du.cboDistHtUnits.Text = "METERS"
+            du.cboTempUnits.Text = "C"
+            du.cboPressUnits.Text = "MB"
+            du.btnOkay.PerformClick()
+            Return DialogResult.None
+        End If
+        Return If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.No)
+    End Function
+
+    <Fact>
+    Public Sub NewWritesJobAndPartyRecordsThenOpenReadsThemBack()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        Dim strDes As String = Path.Combine(dir, "base.des")
+        Dim strTra As String = Path.Combine(dir, "base.tra")
+        DesTests.WriteDes(strDes)
+        DesFile = ""
+        Using closer As New ModalCloser
+            closer.Answer = AddressOf Answer
+            Dim frm As New frmMain
+            frm.Show()
+            closer.Inputs.Enqueue(strTra)
+            closer.Inputs.Enqueue(strDes)
+            frm.mnuFileNew_Click(frm.mnuFileNew, EventArgs.Empty)
+            Dim lines() As String = File.ReadAllLines(strTra)
+            ' J: title, then the time zone letter in column 80; P: party chief and the .des state
+            Assert.StartsWith("J TEST CBL ", lines(0))
+            Assert.Equal(80, lines(0).Length)
+            Assert.Matches("[A-Z]", lines(0).Substring(79))
+            Assert.StartsWith("P", lines(1))
+            Assert.Contains("PAT SURVEYOR", lines(1))
+            Assert.Contains("CO", lines(1).Substring(1).Replace("PAT SURVEYOR", ""))
+            Assert.Equal("METERS", Mid(lines(2), 7, 6))
+            Assert.Equal(Path.Combine(dir, "base_cbl.bbk"), BbkObsFile)
+
+            ' File > Open reads the units back and indexes the .des
+            gblDistUnits = ""
+            blnUnits = False
+            DesFile = ""
+            Array.Clear(RecordNumber, 0, RecordNumber.Length)
+            closer.Inputs.Enqueue(strTra)
+            closer.Inputs.Enqueue(strDes)
+            frm.mnuFileOpen.PerformClick()
+            Assert.Equal(strDes, DesFile)
+            Assert.True(blnUnits)
+            Assert.Equal("METERS", gblDistUnits)
+            Assert.Equal(3, RecordNumber(20))
+            Assert.Equal(10, LowSSN)
+            Assert.Equal(30, HighSSN)
+            Assert.True(frm.mnuAdjust.Enabled)
+            Assert.Equal(strTra, frm.mnuRecent.DropDownItems(0).Text)
+            ' a file that is gone leaves the recent list with a message
+            File.Delete(strTra)
+            frm.mnuRecent.DropDown.Items(0).PerformClick()
+            Assert.Contains(closer.Seen, Function(s) s.EndsWith("File not found!"))
+            Assert.DoesNotContain(strTra, frm.mnuRecent.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+            frm.Dispose()
+        End Using
+    End Sub
+End Class
