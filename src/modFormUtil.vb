@@ -784,15 +784,15 @@ Module modFormUtil
                     ' included, and only one level of nesting is walked.
                     If TypeOf CC Is System.Windows.Forms.TextBox Then
                         CC.Text = ""
-                        CC.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483643)
-                        CC.ForeColor = System.Drawing.ColorTranslator.FromOle(-2147483640)
+                        CC.BackColor = System.Drawing.SystemColors.Window
+                        CC.ForeColor = System.Drawing.SystemColors.WindowText
                         CC.Visible = True
                     End If
                 Next
             ElseIf TypeOf C Is System.Windows.Forms.TextBox Then
                 C.Text = ""
-                C.BackColor = System.Drawing.ColorTranslator.FromOle(-2147483643)
-                C.ForeColor = System.Drawing.ColorTranslator.FromOle(-2147483640)
+                C.BackColor = System.Drawing.SystemColors.Window
+                C.ForeColor = System.Drawing.SystemColors.WindowText
                 C.Visible = True
             End If
         Next
