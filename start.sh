@@ -5,6 +5,7 @@
 set -eu
 cd "$(dirname "$0")"
 dotnet build src/Calibrate.vbproj -nologo -v q
+dotnet build stubs/TotalStation/GsiResponder.vbproj -nologo -v q
 if [ -n "${DISPLAY:-}" ]; then
     bash stubs/with-stubs.sh mono src/bin/Debug/net48/Calibrate.exe
 else

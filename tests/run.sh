@@ -4,6 +4,7 @@
 set -eu
 cd "$(dirname "$0")/.."
 dotnet build tests/Calibrate.Tests.vbproj -nologo -v q
+dotnet build stubs/TotalStation/GsiResponder.vbproj -nologo -v q
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 set +e
 bash stubs/with-stubs.sh xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" \

@@ -22,12 +22,9 @@ socat pty,link="$ts_run/ttyTS",rawer EXEC:"mono $ts_exe $ts_run/device.txt" \
 echo $! >"$ts_run/socat.pid"
 for ts_i in $(seq 50); do if [ -e "$ts_run/ttyTS" ]; then break; fi; sleep 0.1; done
 
-# GetSetting("Calibrate", "Settings", "ComPort") reads this file under Mono.
-ts_reg="$HOME/.mono/registry/CurrentUser/software/vb and vba program settings/calibrate/settings"
-mkdir -p "$ts_reg"
-if [ ! -f "$ts_reg/values.xml" ]; then printf '<values>\n</values>\n' >"$ts_reg/values.xml"; fi
-TS_PORT="$ts_run/ttyTS" perl -0pi -e 's{<value name="ComPort"[^>]*>[^<]*</value>\s*}{}g;
-    s{</values>}{<value name="ComPort" type="string">$ENV{TS_PORT}</value>\n</values>}' "$ts_reg/values.xml"
+# GetSetting("Calibrate", "Settings", "ComPort") reads the link.
+. "$ts_dir/../setting.sh"
+calibrate_setting ComPort "$ts_run/ttyTS"
 
 export LD_PRELOAD="$ts_dir/bin/ptyshim.so${LD_PRELOAD:+ $LD_PRELOAD}"
-unset ts_dir ts_run ts_exe ts_reg ts_i
+unset ts_dir ts_run ts_exe ts_i
