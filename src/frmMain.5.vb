@@ -212,7 +212,7 @@ Partial Public Class frmMain
 
         For y = LBound(Square) To UBound(Square)
 
-            If Strings.Left(Square(y), 1) = "J" Then strInstName = Trim(Mid(Square(y), 3, 38)) & " " & Mid(Square(y), 61, 8) : Exit For
+            If Strings.Left(Square(y), 1) = "J" Then strInstName = Trim(Mid(Square(y), 3, 38)) & " " & Mid(Square(y), 61, 10) : Exit For
 
         Next y
 

@@ -53,7 +53,8 @@ Partial Public Class frmMain
             .Filter = "Comma delim (*.csv)|*.csv"
             .ShowDialog()
         End With
-        ' An empty entry becomes three spaces so the W line keeps its fixed column layout.
+        ' An empty entry becomes three spaces, and a JSI is written in three digits, so the W line
+        ' keeps its fixed column layout.
         InstJSI = InputBox("Enter JSI of datalogger:", "Input Datalogger File", "")
         If InstJSI = "" Then
             InstJSI = Space(3)
@@ -151,7 +152,7 @@ Partial Public Class frmMain
                         strDate = Format(tmp_af, "MM-dd-yyyy")
                         strTime = Format(tmp_af, "HH:mm:ss")
                         WriteDesc = Mid(tra(s), 80, 1)
-                        ParsedReading = "W" & Space(3) & Fmt(TMP.ToString, "##0.0") & "C " & Fmt(BaroPressure.ToString, "###0.0") & "MB " & Fmt(TDistance.ToString, "#00") & "H" & Space(20) & Instid & Space(7) & InstJSI & "  " & strDate & " " & strTime & WriteDesc
+                        ParsedReading = "W" & Space(3) & Fmt(TMP.ToString, "##0.0") & "C " & Fmt(BaroPressure.ToString, "###0.0") & "MB " & Fmt(TDistance.ToString, "#00") & "H" & Space(20) & Instid & Space(7) & Fmt(InstJSI, "000") & "  " & strDate & " " & strTime & WriteDesc
                         ' Appending inside the same element puts the W line directly under its D
                         ' line when the array is written out.
                         tra(s) = tra(s) & vbCrLf & ParsedReading

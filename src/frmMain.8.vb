@@ -260,6 +260,8 @@ Partial Public Class frmMain
         Call CreateHBbkRec(CShort(i), result)
 
         'create height records
+        ' The horizontal distances are at the height of the O point, as CorrectSlopeDist reduced them.
+        ohtcorr = elev(0)
 
 
         For n As Integer = LBound(NeedToSort) To UBound(NeedToSort)
@@ -302,8 +304,8 @@ Partial Public Class frmMain
                 result(5) = Fmt(Val(Desc.GHt) * 10, "###0")
                 ' Elevation in tenths with at least two digits, e.g. 12.34 gives "123".
                 result(6) = Fmt(elev(FromStation) * 10, "###00")
-                ' Six digits built from three two-character fields taken in reverse column order.
-                result(7) = Mid(NeedToSort(n), 69, 2) & Mid(NeedToSort(n), 64, 2) & Mid(NeedToSort(n), 61, 2)
+                ' The date as YYMMDD from the MM-dd-yyyy of the D record.
+                result(7) = Mid(NeedToSort(n), 69, 2) & Mid(NeedToSort(n), 61, 2) & Mid(NeedToSort(n), 64, 2)
                 result(8) = Replace(Mid(NeedToSort(n), 72, 5), ":", "") 'time
                 result(9) = Mid(NeedToSort(n), 80, 1)
                 result(10) = Mid(NeedToSort(n), 6, 4)

@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Math
 
 Module modCalibrate
@@ -375,7 +375,7 @@ Module modCalibrate
         Select Case n
             Case 3
                 arrAHD(0) = -1 * (arrRD(1) + arrRD(3) - arrRD(2))
-                arrAHD(1) = 1 / 3 * (2 * arrAHD(0) + 2 * arrRD(1) + (arrRD(2) + arrRD(3)))
+                arrAHD(1) = 1 / 3 * (2 * arrAHD(0) + 2 * arrRD(1) + (arrRD(2) - arrRD(3)))
                 arrAHD(2) = 1 / 3 * (4 * arrAHD(0) + 2 * arrRD(2) + (arrRD(1) + arrRD(3)))
                 arrAHD(3) = arrAHD(2) - arrAHD(1)
             Case 6
@@ -714,7 +714,7 @@ Module modCalibrate
                 & Fmt3(My.Forms.frmDataSet.txtLine.Text, 4) & Fmt3(My.Forms.frmDataSet.txtJobCode.Text, 2) _
                 & Fmt3(My.Forms.frmDataSet.cboAgcyGrp.Text, 1) & Fmt3(My.Forms.frmDataSet.cboAgency.Text, 6) _
                 & Fmt3(My.Forms.frmDataSet.txtAgcyName.Text, 80)
-            strARec = "A" & Fmt3(Mid(arrInRaw(i), 2, 20), 280)
+            strARec = "A" & Fmt3(Mid(arrInRaw(LBound(arrInRaw)), 2, 20), 280)
             strBRec = "B" & Fmt3("TRANSLATED FROM A DAT FILE", 770)
             Desc.SSNum = "0000"
             Desc.State = gblState
@@ -930,8 +930,9 @@ Module modCalibrate
                     Else
                         ' Every point's distance is taken from point 10 and laid off along the
                         ' same azimuth. The points are assumed to lie on one straight line from
-                        ' point 1.
-                        GetDistance(arrTraFile, intInstJSI, 10, intSSN, "U", dblDist, dblDist2, dblDist3, ErrMsg)
+                        ' point 1. The slope distance is used: the D records have no horizontal
+                        ' distance yet, so GetDistance's "Distance not found!" is no error here.
+                        GetDistance(arrTraFile, intInstJSI, 10, intSSN, "U", dblDist, dblDist2, dblDist3, strInfo)
                         GeoFwd2(dblLat1, -dblLon1, dblLat2, dblLon2, dblAzFromPt1, dblAzFromPt2, dblDist)
                         dblLon2 = -dblLon2 'GeoFwd2 takes longitudes positive east
                         RadToDMS(dblLat2, Desc.Latitude, 4, 1, False, False)
