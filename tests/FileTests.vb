@@ -33,8 +33,8 @@ Public Class FileTests
             closer.Answer = AddressOf Answer
             Dim frm As New frmMain
             frm.Show()
-            closer.Inputs.Enqueue(strTra)
-            closer.Inputs.Enqueue(strDes)
+            closer.Files.Enqueue(strTra)
+            closer.Files.Enqueue(strDes)
             frm.mnuFileNew_Click(frm.mnuFileNew, EventArgs.Empty)
             Dim lines() As String = File.ReadAllLines(strTra)
             ' J: title, then the time zone letter in column 80; P: party chief and the .des state
@@ -52,8 +52,8 @@ Public Class FileTests
             blnUnits = False
             DesFile = ""
             Array.Clear(RecordNumber, 0, RecordNumber.Length)
-            closer.Inputs.Enqueue(strTra)
-            closer.Inputs.Enqueue(strDes)
+            closer.Files.Enqueue(strTra)
+            closer.Files.Enqueue(strDes)
             frm.mnuFileOpen.PerformClick()
             Assert.Equal(strDes, DesFile)
             Assert.True(blnUnits)

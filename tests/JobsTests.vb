@@ -46,16 +46,6 @@ Public Class JobsTests
         Return dir
     End Function
 
-    ''' <summary>Answers a file dialog (Mono's) with a file name, other dialogs as ModalCloser does.</summary>
-    Private Shared Function PickFile(ByVal strFile As String) As Func(Of Form, DialogResult)
-        Return Function(f)
-                   If f.GetType.Name <> "DialogForm" Then Return If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes)
-                   f.Controls.OfType(Of ComboBox).First(Function(x) x.DropDownStyle = ComboBoxStyle.DropDown).Text = strFile
-                   f.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                   Return DialogResult.Abort
-               End Function
-    End Function
-
     Private Shared Function Lines(ByVal strFile As String) As String()
         Return File.ReadAllLines(strFile).Where(Function(l) l <> "").ToArray()
     End Function
@@ -155,7 +145,7 @@ Public Class JobsTests
         Dim dir As String = Converted("")
         Dim frm As New frmMain
         Using c As New ModalCloser
-            c.Answer = PickFile(Path.Combine(dir, "tablemesa.hds"))
+            c.Files.Enqueue(Path.Combine(dir, "tablemesa.hds"))
             For Each s In {"4", "1", "2", "2"}   ' points, instrument JSI, mm, ppm
                 c.Inputs.Enqueue(s)
             Next
@@ -193,7 +183,7 @@ Public Class JobsTests
         Dim frm As New frmMain
         For Each logger In {New With {.File = "logger_inst.csv", .Jsi = "3"}, New With {.File = "logger_prism.csv", .Jsi = "4"}}
             Using c As New ModalCloser
-                c.Answer = PickFile(Path.Combine(dir, logger.File))
+                c.Files.Enqueue(Path.Combine(dir, logger.File))
                 c.Inputs.Enqueue(logger.Jsi)
                 frm.mnuToolsImportAtm.PerformClick()
                 Assert.Equal("Calibrate: Import complete!", c.Seen.Last)

@@ -11,6 +11,8 @@ Public Class ModalCloser
     Public Answer As Func(Of Form, DialogResult) = Function(f) If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes)
     ''' <summary>Text typed, in order, into the text box of each dialog that has one (InputBox).</summary>
     Public ReadOnly Inputs As New Queue(Of String)
+    ''' <summary>File names, in order, chosen in each file dialog.</summary>
+    Public ReadOnly Files As New Queue(Of String)
 
     Public Sub New()
         tmr.Start()
@@ -25,11 +27,11 @@ Public Class ModalCloser
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If f.Modal AndAlso f.Visible Then
                 Seen.Add(f.Text & ": " & MessageOf(f))
-                ' a file dialog gets the next input as its file name
+                ' a file dialog gets the next file name
                 Dim nameBox = f.Controls.OfType(Of ComboBox).FirstOrDefault(Function(cb) cb.GetType Is GetType(ComboBox) AndAlso cb.DropDownStyle = ComboBoxStyle.DropDown)
                 Dim fileBtn = f.Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text = "Save" OrElse b.Text = "Open")
-                If nameBox IsNot Nothing AndAlso fileBtn IsNot Nothing AndAlso Inputs.Count > 0 Then
-                    nameBox.Text = Inputs.Dequeue()
+                If nameBox IsNot Nothing AndAlso fileBtn IsNot Nothing AndAlso Files.Count > 0 Then
+                    nameBox.Text = Files.Dequeue()
                     fileBtn.PerformClick()
                     Continue For
                 End If
