@@ -41,7 +41,7 @@ Public Class dlgTrouble
         FormsVisible = Replace$(FormsVisible, vbNewLine, " ")
 
         ' This runs before the report body is built, because the body reads frmAbout.strSysInfo.
-        frmAbout.cmdSysInfo.PerformClick()
+        frmAbout.cmdSysInfo_Click(Nothing, Nothing)
 
         strSender = txtSubmitterName.Text
         SaveSetting(My.Application.Info.Title, "Settings", "SubmitterName", Me.txtSubmitterName.Text)
@@ -59,7 +59,7 @@ Public Class dlgTrouble
             ' Screenshots append vbLf and the file picker appends vbNewLine, so splitting on vbLf
             ' catches both; the trailing separator leaves an empty last entry, which is skipped
             ' below.
-            FileToSend = Split(txtFiles.Text, vbLf)
+            FileToSend = Split(Replace(txtFiles.Text, vbCr, ""), vbLf)
         End If
 
         'Send all files in Text Box
@@ -134,6 +134,8 @@ Public Class dlgTrouble
 
         intMsgBox = MsgBox("Trouble report sent.")
         ClearAform(Me, False, True)
+        ' ClearAform clears TextBoxes only; these are RichTextBoxes, kept for the next report otherwise.
+        txtSubmitterName.Text = "" : txtEmail.Text = "" : txtProblem.Text = "" : txtFiles.Text = ""
         frmMain.Show()
         Me.Close()
         Exit Sub
@@ -277,7 +279,7 @@ Err_Handler:
             ' Screen bounds are virtual-desktop coordinates and can be negative for screens left
             ' of or above the primary one.
             screenShot.CopyFromScreen(New Point(gRectangle.Left, gRectangle.Top), New Point(0, 0), gRectangle.Size)
-            bitmapImage.Save(FileSpec, Imaging.ImageFormat.Png)
+            bitmapImage.Save(Path.GetFullPath(FileSpec), Imaging.ImageFormat.Png)
             txtFiles.Text &= FileSpec & vbLf
             screenShot.Dispose()
             bitmapImage.Dispose()

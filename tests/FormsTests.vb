@@ -77,14 +77,13 @@ Public Class FormsTests
         Dim title As String = Calibrate.My.MyProject.Application.Info.Title
         Dim keys() As String = {"Registered", "SubmitterName", "Email"}
         Dim saved() As String = keys.Select(Function(k) GetSetting(title, "Settings", k, "")).ToArray()
-        Dim root As String = NewTempDir()
-        Directory.CreateDirectory(Path.Combine(root, "INCOMING"))
+        ' the FTP stand-in (stubs/Ftp) of BASE FTP
+        Dim root As String = Path.Combine(Environment.GetEnvironmentVariable("CALIBRATE_STATE"), "ftp")
+        Dim before() As String = Directory.GetFiles(root, "*-register.txt")
         Dim local As String = NewTempDir() & "/"
-        Dim port As Integer
-        Dim srv As Process = StartServer("-m pyftpdlib -i 127.0.0.1 -p {0} -w -d " & root, port)
         Try
             ' as CheckLoadFiles leaves it: upper case
-            BaseFtp = "FTP://127.0.0.1:" & port & "/INCOMING/"
+            BaseFtp = "FTP://127.0.0.1/"
             gblAppDataFolder = local
             gblArrLogFName(2) = local & "FTP.log"
             Dim ErrMsg As String = ""
@@ -94,13 +93,12 @@ Public Class FormsTests
                 f.SendRegistration(ErrMsg)
             End Using
             Assert.Equal("", ErrMsg)
-            Dim sent() As String = Directory.GetFiles(Path.Combine(root, "INCOMING"), "*-register.txt")
+            Dim sent() As String = Directory.GetFiles(root, "*-register.txt").Except(before).ToArray()
             Assert.Single(sent)
             Assert.Contains("Name: PAT R. SURVEYOR" & vbCrLf & "Email: pat@survey.example", File.ReadAllText(sent(0)))
             Assert.Equal("PAT R. SURVEYOR", GetSetting(title, "Settings", "Registered", ""))
             Assert.False(File.Exists(local & "register.txt"))
         Finally
-            srv.Kill()
             For i As Integer = 0 To keys.Length - 1
                 SaveSetting(title, "Settings", keys(i), saved(i))
             Next
