@@ -275,7 +275,7 @@ ErrHandler:
 
             Case "D"
 
-                For i = 1 To 18
+                For i = 1 To 19
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
                 Next i
                 strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "###0")
@@ -284,20 +284,20 @@ ErrHandler:
                 strLine = strLine & Fmt(DGV1.Rows(4).Cells(1).Value, "####.####")
                 strLine = strLine & " " & Fmt(DGV1.Rows(5).Cells(1).Value, "#####.####")
                 strLine = strLine & Fmt3(DGV1.Rows(6).Cells(1).Value, 1)
-                strLine = strLine & Fmt3(DGV1.Rows(6).Cells(1).Value, 1)
-                strLine = strLine & Fmt3(DGV1.Rows(7).Cells(1).Value, 3)
+                strLine = strLine & Fmt3(DGV1.Rows(7).Cells(1).Value, 1)
+                strLine = strLine & Fmt3(DGV1.Rows(8).Cells(1).Value, 3)
 
-                strLine = strLine & " " & Fmt(DGV1.Rows(8).Cells(1).Value, "###")
-                strLine = strLine & " " & Fmt(DGV1.Rows(9).Cells(1).Value, "#####")
-                strLine = strLine & " " & Fmt(DGV1.Rows(10).Cells(1).Value, "###")
-                strLine = strLine & Fmt(DGV1.Rows(11).Cells(1).Value, "##")
-                strLine = strLine & Fmt3(DGV1.Rows(12).Cells(1).Value, 10)
-                strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 8)
-                strLine = strLine & Fmt3(DGV1.Rows(14).Cells(1).Value, 1)
-                strLine = strLine & Fmt(DGV1.Rows(15).Cells(1).Value, "##")
-                strLine = strLine & Fmt(DGV1.Rows(16).Cells(1).Value, "##.#")
+                strLine = strLine & " " & Fmt(DGV1.Rows(9).Cells(1).Value, "###")
+                strLine = strLine & " " & Fmt(DGV1.Rows(10).Cells(1).Value, "#####")
+                strLine = strLine & " " & Fmt(DGV1.Rows(11).Cells(1).Value, "###")
+                strLine = strLine & Fmt(DGV1.Rows(12).Cells(1).Value, "##")
+                strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 10)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(14).Cells(1).Value, 8)
+                strLine = strLine & Fmt3(DGV1.Rows(15).Cells(1).Value, 1)
+                strLine = strLine & Fmt(DGV1.Rows(16).Cells(1).Value, "##")
                 strLine = strLine & Fmt(DGV1.Rows(17).Cells(1).Value, "##.#")
-                strLine = strLine & Fmt(DGV1.Rows(18).Cells(1).Value, "###.#")
+                strLine = strLine & Fmt(DGV1.Rows(18).Cells(1).Value, "##.#")
+                strLine = strLine & Fmt(DGV1.Rows(19).Cells(1).Value, "###.#")
 
             Case "H"
 
