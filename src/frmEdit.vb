@@ -1190,7 +1190,7 @@ errHandler:
 
         txtEdit.Select(J - 1, 0)
         txtEdit.ScrollToCaret()
-        txtEdit.SelectionStart = J - arrLines(I).Length - 1
+        txtEdit.SelectionStart = J - arrLines(I - 1).Length - 1
         sb.Items(0).Text = "Line  " & Str(myLineNum)
 
     End Sub

@@ -249,7 +249,7 @@ sysErr:
 
         ' HasMorePages must be set on every page. Each extra page adds one to intPgNum, which
         ' PrintDoc reports as the page count.
-        If intArrayIndex = UBound(arrPrint) Then
+        If intArrayIndex = UBound(arrPrint) And (shtlp <= intMaxLines Or arrPrint(intArrayIndex) = "") Then
             e.HasMorePages = False
         Else
             e.HasMorePages = True
