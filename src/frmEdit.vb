@@ -543,7 +543,7 @@ L0:
         FileClose(intLoop)
         ' Windows file names ignore case, so "Pfile.tmp" is the file just written as "PFile.tmp".
         ' Each print overwrites it.
-        PrintFile(gblAppDataFolder & "Pfile.tmp", "")
+        PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
 
@@ -593,7 +593,7 @@ errHandler:
         FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
         Print(intLoop, strData)
         FileClose(intLoop)
-        PrintFile(gblAppDataFolder & "Pfile.tmp", "")
+        PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
 

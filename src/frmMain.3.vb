@@ -49,10 +49,10 @@ Partial Public Class frmMain
                         End Select
                     Case "par"
                         strRet = strRecType & " "
-                        frmTraEditor.SetUpForm(strRet, intLnPos)
-                        frmTraEditor.ShowDialog((Me))
-                        If frmTraEditor.Tag <> "" Then
-                            strRet = frmTraEditor.Tag & vbCrLf
+                        frmInstParEditor.SetUpForm(strRet, intLnPos)
+                        frmInstParEditor.ShowDialog((Me))
+                        If frmInstParEditor.Tag <> "" Then
+                            strRet = frmInstParEditor.Tag & vbCrLf
                         Else
                             strRet = ""
                         End If
