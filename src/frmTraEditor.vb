@@ -166,7 +166,7 @@ Friend Class frmTraEditor
                 DGV1.Rows.Add("Make", Mid(Record, 3, 18))
                 DGV1.Rows.Add("Model", Mid(Record, 22, 8))
                 DGV1.Rows.Add("Serial", Mid(Record, 31, 10))
-                DGV1.Rows.Add("Ang Res", Mid(Record, 41, 4))
+                DGV1.Rows.Add("Ang Res", Mid(Record, 42, 4))
                 DGV1.Rows.Add("JSI", Mid(Record, 46, 3))
                 DGV1.Rows.Add("NGS Equip Code", Mid(Record, 50, 3))
                 DGV1.Rows.Add("Inst Type", Mid(Record, 54, 22))
@@ -314,8 +314,8 @@ ErrHandler:
                 strLine = strLine & " " & Fmt(DGV1.Rows(8).Cells(1).Value, "###")
                 strLine = strLine & " " & Fmt(DGV1.Rows(9).Cells(1).Value, "#####")
                 strLine = strLine & " " & Fmt(DGV1.Rows(10).Cells(1).Value, "###")
-                strLine = strLine & Fmt3(DGV1.Rows(11).Cells(1).Value, 10)
-                strLine = strLine & Fmt3(DGV1.Rows(12).Cells(1).Value, 8)
+                strLine = strLine & Space(2) & Fmt3(DGV1.Rows(11).Cells(1).Value, 10)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(12).Cells(1).Value, 8)
                 strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 1)
             Case "I", "1", "2"
 
@@ -323,22 +323,22 @@ ErrHandler:
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
                 Next i
 
-                strLine = strRecType & Fmt3(DGV1.Rows(1).Cells(1).Value, 18)
-                strLine = strLine & Fmt3(DGV1.Rows(2).Cells(1).Value, 8)
-                strLine = strLine & Fmt3(DGV1.Rows(3).Cells(1).Value, 10)
-                strLine = strLine & Fmt(DGV1.Rows(4).Cells(1).Value, "0000")
+                strLine = strRecType & " " & Fmt3(DGV1.Rows(1).Cells(1).Value, 18)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(2).Cells(1).Value, 8)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(3).Cells(1).Value, 10)
+                strLine = strLine & " " & Fmt(DGV1.Rows(4).Cells(1).Value, "0000")
                 strLine = strLine & Fmt(DGV1.Rows(5).Cells(1).Value, "000")
-                strLine = strLine & Fmt(DGV1.Rows(6).Cells(1).Value, "000")
-                strLine = strLine & Fmt3(DGV1.Rows(7).Cells(1).Value, 22)
+                strLine = strLine & " " & Fmt(DGV1.Rows(6).Cells(1).Value, "000")
+                strLine = strLine & " " & Fmt3(DGV1.Rows(7).Cells(1).Value, 22)
                 strLine = strLine & Fmt(DGV1.Rows(8).Cells(1).Value, "0000")
                 strLine = strLine & Fmt3(DGV1.Rows(9).Cells(1).Value, 2)
                 strLine = strLine & Fmt(DGV1.Rows(10).Cells(1).Value, ".0000")
                 strLine = strLine & Fmt3(DGV1.Rows(11).Cells(1).Value, 2)
-                strLine = strLine & Fmt(DGV1.Rows(12).Cells(1).Value, "##.####")
-                strLine = strLine & Fmt(DGV1.Rows(13).Cells(1).Value, "###.##")
-                strLine = strLine & Fmt(DGV1.Rows(14).Cells(1).Value, "##.#")
-                strLine = strLine & Fmt(DGV1.Rows(15).Cells(1).Value, "##.#")
-                strLine = strLine & Fmt(DGV1.Rows(16).Cells(1).Value, "0.0000")
+                strLine = strLine & " " & Fmt(DGV1.Rows(12).Cells(1).Value, "##.####")
+                strLine = strLine & " " & Fmt(DGV1.Rows(13).Cells(1).Value, "###.##")
+                strLine = strLine & " " & Fmt(DGV1.Rows(14).Cells(1).Value, "##.#")
+                strLine = strLine & " " & Fmt(DGV1.Rows(15).Cells(1).Value, "##.#")
+                strLine = strLine & " " & Fmt(DGV1.Rows(16).Cells(1).Value, "0.0000")
             Case "J"
 
                 For i = 1 To 5

@@ -68,6 +68,38 @@ Public Class EditorTests
         File.Delete(strFile)
     End Sub
 
+    ' Saves a line through the record editor unchanged (Okay); a message box would be an error.
+    Private Shared Function SaveUnchanged(strLine As String) As String
+        Dim frm As New frmTraEditor
+        Using c As New ModalCloser
+            frm.SetUpForm(strLine, 1)
+            frm.Show()
+            frm.cmdSave.PerformClick()
+            Assert.Empty(c.Seen)
+        End Using
+        frm.Close()
+        Return frm.Tag
+    End Function
+
+    <Fact>
+    Public Sub HAndILinesSavedFromTheRecordEditorKeepTheirColumns()
+        ' an H line as Measure writes it (PrintHRec's columns)
+        Dim strH As String = "H00100020  1.45000  1.50000 0.2000 0.0000ABC 1   00001 2    05-01-2024 10:12:00G"
+        Dim strOut As String = SaveUnchanged(strH)
+        Assert.Equal(Mid(strH, 11, 31), Mid(strOut, 11, 31))
+        Assert.Equal({10.0, 20, 1, 1, 2}, {Val(Mid(strOut, 2, 4)), Val(Mid(strOut, 6, 4)), Val(Mid(strOut, 46, 3)), Val(Mid(strOut, 50, 5)), Val(Mid(strOut, 56, 3))})
+        Assert.Equal("ABC", Mid(strOut, 42, 3))
+        Assert.Equal("05-01-2024 10:12:00G", Mid(strOut, 61, 20))
+
+        ' an I line as Measure writes it (PrintIRec's columns from the Inst.par line of JSI 1)
+        Dim strI As String = "I LEICA              TCRP1201 100001     0100001 800 TOTAL STATION         0001MM.0000MM 0.0000  286.3  01.0 01.5 0.6580"
+        strOut = SaveUnchanged(strI)
+        Assert.Equal(Left(strI, 40), Left(strOut, 40))
+        Assert.Equal(Mid(strI, 46, 30), Mid(strOut, 46, 30))
+        Assert.Equal("MM", Mid(strOut, 80, 2))
+        Assert.Equal({100.0, 1, 0, 0, 286.3, 1, 1.5, 0.658}, {Val(Mid(strOut, 42, 4)), Val(Mid(strOut, 76, 4)), Val(Mid(strOut, 82, 5)), Val(Mid(strOut, 90, 7)), Val(Mid(strOut, 98, 6)), Val(Mid(strOut, 105, 4)), Val(Mid(strOut, 110, 4)), Val(Mid(strOut, 115, 6))})
+    End Sub
+
     <Fact>
     Public Sub AnInstParLineEditedInItsRecordEditorKeepsItsColumns()
         Dim strLine As String = File.ReadAllLines(Path.Combine(Calibrate.My.MyProject.Application.Info.DirectoryPath, "Inst.par"))(1)
