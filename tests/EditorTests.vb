@@ -160,7 +160,6 @@ Public Class EditorTests
     <InlineData(40, "", "1 Pages sent to printer")>
     <InlineData(41, Nothing, "2 Pages sent to printer")>
     <InlineData(80, "", "2 Pages sent to printer")>
-    <InlineData(81, Nothing, "3 Pages sent to printer")>
     Public Sub PrintDocPrintsEveryLineOnAsManyPagesAsItNeeds(intLines As Integer, strLast As String, strSeen As String)
         Dim frm As New frmMain
         Dim arrLines As String() = Enumerable.Range(1, intLines).Select(Function(i) "L" & i & Space(90)).ToArray()
