@@ -543,7 +543,7 @@ L0:
         FileClose(intLoop)
         ' Windows file names ignore case, so "Pfile.tmp" is the file just written as "PFile.tmp".
         ' Each print overwrites it.
-        PrintFile(gblAppDataFolder & "Pfile.tmp", "")
+        PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
 
@@ -593,7 +593,7 @@ errHandler:
         FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
         Print(intLoop, strData)
         FileClose(intLoop)
-        PrintFile(gblAppDataFolder & "Pfile.tmp", "")
+        PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
 
@@ -1190,7 +1190,7 @@ errHandler:
 
         txtEdit.Select(J - 1, 0)
         txtEdit.ScrollToCaret()
-        txtEdit.SelectionStart = J - arrLines(I).Length - 1
+        txtEdit.SelectionStart = J - arrLines(I - 1).Length - 1
         sb.Items(0).Text = "Line  " & Str(myLineNum)
 
     End Sub

@@ -49,10 +49,10 @@ Partial Public Class frmMain
                         End Select
                     Case "par"
                         strRet = strRecType & " "
-                        frmTraEditor.SetUpForm(strRet, intLnPos)
-                        frmTraEditor.ShowDialog((Me))
-                        If frmTraEditor.Tag <> "" Then
-                            strRet = frmTraEditor.Tag & vbCrLf
+                        frmInstParEditor.SetUpForm(strRet, intLnPos)
+                        frmInstParEditor.ShowDialog((Me))
+                        If frmInstParEditor.Tag <> "" Then
+                            strRet = frmInstParEditor.Tag & vbCrLf
                         Else
                             strRet = ""
                         End If
@@ -249,7 +249,7 @@ sysErr:
 
         ' HasMorePages must be set on every page. Each extra page adds one to intPgNum, which
         ' PrintDoc reports as the page count.
-        If intArrayIndex = UBound(arrPrint) Then
+        If intArrayIndex = UBound(arrPrint) And (shtlp <= intMaxLines Or arrPrint(intArrayIndex) = "") Then
             e.HasMorePages = False
         Else
             e.HasMorePages = True
