@@ -144,7 +144,7 @@ Public Class EditorTests
                                    dgv.Rows(i).Cells(j).Value = arrDists(i)(j)
                                Next
                            Next
-                           c.Inputs.Enqueue(strFile)
+                           c.Files.Enqueue(strFile)
                            DirectCast(f, dlgInputPubData).OK_Button.PerformClick()
                            Return DialogResult.None
                        End Function
