@@ -37,13 +37,13 @@ Public Class WebTests
         Dim served As String = File.ReadAllText(Path.Combine(appDir, "../../../../stubs/Web/www/web/tools/updates/calibrate/Towns.txt"))
         File.WriteAllText(appDir & "Towns.txt", "OLD TOWNS")
         File.SetLastWriteTime(appDir & "Towns.txt", New Date(2026, 1, 1))
-        Dim zonesTime As Date = Now.AddMinutes(-5)
-        File.SetLastWriteTime(appDir & "zones.txt", zonesTime)
+        Dim datumTime As Date = Now.AddMinutes(-5)
+        File.SetLastWriteTime(appDir & "Vertical_Datum.dat", datumTime)
         Dim savedDir As String = CurDir()
         Using closer As New ModalCloser
             frm.mnuWebToolsUpdateProg.PerformClick()
             Assert.Equal(served, File.ReadAllText(appDir & "Towns.txt"))
-            Assert.Equal(zonesTime, File.GetLastWriteTime(appDir & "zones.txt"))
+            Assert.Equal(datumTime, File.GetLastWriteTime(appDir & "Vertical_Datum.dat"))
             frm.mnuWebToolsUpdateProg.PerformClick()
             Assert.Equal(New String() {"Calibrate: Supporting files updated.", "Calibrate: No files needed updating."}, closer.Seen.ToArray)
         End Using
