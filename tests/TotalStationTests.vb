@@ -57,6 +57,7 @@ Public Class TotalStationTests
         ClearDescVariable()
         Desc.SSNum = "0000"
         Desc.State = "MD"
+        Desc.Country = "US"
         WriteRecord(DesFile, 0, True, err)
         For Each st In {New With {.Ssn = 10, .Lon = "0770000.00000"}, New With {.Ssn = 20, .Lon = "0770004.16600"}}
             ClearDescVariable()
@@ -253,6 +254,7 @@ Public Class TotalStationTests
     <Fact>
     Public Sub MeasureAsBaselineUserWritesAnERecordThatGetDistanceReadsBack()
         NewJob(UseStandIn())
+        gblState = "" : gblCountry = ""   ' as after File > Open: only the .des header has them
         blnManager = False
         Dim frm As New frmMain
         Dim shoot = Global.Calibrate.My.MyProject.Forms.frmShootDist
