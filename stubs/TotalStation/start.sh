@@ -1,11 +1,11 @@
 # Stand-in for the Leica total station on a serial port (sourced by tests/run.sh and start.sh;
 # stop.sh stops it). socat makes a pseudo-terminal pair: Calibrate opens one end, the link
-# /tmp/calibrate-ts/ttyTS, and the GSI responder (Responder.vb, run with mono) answers at the
-# other end from the values in /tmp/calibrate-ts/device.txt (a fresh copy of device.txt). The
+# $CALIBRATE_STATE/ts/ttyTS, and the GSI responder (Responder.vb, run with mono) answers at the
+# other end from the values in $CALIBRATE_STATE/ts/device.txt (a fresh copy of device.txt). The
 # "ComPort" setting of Calibrate (section "Settings", in Mono's registry) is pointed at the link,
 # and LD_PRELOAD gives Mono the ptyshim, without which its SerialPort cannot open a pty.
 ts_dir=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)
-ts_run=/tmp/calibrate-ts
+ts_run=${CALIBRATE_STATE:-/tmp/calibrate-stubs}/ts
 mkdir -p "$ts_run" "$ts_dir/bin"
 if [ ! -f "$ts_dir/bin/ptyshim.so" ] || [ "$ts_dir/ptyshim.c" -nt "$ts_dir/bin/ptyshim.so" ]; then
     gcc -shared -fPIC -O2 -o "$ts_dir/bin/ptyshim.so" "$ts_dir/ptyshim.c" -ldl

@@ -1,5 +1,7 @@
 # Stops the total station stand-in that start.sh started (socat, and with it the responder).
-if [ -f /tmp/calibrate-ts/socat.pid ]; then
-    kill "$(cat /tmp/calibrate-ts/socat.pid)" 2>/dev/null || true
-    rm -f /tmp/calibrate-ts/socat.pid
+ts_run=${CALIBRATE_STATE:-/tmp/calibrate-stubs}/ts
+if [ -f "$ts_run/socat.pid" ]; then
+    kill "$(cat "$ts_run/socat.pid")" 2>/dev/null || true
+    rm -f "$ts_run/socat.pid"
 fi
+unset ts_run
