@@ -305,6 +305,7 @@ sysErr:
     Private Sub OpenFile(ByVal strFileName As String, ByRef Errmsg As String)
         Dim strAppPath As String = ""
         Dim strTmpAppPath As String = ""
+        Dim intHdr As Integer
 
         On Error GoTo sysErr
 
@@ -325,6 +326,9 @@ sysErr:
             DesFile = OFD1.FileName
             ReIndex(DesFile, Errmsg)
             If Errmsg <> "" Then GoTo sysErr
+            ' The records' time zone (GetTZ) needs the location of the .des header, as File New sets it.
+            ReadRecord(DesFile, intHdr, 0)
+            If intHdr = 0 Then gblState = Desc.State : gblCounty = Trim(Desc.County) : gblCountry = Desc.Country
             strAppPath = System.IO.Path.GetDirectoryName(DesFile) & "\"
             SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", strAppPath)
             ' Companion names replace the last four characters of the DES name: "site.des" gives

@@ -45,10 +45,6 @@ Public Class frmShootDist
             ReadRecord(DesFile, intStatus, intToPt)
             If intStatus <> 0 Then ErrMsg = "Station " & intToPt.ToString & " not found in " & DesFile
             If ErrMsg <> "" Then GoTo Err_Handler
-            ' The records' time zone (GetTZ) needs the state, county and country of the .des
-            ' header, which only File New sets (frmDataSet): after File Open nothing had.
-            ReadRecord(DesFile, intStatus, 0)
-            If intStatus = 0 Then gblState = Desc.State : gblCounty = Trim(Desc.County) : gblCountry = Desc.Country
             gblObs = UCase(InputBox("Enter observer's initials", Me.Text, gblObs))
             intJSI = gblIJSI
             If intJSI = 0 Then intJSI = Val(InputBox("Enter Instrument JSI:"))

@@ -49,6 +49,7 @@ Public Class FileTests
 
             ' File > Open reads the units back and indexes the .des
             gblDistUnits = ""
+            gblState = "" : gblCountry = ""
             blnUnits = False
             DesFile = ""
             Array.Clear(RecordNumber, 0, RecordNumber.Length)
@@ -58,6 +59,8 @@ Public Class FileTests
             Assert.Equal(strDes, DesFile)
             Assert.True(blnUnits)
             Assert.Equal("METERS", gblDistUnits)
+            Assert.Equal("CO", gblState)   ' the location the records' time zone needs
+            Assert.Equal("US", gblCountry)
             Assert.Equal(3, RecordNumber(20))
             Assert.Equal(10, LowSSN)
             Assert.Equal(30, HighSSN)

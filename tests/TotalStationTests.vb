@@ -254,7 +254,6 @@ Public Class TotalStationTests
     <Fact>
     Public Sub MeasureAsBaselineUserWritesAnERecordThatGetDistanceReadsBack()
         NewJob(UseStandIn())
-        gblState = "" : gblCountry = ""   ' as after File > Open: only the .des header has them
         blnManager = False
         Dim frm As New frmMain
         Dim shoot = Global.Calibrate.My.MyProject.Forms.frmShootDist
