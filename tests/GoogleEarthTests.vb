@@ -39,6 +39,10 @@ Public Class GoogleEarthTests
 
         ' the viewer program of the setting received the file
         Dim strLog As String = Path.Combine(Path.GetDirectoryName(GetSetting("Calibrate", "Settings", "GoogleEarthPath")), "opened.log")
+        For i As Integer = 1 To 100 ' the viewer runs on its own: wait for its line
+            If File.Exists(strLog) AndAlso File.ReadAllLines(strLog).LastOrDefault() = strKml Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
         Assert.Equal(strKml, File.ReadAllLines(strLog).Last())
         Directory.Delete(strDir, True)
     End Sub
