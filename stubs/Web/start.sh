@@ -7,7 +7,7 @@ if [ ! -f "$calibrate_tls/server.pem" ]; then
     openssl req -x509 -newkey rsa:2048 -nodes -days 3650 -subj "/CN=www.survey.example" \
         -addext "subjectAltName=DNS:www.survey.example" \
         -keyout "$calibrate_tls/server.key" -out "$calibrate_tls/server.pem" 2>/dev/null
-    cert-sync --quiet --user "$calibrate_tls/server.pem" >/dev/null
 fi
+cert-sync --quiet --user "$calibrate_tls/server.pem" >/dev/null
 /usr/bin/python3 "$calibrate_web/server.py" "$calibrate_web/www" "$calibrate_tls/server.pem" "$calibrate_tls/server.key" >/dev/null 2>&1 &
 echo $! > "${CALIBRATE_STATE:-/tmp/calibrate-stubs}/web.pid"
