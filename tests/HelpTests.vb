@@ -11,11 +11,15 @@ Public Class HelpTests
         Dim savedEmail As String = GetSetting(title, "Settings", "Email", "")
         Dim reports As String = Path.Combine(Environment.GetEnvironmentVariable("CALIBRATE_STATE"), "ftp/incoming/reports")
         Dim before() As String = Directory.GetFiles(reports)
-        Dim attached As String = Path.Combine(Path.GetTempPath(), "trouble" & Guid.NewGuid.ToString("N") & ".tra")
+        ' the report's files in a folder of their own: sending moves the working directory there
+        Dim strDir As String = Path.Combine(Path.GetTempPath(), "trouble" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(strDir)
+        Dim strCwd As String = Environment.CurrentDirectory
+        Dim attached As String = Path.Combine(strDir, "attached.tra")
         File.WriteAllText(attached, "J attached traverse" & vbCrLf)
         ' ending in a backslash, as modFU.Main makes it
-        gblAppDataFolder = Path.GetTempPath().TrimEnd("/"c) & "\"
-        gblArrLogFName(2) = Path.Combine(Path.GetTempPath(), "FTP.log")
+        gblAppDataFolder = strDir & "\"
+        gblArrLogFName(2) = Path.Combine(strDir, "FTP.log")
         Dim dlg As dlgTrouble = Calibrate.My.MyProject.Forms.dlgTrouble
         Try
             SaveErrorInfo("Disk full", "not saved: base.tra", "frmEdit", "mnuSave.Click")
@@ -41,6 +45,8 @@ Public Class HelpTests
             Assert.Contains("Description of problem: Adjust stops after the second line." & vbCrLf, body)
         Finally
             Calibrate.My.MyProject.Forms.frmMain.Hide()
+            Environment.CurrentDirectory = strCwd
+            Directory.Delete(strDir, True)
             For i As Integer = 0 To errKeys.Length - 1
                 SaveSetting(title, "ErrorInfo", errKeys(i), savedErr(i))
             Next
