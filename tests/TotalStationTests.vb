@@ -99,8 +99,8 @@ Public Class TotalStationTests
                     If box IsNot Nothing AndAlso key IsNot Nothing Then
                         box.Text = m_Answers(key)
                     Else
-                        Dim text = f.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-                        Messages.Add(f.Text & ": " & If(text Is Nothing, prompt, CStr(text.GetValue(f))))
+                        Dim text = ModalCloser.MessageOf(f)
+                        Messages.Add(f.Text & ": " & If(text = "", prompt, text))
                     End If
                     f.DialogResult = DialogResult.OK
                 End If
@@ -192,8 +192,6 @@ Public Class TotalStationTests
         frm.Dispose()
     End Sub
 
-    ' Measure needs the .des layer (branch des) and the helpers of modCalcs (branch calcs):
-    ' these two pass once those are merged.
     <Fact>
     Public Sub MeasureAsManagerWritesRecordsThatCorrectSlopeDistReadsBack()
         NewJob(UseStandIn())
