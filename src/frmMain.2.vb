@@ -75,6 +75,15 @@ Partial Public Class frmMain
             daynightmsg = "evening"
         End If
 
+        '-------------------------------------------------------
+        CheckLoadFiles(ErrLoc) 'checks for Calibrate related files and copies them to windows if not there
+        '-------------------------------------------------------
+        If ErrLoc <> "" Then 'If there are ErrLoc then elements are not on users computer
+            ' Err still holds whatever error Resume Next last skipped, so the description may be
+            ' empty or unrelated to ErrLoc.
+            MsgBox(Err.Description & vbCrLf & ErrLoc) 'exit on error, display error
+        End If
+
         ' Defaults to today, so a first run reports zero days and does not prompt.
         lastdate = GetSetting(My.Application.Info.Title, "Settings", "LastUpdate", sDate)
 
@@ -109,14 +118,6 @@ Partial Public Class frmMain
             blnManager = True
             mnuAdjust.Visible = True
             mnuAnalyze.Visible = False
-        End If
-        '-------------------------------------------------------
-        CheckLoadFiles(ErrLoc) 'checks for Calibrate related files and copies them to windows if not there
-        '-------------------------------------------------------
-        If ErrLoc <> "" Then 'If there are ErrLoc then elements are not on users computer
-            ' Err still holds whatever error Resume Next last skipped, so the description may be
-            ' empty or unrelated to ErrLoc.
-            MsgBox(Err.Description & vbCrLf & ErrLoc) 'exit on error, display error
         End If
         'internet timeout, total station port and timeout: settings the user can change
         gblTimeOut = Val(GetSetting(My.Application.Info.Title, "Settings", "Timeout", "30"))

@@ -266,7 +266,7 @@ ErrHandler:
 
                 ' The C layout is SSN at 2-5, a separator space at 6, then Northing from column 7,
                 ' as read in SetUpForm.
-                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "###0")
+                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "0000")
                 strLine = strLine & " " & Fmt(DGV1.Rows(2).Cells(1).Value, "######0.####")
                 strLine = strLine & Fmt(DGV1.Rows(3).Cells(1).Value, "######0.####")
                 strLine = strLine & Fmt(DGV1.Rows(4).Cells(1).Value, "###0.####")
@@ -278,8 +278,8 @@ ErrHandler:
                 For i = 1 To 19
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
                 Next i
-                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "###0")
-                strLine = strLine & Fmt(DGV1.Rows(2).Cells(1).Value, "###0")
+                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "0000")
+                strLine = strLine & Fmt(DGV1.Rows(2).Cells(1).Value, "0000")
                 strLine = strLine & " " & Fmt(DGV1.Rows(3).Cells(1).Value, "###0.0000")
                 strLine = strLine & Fmt(DGV1.Rows(4).Cells(1).Value, "####.####")
                 strLine = strLine & " " & Fmt(DGV1.Rows(5).Cells(1).Value, "#####.####")
@@ -287,9 +287,9 @@ ErrHandler:
                 strLine = strLine & Fmt3(DGV1.Rows(7).Cells(1).Value, 1)
                 strLine = strLine & Fmt3(DGV1.Rows(8).Cells(1).Value, 3)
 
-                strLine = strLine & " " & Fmt(DGV1.Rows(9).Cells(1).Value, "###")
+                strLine = strLine & " " & Fmt(DGV1.Rows(9).Cells(1).Value, "000")
                 strLine = strLine & " " & Fmt(DGV1.Rows(10).Cells(1).Value, "#####")
-                strLine = strLine & " " & Fmt(DGV1.Rows(11).Cells(1).Value, "###")
+                strLine = strLine & " " & Fmt(DGV1.Rows(11).Cells(1).Value, "000")
                 strLine = strLine & Fmt(DGV1.Rows(12).Cells(1).Value, "##")
                 strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 10)
                 strLine = strLine & " " & Fmt3(DGV1.Rows(14).Cells(1).Value, 8)
@@ -304,8 +304,8 @@ ErrHandler:
                 For i = 1 To 13
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
                 Next i
-                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "###0")
-                strLine = strLine & Fmt(DGV1.Rows(2).Cells(1).Value, "###0")
+                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "0000")
+                strLine = strLine & Fmt(DGV1.Rows(2).Cells(1).Value, "0000")
                 strLine = strLine & " " & Fmt(DGV1.Rows(3).Cells(1).Value, "#0.00000")
                 strLine = strLine & " " & Fmt(DGV1.Rows(4).Cells(1).Value, "#0.00000")
                 strLine = strLine & Fmt(DGV1.Rows(5).Cells(1).Value, "#0.0000")
@@ -372,7 +372,7 @@ ErrHandler:
                 For i = 1 To 2
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
                 Next i
-                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "###0")
+                strLine = strRecType & Fmt(DGV1.Rows(1).Cells(1).Value, "0000")
                 strLine = strLine & " " & Fmt3(DGV1.Rows(2).Cells(1).Value, 74)
             Case "U"
 

@@ -61,6 +61,8 @@ Public Class EditorTests
         Assert.Equal(" 100.0150", Mid(strD, 11, 9))
         Assert.Equal(" 100.0101", Mid(strD, 20, 9))
         Assert.Equal({10.0, 20, 1, 1, 2, 1, 3}, {Val(Mid(strD, 2, 4)), Val(Mid(strD, 6, 4)), Val(Mid(strD, 46, 3)), Val(Mid(strD, 50, 5)), Val(Mid(strD, 56, 3)), Val(Mid(strD, 59, 2)), Val(Mid(strD, 81, 2))})
+        ' point numbers and JSIs as PrintDRec writes them (TraLines), or Adjust pairs no lines
+        Assert.Equal({Mid(TraLines(3), 2, 8), Mid(TraLines(3), 46, 3), Mid(TraLines(3), 56, 3)}, {Mid(strD, 2, 8), Mid(strD, 46, 3), Mid(strD, 56, 3)})
         Assert.Equal("U ABC", Mid(strD, 40, 5))
         Assert.Equal("05-01-2024 10:15:00G", Mid(strD, 61, 20))
         Assert.Equal(1.0, Val(Mid(strD, 83, 4)))

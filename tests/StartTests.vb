@@ -1,12 +1,22 @@
-' The start job: the main form, Calibrate.ini read by CheckLoadFiles, and the recent-file list.
+' The start job: frmMain_Load (Calibrate.ini read by CheckLoadFiles, the update check it offers) and the recent-file list.
 Public Class StartTests
 
     <Fact>
     Public Sub StartReadsIniAndKeepsRecentFiles()
+        ' a month since the last update check: Yes to it on the way in reads update.txt from
+        ' BASE URL and saves LastUpdate anew
+        Dim strTitle As String = Calibrate.My.MyProject.Application.Info.Title
+        SaveSetting(strTitle, "Settings", "LastUpdate", Today.AddDays(-60).ToShortDateString)
+        BaseUrl = ""
+        Dim savedDir As String = CurDir()
         Dim frm As New frmMain
-        Dim ErrLoc As String = ""
-        frm.CheckLoadFiles(ErrLoc)
-        Assert.Equal("", ErrLoc)
+        Using closer As New ModalCloser
+            closer.Answer = Function(f) If(f.Text = "Product Registration", DialogResult.No, DialogResult.Yes)
+            frm.Show()
+            Assert.Contains(closer.Seen, Function(m) m.EndsWith("files updated.") OrElse m.EndsWith("No files needed updating."))
+        End Using
+        ChDir(savedDir)
+        Assert.Equal(Today, CDate(GetSetting(strTitle, "Settings", "LastUpdate", "")).Date)
         Assert.StartsWith("HTTP://127.0.0.1", BaseUrl)
         Assert.StartsWith("FTP://", BaseFtp)
 
