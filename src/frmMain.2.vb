@@ -75,6 +75,7 @@ Partial Public Class frmMain
             daynightmsg = "evening"
         End If
 
+        SupportFilePath = Application.StartupPath & "\"
         '-------------------------------------------------------
         CheckLoadFiles(ErrLoc) 'checks for Calibrate related files and copies them to windows if not there
         '-------------------------------------------------------
@@ -133,8 +134,6 @@ Partial Public Class frmMain
 
             End If
         End If
-
-        SupportFilePath = Application.StartupPath & "\"
 
         FontName = GetSetting(My.Application.Info.Title, Me.Name, "FontName", "Courier New")
         ' Val gives 0 for unreadable text; a zero size makes the Font constructor throw, and

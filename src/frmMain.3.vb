@@ -358,6 +358,7 @@ sysErr:
         frmOptions.cboChoices.Items.Clear()
         frmSelectPoints.lstPoints.Items.Clear()
         ClearDescVariable()
+        blnUnits = False
         ReadTravFile(Errmsg, strTmpAppPath)
 
         If blnUnits = False Then

@@ -50,7 +50,6 @@ Public Class FileTests
             ' File > Open reads the units back and indexes the .des
             gblDistUnits = ""
             gblState = "" : gblCountry = ""
-            blnUnits = False
             DesFile = ""
             Array.Clear(RecordNumber, 0, RecordNumber.Length)
             closer.Files.Enqueue(strTra)
@@ -66,11 +65,19 @@ Public Class FileTests
             Assert.Equal(30, HighSSN)
             Assert.True(frm.mnuAdjust.Enabled)
             Assert.Equal(strTra, frm.mnuRecent.DropDownItems(0).Text)
+            ' a file without a U record, opened after one with it, is asked for its units
+            Dim strNoUnits As String = Path.Combine(dir, "nounits.tra")
+            File.WriteAllLines(strNoUnits, File.ReadAllLines(strTra).Where(Function(l) Not l.StartsWith("U")))
             ' a file that is gone leaves the recent list with a message
             File.Delete(strTra)
             frm.mnuRecent.DropDown.Items(0).PerformClick()
             Assert.Contains(closer.Seen, Function(s) s.EndsWith("File not found!"))
             Assert.DoesNotContain(strTra, frm.mnuRecent.DropDownItems.Cast(Of ToolStripItem).Select(Function(i) i.Text))
+            closer.Files.Enqueue(strNoUnits)
+            closer.Files.Enqueue(strDes)
+            frm.mnuFileOpen.PerformClick()
+            Assert.StartsWith("U", File.ReadAllLines(strNoUnits).Last())
+            Assert.Equal("METERS", Mid(File.ReadAllLines(strNoUnits).Last(), 7, 6))
             frm.Dispose()
         End Using
     End Sub

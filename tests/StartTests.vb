@@ -9,6 +9,13 @@ Public Class StartTests
         SaveSetting(strTitle, "Settings", "LastUpdate", Today.AddDays(-60).ToShortDateString)
         BaseUrl = ""
         Dim savedDir As String = CurDir()
+        ' SUPPORT FILE PATH names a folder (upper case, as every value is read) that holds inst.dat
+        Dim strIni As String = Path.Combine(Calibrate.My.MyProject.Application.Info.DirectoryPath, "Calibrate.ini")
+        Dim savedIni As String = File.ReadAllText(strIni)
+        Dim savedSupport As String = SupportFilePath
+        Directory.CreateDirectory("SUPTEST")
+        File.WriteAllText(Path.Combine("SUPTEST", "inst.dat"), "")
+        File.AppendAllText(strIni, "SUPPORT FILE PATH=SUPTEST/" & vbLf)
         Dim frm As New frmMain
         Using closer As New ModalCloser
             closer.Answer = Function(f) If(f.Text = "Product Registration", DialogResult.No, DialogResult.Yes)
@@ -16,6 +23,10 @@ Public Class StartTests
             Assert.Contains(closer.Seen, Function(m) m.EndsWith("files updated.") OrElse m.EndsWith("No files needed updating."))
         End Using
         ChDir(savedDir)
+        File.WriteAllText(strIni, savedIni)
+        Directory.Delete("SUPTEST", True)
+        Assert.Equal("SUPTEST/", SupportFilePath)
+        SupportFilePath = savedSupport
         Assert.Equal(Today, CDate(GetSetting(strTitle, "Settings", "LastUpdate", "")).Date)
         Assert.StartsWith("HTTP://127.0.0.1", BaseUrl)
         Assert.StartsWith("FTP://", BaseFtp)
