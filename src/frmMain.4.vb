@@ -163,6 +163,8 @@ Partial Public Class frmMain
         Loop
 
 L1:
+        ' The .kml file is closed so that the next export can open it again.
+        If q > 0 Then FileClose(q)
         ' After Exit Do Err.Description is empty, so only strError shows.
         MsgBox(Err.Description + ControlChars.CrLf + strError)
         Call SaveErrorInfo(Err.Description, strError, Me.Name, "mnuViewGE.Click")

@@ -173,6 +173,7 @@ Partial Public Class frmMain
                     GetDistance(Square, intJSI, StaK(w), StaL(w), "E", TraDist, StatPubDist, ObsDist(w), strMsg)
 
                     If strMsg <> "" Then GetDistance(Square, intJSI, StaK(w), StaL(w), "U", TraDist, StatPubDist, ObsDist(w), strMsg)
+                    If strMsg <> "" Then GoTo Err_Sb
 
                     w += 1
 
@@ -216,7 +217,7 @@ Partial Public Class frmMain
 
         Next y
 
-        strOutFile = Replace(TraFileName, ".tra", "-" & intJSI.ToString + ".rpt")
+        strOutFile = Replace(TraFileName, ".tra", "-" & intJSI.ToString + ".rpt", 1, -1, CompareMethod.Text)
 
         x = FreeFile()
 

@@ -183,9 +183,9 @@ Partial Public Class frmMain
                     Else
                         PLn = Val(Mid(LN(PFrDes), 50, 3))
                         Select Case PLn
-                            Case 422
+                            Case 420 To 423
                                 Print(DATFile, "90")
-                            Case 440
+                            Case 440 To 443
                                 Print(DATFile, "92")
                             Case Else
                                 Print(DATFile, "00")

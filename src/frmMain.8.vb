@@ -14,7 +14,7 @@ Partial Public Class frmMain
         'for sorting list using SortStringList
         Dim NeedToSort() As String, Tracks(999) As String
         Dim MeanDistArr() As Double
-        Dim myMeanDist As Double, fixedarr() As Double, stdError As Double
+        Dim baseAz, backAz, baseLen As Double, fixedarr() As Double, stdError As Double
         Dim rptfil As String = ""
         Dim justaccession As String
         Dim encodetime As DateTime
@@ -74,6 +74,10 @@ Partial Public Class frmMain
                 Exit For
             End If
         Next h
+        ' The azimuth of the baseline, from the O point to the last station, gives HZToMM the
+        ' earth radius along the line.
+        ReadRecord(DesFile, readStat, HighSSN)
+        GeoInv(LatRad(0), LonRad(0), DMSToRad(Desc.Latitude), DMSToRad(Desc.Longitude), baseAz, backAz, baseLen)
         ' A zero elevation counts as not found, so a true zero also prompts.
         If elev(0) = 0 Then elev(0) = Val(InputBox("Enter elevation of O MTS point:"))
 
@@ -185,7 +189,7 @@ Partial Public Class frmMain
                 skipj += 1
                 ' A blank line separates groups whose from-station number increased.
                 If FromStation > oj Then rpttxt &= vbCrLf
-                mm = HZToMM(LatRad(0), myMeanDist, fixedarr(skipj), elev(0), elev(FromStation), elev(ToStation))
+                mm = HZToMM(LatRad(0), baseAz, fixedarr(skipj), elev(0), elev(FromStation), elev(ToStation))
 
                 PrintLine(i, FromStation.ToString & "," & ToStation.ToString & "," & Fmt(fixedarr(skipj), "###0.0000"))
 
@@ -288,7 +292,7 @@ Partial Public Class frmMain
 
                 slopeDist = Val(Mid(NeedToSort(n), 20, 9))
 
-                markError = HZToMM(LatRad(0), myMeanDist, slopeDist, ohtcorr, ghint, ge)
+                markError = HZToMM(LatRad(0), baseAz, slopeDist, ohtcorr, ghint, ge)
 
                 '52 records
                 ReDim result(19)

@@ -651,7 +651,7 @@ Module modCalibrate
         End If
 
         ' Stopping here keeps the input file from being opened for output over itself.
-        If strTraFile = strOldFName Then
+        If LCase(strTraFile) = LCase(strOldFName) Then
             ErrMsg = "Not an old format"
             Exit Sub
         End If
@@ -919,15 +919,16 @@ Module modCalibrate
             Dim lngRecLen As Long = Len(Desc)
             If File.Exists(DesFile) Then
                 ' The number of records is the file length divided by the fixed record length.
+                ' Record 1 is the header, so points 10 to 10 times (records - 1) follow it.
                 Dim intRecCount As Integer = CInt(FileLen(DesFile) / lngRecLen)
-                For i = 1 To intRecCount + 1
+                For i = 1 To intRecCount - 1
                     ClearDescVariable()
                     intSSN = i * 10
                     ReadRecord(DesFile, intStatus, intSSN)
                     If i = 1 Then
                         dblLat1 = DMSToRad(Desc.Latitude)
                         dblLon1 = DMSToRad(Desc.Longitude)
-                    Else
+                    ElseIf intStatus = 0 Then
                         ' Every point's distance is taken from point 10 and laid off along the
                         ' same azimuth. The points are assumed to lie on one straight line from
                         ' point 1. The slope distance is used: the D records have no horizontal
@@ -952,7 +953,7 @@ Module modCalibrate
     ''' Each report row is from(1-4), to(7-10), instrument(13-15), line(18-20), F/B(23) and
     ''' horizontal distance(26-34). The Mid calls below depend on these positions.
     ''' </summary>
-    Public Sub CompareMeasurements(ByRef arrRpt() As String, ErrMsg As String, Optional blnUseManSpecs As Boolean = True)
+    Public Sub CompareMeasurements(ByRef arrRpt() As String, ByRef ErrMsg As String, Optional blnUseManSpecs As Boolean = True)
 
         'Reads the open .tra file and reports, for each line, the differences between the measured
         'horizontal distances and their mean, flagging those outside the allowed error.
@@ -1015,7 +1016,9 @@ Module modCalibrate
                 intCount = intCount + 1
             Else
                 gblIJSI = Val(Mid(arrRpt(intStart), 13, 3))
-                GetEquipData(gblIJSI, strTemp1, ErrMsg)
+                ' The comparison uses nothing of the equipment record, so an instrument missing
+                ' from Inst.par is no error of it (strInfo takes the lookup's message).
+                GetEquipData(gblIJSI, strTemp1, strInfo)
                 dblMean1 = SumSlDist / intCount
                 ' The allowed difference is √(1.7 mm² + (1 ppm of the mean)²). For a 500 m mean:
                 ' √(1.7² + 0.5²) ≈ 1.8 mm.
@@ -1035,7 +1038,7 @@ Module modCalibrate
         Next
         ' The last group has no following row to end it, so it is finished here after the loop.
         gblIJSI = Val(Mid(arrRpt(intStart), 13, 3))
-        GetEquipData(gblIJSI, strTemp1, ErrMsg)
+        GetEquipData(gblIJSI, strTemp1, strInfo)
         dblMean1 = SumSlDist / intCount
         dblSigma2 = Math.Sqrt((0.0017 ^ 2 + (dblMean1 * 10 ^ -6) ^ 2)) * 1000
         For R1 = intStart To UBound(arrRpt)

@@ -1072,7 +1072,7 @@ Partial Module modChkDFile
 		End If
 
 
-		strText = Mid(DRec, 382, 6)
+		strText = VB.Trim(Mid(DRec, 382, 6))
 
 		Str3 = VB.Trim(Mid(DRec, 388, 80))
 		If strText = vbNullString Then

@@ -149,7 +149,7 @@ Partial Module modChkDFile
                         PrntSSNErr(F2)
                     End If
                 Case 46
-                    If Asc(strPreviousChar) = 32 Or _
+                    If I = 1 OrElse Asc(strPreviousChar) = 32 Or _
                         (Asc(strPreviousChar) >= 48 And Asc(strPreviousChar) <= 57) Then
                     Else
                         PrintLine(F2, "--(ERROR) A decimal point in " & strType & " must be preceded by")
@@ -165,7 +165,7 @@ Partial Module modChkDFile
                 Case 47                        'forward slash
                 Case 48 To 57
                 Case 61
-                    If (Asc(strPreviousChar) >= 48 And Asc(strPreviousChar) <= 57) Or _
+                    If I = 1 OrElse (Asc(strPreviousChar) >= 48 And Asc(strPreviousChar) <= 57) Or _
                         (Asc(strPreviousChar) >= 65 And Asc(strPreviousChar) <= 90) Then
                     Else
                         PrintLine(F2, "--(ERROR) An equal sign in " & strType & " must be preceded and")

@@ -135,7 +135,7 @@ Partial Module modChkDFile
 
         ' Special application codes are only valid for monumentation codes A-Z, DA-DW and DZ
 
-        If (MCode >= "A" And MCode <= "Z") _
+        If (Len(MCode) = 1 And MCode >= "A" And MCode <= "Z") _
             Or MCode = "DA" Or MCode = "DB" Or MCode = "DD" Or MCode = "DE" _
             Or MCode = "DG" Or MCode = "DH" Or MCode = "DJ" Or MCode = "DK" _
             Or MCode = "DM" Or MCode = "DO" Or MCode = "DP" Or MCode = "DQ" _

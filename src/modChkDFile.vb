@@ -240,10 +240,10 @@ Partial Module modChkDFile
                     ' The lookup is skipped for a blank designation, when there is no IDB data, or
                     ' when record column 579 is "X".
                     If strDesig <> "" And blnNoIntConn = False And Mid(strD1, 579S, 1S) <> "X" Then
+                        ' Each mark is searched from the start of arrIDBData, so the database
+                        ' rows need not be in the order of the file.
+                        intCount = 0
                         Do
-                            ' intCount is never reset, so each search resumes at the previous
-                            ' match. A mark is found only if arrIDBData lists designations in the
-                            ' same order as the file.
                             If intCount > UBound(arrIDBData) Then Exit Do
                             If InStr(arrIDBData(intCount), "|") > 0S Then
                                 arrIDBMarks = Split(arrIDBData(intCount), "|")

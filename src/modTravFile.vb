@@ -1491,7 +1491,7 @@ Module modTravFile
                     'Check the relative humidity.
                     If Trim$(Mid$(strLineIn, 21, 3)) = "" Then
                         strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 21-23 - % humidity missing" & vbCrLf
-                    ElseIf Not isValidHumid(CDbl(Mid$(strLineIn, 21, 3))) Then
+                    ElseIf Not IsNumeric(Mid$(strLineIn, 21, 3)) OrElse Not isValidHumid(CDbl(Mid$(strLineIn, 21, 3))) Then
                         strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 21-23 - Invalid humidity" & vbCrLf
                     End If
 
@@ -1584,10 +1584,11 @@ Module modTravFile
         Next
 
         ' Warnings about missing records count toward intErrors just like field errors. An empty
-        ' report leaves intErrors as passed in.
+        ' report leaves intErrors as passed in. Every report line ends in vbCrLf, so the split
+        ' leaves one empty element after the last line.
         If InStr(strRptFile, vbCrLf) > 0 Then
             arrStr = Split(strRptFile, vbCrLf)
-            intErrors = UBound(arrStr) + 1
+            intErrors = UBound(arrStr)
         End If
 
     End Sub
