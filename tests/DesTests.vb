@@ -98,4 +98,13 @@ Public Class DesTests
         Assert.False(File.Exists(strFile & "x"))
         File.Delete(strFile)
     End Sub
+
+    ' The description checker (modChkDFile) takes NAD27 positions in Texas, as in the other
+    ' states of the lower 48.
+    <Fact>
+    Public Sub DescriptionCheckTakesNad27InTexas()
+        Assert.True(IsValidDatumCombo("TX", "27"))
+        Assert.True(IsValidDatumCombo("CO", "27"))
+        Assert.False(IsValidDatumCombo("HI", "27"))
+    End Sub
 End Class

@@ -10,11 +10,17 @@ Public Class GoogleEarthTests
         DesFile = Path.Combine(strDir, "base & co.des")
         TraFileName = Path.Combine(strDir, "base & co.tra")
         Assert.Equal("", DesTests.WriteDes(DesFile))
-        File.WriteAllText(TraFileName, "D00100020   30.0000" & vbCrLf & "D00300020   30.0000" & vbCrLf)
 
         Dim frm As New frmMain
         frm.mnuViewGE.Enabled = True
-        frm.mnuViewGE.PerformClick()
+        ' with no .tra the export stops with a message; the next one, with it, writes the .kml
+        Using c As New ModalCloser
+            frm.mnuViewGE.PerformClick()
+            File.WriteAllText(TraFileName, "D00100020   30.0000" & vbCrLf & "D00300020   30.0000" & vbCrLf)
+            frm.mnuViewGE.PerformClick()
+            Assert.Equal(1, c.Seen.Count)
+            Assert.Contains("file not found!", c.Seen(0))
+        End Using
         frm.Dispose()
 
         Dim strKml As String = Path.Combine(strDir, "base & co.kml")

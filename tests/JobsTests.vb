@@ -99,6 +99,17 @@ Public Class JobsTests
             Assert.Equal(expected(i).Lon, Val(Desc.Longitude), 1)
             Assert.Equal("O", Desc.HSource)
         Next
+
+        ' a file of another extension is refused whatever the case of its name, and stays as it was
+        Dim dir As String = Path.GetDirectoryName(TraFileName)
+        Dim txt As String = Path.Combine(dir, "TABLEMESA.TXT")
+        File.Copy(Path.Combine(dir, "tablemesa.dat"), txt)
+        DesFile = Path.Combine(dir, "tablemesa.des")
+        Using c As New ModalCloser
+            ConvertOldToTra(txt, ErrMsg)
+        End Using
+        Assert.Equal("Not an old format", ErrMsg)
+        Assert.Equal(File.ReadAllLines(Path.Combine(dir, "tablemesa.dat")), File.ReadAllLines(txt))
     End Sub
 
     <Fact>
@@ -143,16 +154,30 @@ Public Class JobsTests
     <Fact>
     Public Sub AnalyzeReportsTheDifferenceOfEachPublishedDistance()
         Dim dir As String = Converted("")
+        ' a .tra with an upper-case extension: the report goes beside it, not over it
+        Dim tra = File.ReadAllLines(TraFileName)
+        File.Delete(TraFileName)
+        TraFileName = Path.Combine(dir, "tablemesa.TRA")
+        File.WriteAllLines(TraFileName, tra)
+        ' first a published line that was not measured: refused, with no report
+        File.WriteAllText(Path.Combine(dir, "unmeasured.hds"), File.ReadAllText(Path.Combine(dir, "tablemesa.hds")).Replace("30,40", "30,50"))
         Dim frm As New frmMain
-        Using c As New ModalCloser
-            c.Files.Enqueue(Path.Combine(dir, "tablemesa.hds"))
-            For Each s In {"4", "1", "2", "2"}   ' points, instrument JSI, mm, ppm
-                c.Inputs.Enqueue(s)
-            Next
-            frm.mnuAnalyze.PerformClick()
-            Assert.Contains("Analyze CBL Measurements: Input published data from a file?", c.Seen)
-        End Using
-        CloseViewers()
+        For Each hds In {"unmeasured.hds", "tablemesa.hds"}
+            Using c As New ModalCloser
+                c.Files.Enqueue(Path.Combine(dir, hds))
+                For Each s In {"4", "1", "2", "2"}   ' points, instrument JSI, mm, ppm
+                    c.Inputs.Enqueue(s)
+                Next
+                frm.mnuAnalyze.PerformClick()
+                Assert.Contains("Analyze CBL Measurements: Input published data from a file?", c.Seen)
+                If hds = "unmeasured.hds" Then
+                    Assert.Contains(c.Seen, Function(s) s.Contains("Distance not found!"))
+                    Assert.False(File.Exists(Path.Combine(dir, "tablemesa-1.rpt")))
+                End If
+            End Using
+            CloseViewers()
+        Next
+        Assert.Equal(tra, File.ReadAllLines(TraFileName))
         frm.Dispose()
 
         Dim rpt = Lines(Path.Combine(dir, "tablemesa-1.rpt"))
@@ -175,6 +200,21 @@ Public Class JobsTests
         Assert.Equal("0010  0020  001   15  F   149.9997   149.9995   0.2   1.7", rpt(1))
         Assert.Equal("0010  0020  001   39  B   149.9992   149.9995  -0.2   1.7", rpt(2))
         Assert.Equal("0030  0040  001   59  B   970.0036   970.0031   0.5   2.0", rpt(12))
+        ' a .tra that cannot be read is reported to the caller
+        TraFileName = Path.Combine(Path.GetDirectoryName(TraFileName), "gone.tra")
+        Dim err As String = ""
+        CompareMeasurements(rpt, err, False)
+        Assert.EndsWith("gone.tra file not found!", err)
+    End Sub
+
+    <Fact>
+    Public Sub ChkTravFileReportsNonNumericHumidityAndCountsEachReportLine()
+        Dim tra = {"W   020.4C  823.0MB  5XH                    0010       000  06-15-2023 10:30:00S"}
+        Dim rpt As String = "", n As Integer, err As String = ""
+        ChkTravFile(tra, rpt, n, err)
+        Assert.Contains("Line 1 Col 21-23 - Invalid humidity", rpt)
+        ' the other lines: the J, P, U, I, H and D records missing
+        Assert.Equal(rpt.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries).Length, n)
     End Sub
 
     <Fact>
