@@ -35,7 +35,8 @@ Partial Module modChkDFile
             End If
             If blnCountryIsFound Then
                 'Check the state
-                ' The next RB record ends the matched state's block, so its counties are not searched.
+                ' The next RB record ends the matched state's block, so later states' counties are not
+                ' taken for it.
                 If Left(strTemp, 2) = "RB" And blnStateIsFound Then Exit For
                 If Left(strTemp, 2) = "RB" And Mid(strTemp, 5, 2) = State Then blnStateIsFound = True
                 'Check the FIPS code
