@@ -18,6 +18,7 @@ Public Class dlgInputPubData
 
         Dim style As New DataGridViewCellStyle
         style.Font = New Font("Courier New", 12, FontStyle.Regular)
+        DGV1.DefaultCellStyle.ApplyStyle(style)
         DGV1.Columns(0).Name = "From"
         DGV1.Columns(1).Name = "To"
         DGV1.Columns(2).Name = "Distance"

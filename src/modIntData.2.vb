@@ -150,7 +150,9 @@ Partial Module modIntData
 
             ' Pages from all batches are joined first and parsed in one pass below.
             strOrigText = strOrigText & strPageText
-            If (intIndex + intStart) >= UBound(arrPIDs) Then
+            ' An inner loop that ran through leaves intIndex at 100, one past its batch, so only a
+            ' batch that stopped at the last element ends the downloads.
+            If (intIndex + intStart) >= UBound(arrPIDs) And intIndex < 100 Then
                 frmMain.sbStatusBar.Items(0).Text = "Download complete"
                 Exit For
             End If
@@ -500,8 +502,9 @@ Partial Module modIntData
                 frmMain.sbStatusBar.Items(0).Text = ""
                 Exit For
             End If
-            ' Stops after the batch that holds the last PID.
-            If intIndex + intStart = UBound(arrPids) Then Exit For
+            ' Stops after the batch that holds the last PID. An inner loop that ran through leaves
+            ' intIndex at 100, one past its batch.
+            If intIndex + intStart = UBound(arrPids) And intIndex < 100 Then Exit For
             If blnChangePB Then
                 If intIndex + intStart < frmMain.PB.Maximum Then frmMain.PB.Value = intIndex + intStart
             End If

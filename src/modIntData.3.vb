@@ -112,7 +112,8 @@ Partial Module modIntData
                 Exit For
             End If
 
-            If j + lngStart = UBound(arrPids) Then Exit For
+            ' An inner loop that ran through leaves j at 100, one past its batch.
+            If j + lngStart = UBound(arrPids) And j < 100 Then Exit For
             ' The progress value is kept below the bar's Maximum.
             If j + lngStart < frmMain.PB.Maximum Then frmMain.PB.Value = j + lngStart
             frmMain.sbStatusBar.Items.Item(0).Text = Str$(lngStart + 100) & " downloaded so far..."
@@ -233,7 +234,7 @@ Partial Module modIntData
             bolWrote = RemDupsAndBlanksInArray(arrIDBVData, False, False)
             ReDim Preserve arrIDBVData(UBound(arrPids))
             ReDim strIDBV(UBound(arrPids))
-            Array.Copy(arrIDBVData, strIDBV, UBound(arrPids))
+            Array.Copy(arrIDBVData, strIDBV, UBound(arrPids) + 1)
             'Change back order, have loops same size, compare leftmost 6 characters
             'If found then copy, otherwise create a blank that can be 'filled in' in unit summary box
             For i = LBound(arrPids) To UBound(arrPids)

@@ -86,9 +86,9 @@ Partial Module modIntData
             strZone1 = Mid(arrData(13), InStr(1, arrData(13), "NAD83 ZONE") + 13, 4)
         End If
 
-        ' A second zone is taken only when the next line also has one. Otherwise strZone2 keeps
-        ' its incoming value.
-        If InStr(1, arrData(14), "NAD83 ZONE =") > 0 Then
+        ' A second zone is taken only when there is a next line and it also has one. Otherwise
+        ' strZone2 keeps its incoming value.
+        If UBound(arrData) > 13 AndAlso InStr(1, arrData(14), "NAD83 ZONE =") > 0 Then
             strZone2 = Mid(arrData(14), InStr(1, arrData(14), "NAD83 ZONE") + 13, 4)
         End If
     End Sub
@@ -106,8 +106,8 @@ Partial Module modIntData
         Dim strLonTemp As String = ""
         Dim dblDist As Double
         Dim i As Short
-        Dim intStart As Short
-        Dim intEnd As Short
+        Dim intStart As Integer
+        Dim intEnd As Integer
         Dim dblParentHt As Double
         Dim strPos1Class As String = ""
         Dim strPos1 As String = ""

@@ -135,13 +135,15 @@ Partial Module modIntData
                     Exit For
                 End If
             Next
-            If intTmp2 + intSegBegin = UBound(arrLatLon27) Then Exit Sub
+            ' The loop above leaves intTmp2 one past the last place it filled, e.g. 11 after a full
+            ' batch.
+            If intTmp2 + intSegBegin > UBound(arrLatLon27) Then Exit Sub
             intSegBegin += 10
 
             If intTmp2 + intSegBegin < frmMain.PB.Maximum Then
                 frmMain.PB.Value = intTmp2 + intSegBegin
             End If
-            If intTmp2 + intSegBegin > UBound(arrCtySt) Then Exit Sub
+            If intSegBegin + 1 > UBound(arrCtySt) Then Exit Sub
         Next
     End Sub
     Public Sub GetGPSProjects(ByRef strPID As String, ByRef strProjects As String, ByVal intTimeOut As Integer, ByRef ErrMsg As String)
@@ -337,9 +339,10 @@ Partial Module modIntData
                 Do
                     intCnt2 = intCnt2 + 10  ' 10, 20, 30, 40
                     frmMain.sbStatusBar.Items(0).Text = "Unable to connect.  Retrying in " & intCnt2.ToString & " secs."
-                    dbl_timing = DateAndTime.Timer + intCnt2
+                    ' The clock time is used rather than Timer, which goes back to zero at midnight.
+                    dbl_timing = Date.UtcNow.AddSeconds(intCnt2).ToOADate
                     ' This busy wait blocks the UI thread for the whole delay.
-                    Do While DateAndTime.Timer < dbl_timing
+                    Do While Date.UtcNow.ToOADate < dbl_timing
                     Loop
                     ' Each retry passes 0 to GetIntData where the first request passes 3.
                     GetIntData(strURL, strHidden, gblTimeOut, 0, ErrMsg)
@@ -356,9 +359,10 @@ Partial Module modIntData
                     End If
                 Loop
             Else
-                ' Any other error is retried one point at a time. The first point that fails is
-                ' named in ErrMsg.
-                For intCnt = 0 To 99
+                ' Any other error is retried one point at a time, for the points of this batch
+                ' that were sent. The first point that fails is named in ErrMsg.
+                For intCnt = 0 To intStop
+                    If Trim(arrLat(intCnt + intTotNo)) = "" Then Continue For
                     strURL = BaseUrl & "/neighbors41/multi_neighbors?Lat=" & arrLat(intCnt + intTotNo) & "&Lon=" & arrLon(intCnt + intTotNo)
                     GetIntData(strURL, strHidden, gblTimeOut, 3, ErrMsg)
                     If ErrMsg <> "" Then
@@ -422,7 +426,7 @@ Partial Module modIntData
         Dim strHtml As String = ""
         Dim strURL As String = ""
         Dim intArrPtr As Short = -1
-        strURL = BaseUrl & "/retrieveMarkData/marks_by_county?state="
+        strURL = BaseUrl & "/retrieveMarkData/marks_by_county?state=" & strState & "&county=" & strCoFips
         GetIntData(strURL, strHtml, intTimeOut, 3, ErrMsg)
         ' An empty page with no error is still treated as a failure.
         If strHtml = "" And ErrMsg = "" Then

@@ -7,11 +7,12 @@ Partial Module modIntData
         Dim j As Integer
 
         strTemp = strInput
-        ' Removes each "<a href" opening tag up to its next ">" and every "</a>", leaving the link
-        ' text.
+        ' Removes each "<a href" opening tag up to its next ">" (or to the end when it has none)
+        ' and every "</a>", leaving the link text.
         Do While InStr(strTemp, "<a href") > 0
             intE = InStr(1, strTemp, "<a href")
             intB = InStr(intE, strTemp, ">")
+            If intB = 0 Then intB = Len(strTemp)
             strTemp = Left(strTemp, intE - 1) & Mid(strTemp, intB + 1)
             strTemp = Replace(strTemp, "</a>", "")
             j = j + 1
@@ -50,8 +51,9 @@ Partial Module modIntData
                 If (intE + intS = UBound(arrPids)) Then Exit For
             Next
 
-            ' Drops the trailing "+".
-            strBaseURL = strBaseURL & Left(strPidList, Len(strPidList) - 1)
+            ' Drops the trailing "+". A batch of blank entries has nothing to ask, and the empty
+            ' address makes GetIntData return no data.
+            If strPidList <> "" Then strBaseURL = strBaseURL & Left(strPidList, Len(strPidList) - 1) Else strBaseURL = ""
 
             GetIntData(strBaseURL, strData, intTimeOut, 3, ErrMsg)
 
@@ -76,11 +78,12 @@ Partial Module modIntData
             Dim Delay2 As Double
 
             'plug in time for duration of pause
-            Delay2 = DateAndTime.Timer + 2
+            ' The clock time is used rather than Timer, which goes back to zero at midnight.
+            Delay2 = Date.UtcNow.AddSeconds(2).ToOADate
 
             ' Pauses two seconds between requests by busy-waiting, which holds the UI thread for
             ' that time.
-            Do While DateAndTime.Timer < Delay2
+            Do While Date.UtcNow.ToOADate < Delay2
             Loop
 
         Next
@@ -151,7 +154,7 @@ Partial Module modIntData
 
             strLine = strWriteData(I)
 
-            If InStr(1, strLine, "(") > 0 Then strLine = RTrim(Left(strLine, InStr(8, strLine, "(") - 1))
+            If InStr(8, strLine, "(") > 0 Then strLine = RTrim(Left(strLine, InStr(8, strLine, "(") - 1))
 
             ' Only lines not starting with "<" are written, unchanged, and each one counts as an
             ' agency in the result message.

@@ -44,8 +44,9 @@ Partial Module modIntData
                 If arrPidList(i + idx) <> "" Then sPIDList = sPIDList & arrPidList(i + idx) & ","
                 If i + idx = UBound(arrPidList) Then Exit For
             Next
-            ' Drops the trailing comma, e.g. "A1,B2," becomes "A1,B2".
-            strURL = strURL & Left(sPIDList, Len(sPIDList) - 1)
+            ' Drops the trailing comma, e.g. "A1,B2," becomes "A1,B2". A batch of blank entries
+            ' has nothing to ask, and the empty address makes GetIntData return no data.
+            If sPIDList <> "" Then strURL = strURL & Left(sPIDList, Len(sPIDList) - 1) Else strURL = ""
             GetIntData(strURL, sPage, intTimeOut, 1, ErrMsg)
 
 
@@ -79,7 +80,8 @@ Partial Module modIntData
             End If
 
             ' This is tested before idx advances, so it compares against the block just fetched.
-            If i + idx = UBound(arrPidList) Then
+            ' A For that ran through leaves i at 100, one past the block.
+            If i + idx = UBound(arrPidList) And i < 100 Then
                 Exit Do ' End of PID list
             End If
 
@@ -369,7 +371,7 @@ Partial Module modIntData
     ''' </summary>
     ''' <param name="dblLat">Latitude</param>
     ''' <param name="dblLon">Longitude</param>
-    ''' <returns>Magnetic declination, or 0 if the reply has too few fields</returns>
+    ''' <returns>Magnetic declination, or 0 if the request fails or the reply has too few fields</returns>
     ''' <remarks></remarks>
     Public Function MagneticDeclination(dblLat As Double, dblLon As Double) As Double
 
@@ -387,7 +389,7 @@ Partial Module modIntData
         GetIntData(strURL, strInOutput, gblTimeOut, 3, ErrMsg)
 
         If ErrMsg <> "" Then
-            Return CDbl("")
+            Return 0.0#
         End If
 
         ' The reply is CSV, and its fifth field is read as the declination.

@@ -53,7 +53,7 @@ Partial Module modIntData
     Public Sub GetIntData(ByRef strTXD As String, ByRef strRXD As String, _
                           ByVal intTimeOut As Integer, _
                           ByVal intRetrys As Integer, ByRef ErrMsg As String)
-        Dim sngTime As Single
+        Dim dteTime As Date
         Dim intSleepTime As Integer
         Dim intIdx As Short, intStrt As Short, intEnd As Short
         Dim strStatusBarMsg As String = ""
@@ -73,20 +73,21 @@ Partial Module modIntData
             ' https://blogs.msdn.microsoft.com/textbox/2017/07/11/six-reasons-you-shouldnt-upgrade-to-tls-1-2-yet/
             System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
-            Dim WR As HttpWebRequest = CType(WebRequest.Create(strTXD), HttpWebRequest)
-            WR.Proxy.Credentials = CredentialCache.DefaultCredentials
-            WR.UserAgent = "Mozilla/5.0 (Windows; U; MSIE 9.0; Windows NT 9.0; en-US)"
-            ' Seconds become milliseconds. A timeout of 0 falls back to 100000 ms, which is 100 s.
-            WR.Timeout = intTimeOut * 1000
-            If WR.Timeout = 0 Then WR.Timeout = 100000
-
-            Dim WRes As HttpWebResponse
-            Dim SR As StreamReader
-
-            ' Runs intRetrys + 1 attempts (3 gives four tries), reusing the same request object
-            ' each time. Branches that end in Exit For stop retrying. The others fall through to
-            ' Retry, and ErrMsg keeps the last message if every attempt fails.
+            ' Runs intRetrys + 1 attempts (3 gives four tries), each with a new request object,
+            ' since a request that was sent once keeps its first answer. Branches that end in Exit
+            ' For stop retrying. The others fall through to Retry, and ErrMsg keeps the last
+            ' message if every attempt fails.
             For intIdx = 0 To intRetrys
+                Dim WR As HttpWebRequest = CType(WebRequest.Create(strTXD), HttpWebRequest)
+                WR.Proxy.Credentials = CredentialCache.DefaultCredentials
+                WR.UserAgent = "Mozilla/5.0 (Windows; U; MSIE 9.0; Windows NT 9.0; en-US)"
+                ' Seconds become milliseconds. A timeout of 0 falls back to 100000 ms, which is 100 s.
+                WR.Timeout = intTimeOut * 1000
+                If WR.Timeout = 0 Then WR.Timeout = 100000
+
+                Dim WRes As HttpWebResponse
+                Dim SR As StreamReader
+
                 ErrMsg = ""
                 Try
                     WRes = CType(WR.GetResponse, HttpWebResponse)
@@ -96,11 +97,14 @@ Partial Module modIntData
 
                 Catch
                     strRXD = Err.Description
+                    ' A failed request stays a failure when no branch below names its message.
+                    ErrMsg = strRXD
                     Debug.Print(strRXD)
                 End Try
 
                 ' Order matters: the specific server messages are tested before the generic
-                ' "ERROR:" branch. Any response matching none of them is treated as success.
+                ' "ERROR:" branch. Any response matching none of them is treated as success, unless
+                ' the request itself failed: then ErrMsg keeps its message and no data is returned.
                 If InStr(1, UCase$(strRXD), "GOVERNMENT SHUTDOWN") > 0 Then
                     ErrMsg = "Government Shutdown"
                     Exit For
@@ -210,7 +214,7 @@ Partial Module modIntData
 
                 Else
                     frmMain.sbStatusBar.Items(0).Text = ""
-                    ErrMsg = ""
+                    If ErrMsg <> "" Then strRXD = ""
                     Exit For
                 End If
 
@@ -221,9 +225,9 @@ Retry:
                 ' Refresh is needed so the retry text shows. The spin loop below handles no window
                 ' messages until the wait ends.
                 frmMain.Refresh()
-                ' Timer counts seconds since midnight.
-                sngTime = DateAndTime.Timer + intSleepTime
-                Do While DateAndTime.Timer < sngTime
+                ' The clock time is used rather than Timer, which goes back to zero at midnight.
+                dteTime = Date.UtcNow.AddSeconds(intSleepTime)
+                Do While Date.UtcNow < dteTime
                 Loop
             Next
 
@@ -294,6 +298,7 @@ NextExitSub:
         response = DirectCast(ReqFTP.GetResponse(), FtpWebResponse)
         ' On failure lngFileSize keeps whatever value the caller passed in.
         lngFileSize = response.ContentLength
+        response.Close()
         Exit Sub
 
 ReqSizeErr:
@@ -303,11 +308,12 @@ ReqSizeErr:
     Public Sub FtpDnldFile(ByVal strUserName As String, ByVal strPassword As String, _
                           ByVal strURI As String, ByVal strDLFolder As String, ByRef strLocFileName As String, _
                           ByVal blnAsync As Boolean, ByRef ErrMsg As String)
-        Dim uri As New Uri(strURI)
+        Dim uri As Uri
 
         If strURI = "" Then
             Exit Sub
         End If
+        uri = New Uri(strURI)
 
         If (My.Computer.FileSystem.DirectoryExists(strDLFolder)) Then
             ' Changing the process current directory makes a relative strLocFileName land in
@@ -350,8 +356,13 @@ ReqSizeErr:
     End Sub
 
     Private Sub DnLdCompleted(ByVal sender As System.Object, _
-                     ByVal e As System.EventArgs)
-        frmMain.sbStatusBar.Items(0).Text = "Download complete."
+                     ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+        ' A failed or cancelled download reports as the synchronous one does in FtpDnldFile.
+        If e.Error IsNot Nothing Or e.Cancelled Then
+            frmMain.sbStatusBar.Items(0).Text = "Error encountered."
+        Else
+            frmMain.sbStatusBar.Items(0).Text = "Download complete."
+        End If
         frmMain.PB.Visible = False
     End Sub
 
@@ -406,6 +417,8 @@ ReqSizeErr:
             strLine = reader.ReadLine()
         End While
         arrLines = arrReader.ToArray
+        reader.Close()
+        response.Close()
 
         Exit Sub
 
@@ -500,9 +513,10 @@ BegingOfStr:
                 Exit For
             End If
 
-            ' Stops after the batch that reached the last index. Progress is only shown for the
-            ' batches before it.
-            If intIdx3 + intStartIdx2 = UBound(arrPIDs) Then Exit For
+            ' Stops after the batch that reached the last index (an inner loop that ran through
+            ' leaves intIdx3 at 100, one past its batch). Progress is only shown for the batches
+            ' before it.
+            If intIdx3 + intStartIdx2 = UBound(arrPIDs) And intIdx3 < 100 Then Exit For
             If blnChangPB Then
                 If intIdx3 + intStartIdx2 < frmMain.PB.Maximum Then
                     frmMain.PB.Value = intIdx3 + intStartIdx2
