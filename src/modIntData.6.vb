@@ -67,7 +67,8 @@ Partial Module modIntData
             End If
 
             '  final loop set pbar to same as max??
-            If (intE + intS >= UBound(arrPids)) Then Exit For
+            ' Only a batch that stopped at the last element ends the requests.
+            If (intE + intS >= UBound(arrPids)) And intE < 100 Then Exit For
             ' After a full batch the inner loop leaves intE at 100, so the bar moves forward by
             ' 100 per request.
             If intE + intS < frmMain.PB.Maximum Then frmMain.PB.Value = CShort(intE + intS)
