@@ -309,6 +309,7 @@ Err_Handler:
             ' KeyPreview lets the form see Escape before the focused control does.
             Call Cancel_Button_Click(Cancel_Button, New System.EventArgs)
         End If
-        e.Handled = True
+        ' Only F1 and Escape are the form's; every other key goes on to the focused control.
+        e.Handled = (e.KeyCode = Keys.F1 Or e.KeyCode = Keys.Escape)
     End Sub
 End Class

@@ -25,6 +25,12 @@ Public Class HelpTests
             SaveErrorInfo("Disk full", "not saved: base.tra", "frmEdit", "mnuSave.Click")
             Using closer As New ModalCloser
                 dlg.Show()
+                ' a key the form does not take (all but F1 and Escape) reaches the focused box:
+                ' Enter in the e-mail box goes on to the problem
+                dlg.txtEmail.Select()
+                Dim keyEnter As Message = Message.Create(dlg.txtEmail.Handle, &H100, New IntPtr(Keys.Enter), IntPtr.Zero)
+                GetType(Control).GetMethod("ProcessKeyMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg.txtEmail, New Object() {keyEnter})
+                Assert.Same(dlg.txtProblem, dlg.ActiveControl)
                 dlg.txtSubmitterName.Text = "Pat Surveyor"
                 dlg.txtProblem.Text = "Adjust stops after the second line."
                 ' as the file picker lists a file
