@@ -88,6 +88,9 @@ Partial Public Class frmMain
                 If InStr(atmdata(0), "%EXPORT Omega Engineering Data") > 0 Then
                     bln1stVer = True
                 End If
+                ' A search that resumes past the header row, after a match, reads rows from its
+                ' first one; a search from the top starts reading at the header.
+                blnStartRead = LastpassThru > 0
                 For t = LastpassThru To UBound(atmdata)
                     atmdata(t) = Replace(atmdata(t), """", "")
                     If bln1stVer Then

@@ -189,6 +189,19 @@ Public Class JobsTests
                 Assert.Equal("Calibrate: Import complete!", c.Seen.Last)
             End Using
         Next
+        ' the readings of 10:34:10 left out: the D line of 10:34 gets none, each later one its own
+        Dim saved As String = File.ReadAllText(TraFileName)
+        For Each logger In {New With {.File = "logger_inst.csv", .Jsi = "005"}, New With {.File = "logger_prism.csv", .Jsi = "006"}}
+            Dim gap As String = Path.Combine(dir, "gap_" & logger.File)
+            File.WriteAllLines(gap, File.ReadAllLines(Path.Combine(dir, logger.File)).Where(Function(l) Not l.StartsWith("4,")))
+            Using c As New ModalCloser
+                c.Files.Enqueue(gap)
+                c.Inputs.Enqueue(logger.Jsi)
+                frm.mnuToolsImportAtm.PerformClick()
+            End Using
+            Assert.Equal(11, Lines(TraFileName).Count(Function(l) l.StartsWith("W") AndAlso Mid(l, 56, 3) = logger.Jsi))
+        Next
+        File.WriteAllText(TraFileName, saved)
         frm.Dispose()
 
         Dim tra = Lines(TraFileName)
