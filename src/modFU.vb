@@ -69,7 +69,7 @@ Module modFU
             Else
                 Throw New Exception("Registry error")
             End If
-            target = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(keyname).GetValue(appName & ".exe")
+            target = Microsoft.Win32.Registry.GetValue(keyname2, appName & ".exe", Nothing)
             If target Is Nothing OrElse CInt(target) <> intVersion Then
                 Microsoft.Win32.Registry.SetValue(keyname2, appName & ".exe", intVersion)
                 'this line solves error in VS2013 that keypress are inputed more than once
@@ -89,6 +89,7 @@ Module modFU
         If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1 Then
             MessageBox.Show("Already running! - Exiting")
             Application.Exit()
+            Exit Sub
         End If
 
         gblMonitors = System.Windows.Forms.Screen.AllScreens.Length
@@ -442,6 +443,9 @@ errorHandler:
         FileOpen(fi, strCombFileName, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
         For i = LBound(arrFileNames) To UBound(arrFileNames)
             If File.Exists(arrFileNames(i)) And arrFileNames(i) <> strCombFileName Then
+                ' FTA leaves the array as it was for a file that is empty or fails to read, so the
+                ' previous file's lines are cleared first.
+                ReDim strFileCon(-1)
                 FTA(arrFileNames(i), strFileCon, strFType, ErrMsg)
                 For J = LBound(strFileCon) To UBound(strFileCon)
                     ' Non-empty lines without "@" are always copied. Empty lines and lines
@@ -1452,8 +1456,9 @@ ErrHandler:
                     intStart = InStr(strText, "RA*;" & strRegion)
                     intStart = InStr(intStart, strText, vbCrLf) + 2
                     intEnd = InStr(intStart, strText, "RA*")
+                    ' The last country's block runs to the end of the text.
                     If intEnd = 0 Then
-                        intEnd = InStr(intStart, strText, vbCrLf)
+                        intEnd = Len(strText) + 1
                     End If
                     strText = Mid$(strText, intStart, intEnd - intStart)
                     arrText = Split(strText, "RB*;")
@@ -1461,11 +1466,12 @@ ErrHandler:
                     intStart = InStr(strText, "RB*;" & strRegion)
                     intStart = InStr(intStart, strText, vbCrLf) + 2
                     intEnd = InStr(intStart, strText, "RB*")
-                    If InStr(intStart, strText, "RA*") < intEnd Then
+                    If InStr(intStart, strText, "RA*") > 0 And InStr(intStart, strText, "RA*") < intEnd Then
                         intEnd = InStr(intStart, strText, "RA*")
                     End If
+                    ' The last state's block runs to the end of the text.
                     If intEnd = 0 Then
-                        intEnd = InStr(intStart, strText, vbCrLf)
+                        intEnd = Len(strText) + 1
                     End If
                     strText = Mid$(strText, intStart, intEnd - intStart)
                     arrText = Split(strText, "RC*;")
@@ -1716,8 +1722,8 @@ errorHandler:
     End Sub
 
     ''' <summary>
-    ''' Drops the final array element and rewrites the file in the line-ending style FTA found. "a"
-    ''' CRLF "b" becomes "a" CRLF.
+    ''' Drops the last line and rewrites the file in the line-ending style FTA found. "a" CRLF "b",
+    ''' and "a" CRLF "b" CRLF, become "a" CRLF.
     ''' </summary>
     Public Sub RemoveLastLine(strFileName As String, _
                               ByRef ErrMsg As String)
@@ -1727,6 +1733,8 @@ errorHandler:
         ReDim arrText(0)
         FTA(strFileName, arrText, strText, ErrMsg)
         intI = UBound(arrText) - 1
+        ' A trailing line break gives an empty last element, which goes with the last line.
+        If UBound(arrText) > 0 And arrText(UBound(arrText)) = "" Then intI = intI - 1
         ReDim Preserve arrText(intI)
         ATF(strFileName, arrText, strText, ErrMsg)
     End Sub

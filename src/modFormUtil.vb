@@ -612,7 +612,8 @@ Module modFormUtil
         Dim Frmx As System.Windows.Forms.Form
         On Error Resume Next
 
-        For Each Frmx In My.Application.OpenForms
+        ' A copy of the list is walked, as each Close takes a form out of OpenForms.
+        For Each Frmx In My.Application.OpenForms.Cast(Of System.Windows.Forms.Form).ToList()
             If Frmx.Name <> "frmMain" Then Frmx.Close()
         Next
     End Sub

@@ -1,4 +1,4 @@
-' File > New, File > Open and File > Recent, from the start of the program.
+' File > New, File > Open and File > Recent, from the start of the program; the text-file helpers.
 Public Class FileTests
 
     ' Answers the start prompts as a manager who does not register, and the data set and units
@@ -80,5 +80,30 @@ Public Class FileTests
             Assert.Equal("METERS", Mid(File.ReadAllLines(strNoUnits).Last(), 7, 6))
             frm.Dispose()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub CombineSkipsAnEmptyFileAndRemoveLastLineDropsTheLastLine()
+        ' the folder stays: the file dialog remembers it as the last one
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "a.txt"), "A1" & vbCrLf & "A2" & vbCrLf)
+        File.WriteAllText(Path.Combine(dir, "b.txt"), "")
+        ' the files chosen together in the main form's file dialog, as CombineTextFiles expects
+        Dim ofd As OpenFileDialog = Calibrate.My.MyProject.Forms.frmMain.OFD1
+        ofd.Multiselect = True
+        ofd.InitialDirectory = dir
+        Using closer As New ModalCloser
+            closer.Files.Enqueue("""a.txt"" ""b.txt""")
+            ofd.ShowDialog()
+        End Using
+        Dim strComb As String = Path.Combine(dir, "all.txt")
+        Dim ErrMsg As String = ""
+        CombineTextFiles(ofd.FileNames, strComb, ErrMsg)
+        ofd.Multiselect = False
+        Assert.Equal({"A1", "A2"}, File.ReadAllLines(strComb))
+        ' the file ends in a line break: its last line goes
+        RemoveLastLine(strComb, ErrMsg)
+        Assert.Equal({"A1"}, File.ReadAllLines(strComb))
     End Sub
 End Class

@@ -1,5 +1,6 @@
 ' The forms other jobs lean on: the on-screen keyboard of the record editors, the download
-' dialog of Update Program and the registration sent by FTP.
+' dialog of Update Program, the registration sent by FTP, the region lists read from Country.dat
+' and the closing of every form but the main one.
 Imports System.Net.Sockets
 
 Public Class FormsTests
@@ -103,5 +104,31 @@ Public Class FormsTests
                 SaveSetting(title, "Settings", keys(i), saved(i))
             Next
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegionListsReachTheLastBlocksAndCloseAllFormsClosesEveryOtherForm()
+        Dim savedSupport As String = SupportFilePath
+        SupportFilePath = NewTempDir() & "/"
+        File.WriteAllText(SupportFilePath & "Country.dat", Join({"RA*;US;UNITED STATES;", "RB*;CO;COLORADO;", "RC*;001;ADAMS;",
+            "RA*;CA;CANADA;", "RB*;ON;ONTARIO;", "RC*;001;OTTAWA;", "RB*;QC;QUEBEC;", "RC*;002;MONTREAL;", ""}, vbCrLf))
+        Try
+            ' the last country's states, and the counties of states in the last country block
+            For Each c In {New With {.Type = "State", .Region = "CA", .Items = "ON ONTARIO|QC QUEBEC"}, New With {.Type = "County", .Region = "CO", .Items = "ADAMS"},
+                           New With {.Type = "County", .Region = "ON", .Items = "OTTAWA"}, New With {.Type = "County", .Region = "QC", .Items = "MONTREAL"}}
+                Dim cbo As New ComboBox
+                LoadComboRegion(cbo, c.Type, c.Region)
+                Assert.Equal(c.Items, Join(cbo.Items.Cast(Of String).ToArray(), "|"))
+            Next
+        Finally
+            SupportFilePath = savedSupport
+        End Try
+
+        Dim forms() As Form = {New dlgKeyBd, New dlgKeyBd, New dlgKeyBd}
+        For Each f In forms
+            f.Show()
+        Next
+        CloseAllForms()
+        Assert.All(forms, Sub(f) Assert.True(f.IsDisposed))
     End Sub
 End Class

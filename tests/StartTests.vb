@@ -46,4 +46,23 @@ Public Class StartTests
         DeleteSetting(title)
         frm.Dispose()
     End Sub
+
+    <Fact>
+    Public Sub BrowserEmulationIsWrittenWhenTheUserHasNoKeyYet()
+        ' Internet Explorer 11 in a machine registry of the test's own; no key of the user's yet
+        Dim machine As String = Path.Combine(Path.GetTempPath(), "machine" & Guid.NewGuid.ToString("N"))
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", machine)
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\Internet Explorer").SetValue("Version", "11.0.9600.19000")
+        Dim key As String = "Software\Microsoft\Internet Explorer\Main\FeatureControl"
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(key, False)
+        Try
+            EnsureBrowserEmulationEnabled()
+            Assert.Equal(11001, CInt(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\" & key & "\FEATURE_BROWSER_EMULATION",
+                                                                       Calibrate.My.MyProject.Application.Info.AssemblyName & ".exe", Nothing)))
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(key, False)
+            Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("Software\Microsoft\Internet Explorer", False)
+            Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Nothing)
+        End Try
+    End Sub
 End Class
