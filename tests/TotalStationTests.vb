@@ -170,6 +170,12 @@ Public Class TotalStationTests
         Assert.StartsWith("N INSTRUMENT SERIAL: 0000000000640054  INSTRUMENT TYPE: ", last)
         Assert.EndsWith("  ADDITIONAL CONSTANT: 3.4  PPM: 12.5", last)
         Assert.Equal(1S, gblIJSI)
+        ' used again: the JSI already chosen is queried without a prompt
+        Using dlg As New DialogAnswerer(New Dictionary(Of String, String))
+            frm.mnuGetInstSet.PerformClick()
+            Assert.Contains("INSTRUMENT SERIAL: 0000000000640054", dlg.Messages.Single())
+        End Using
+        Assert.Equal(2, File.ReadAllLines(TraFileName).Count(Function(l) l.StartsWith("N INSTRUMENT SERIAL: ")))
         frm.Dispose()
     End Sub
 
