@@ -52,6 +52,7 @@ Partial Friend Class frmEdit
         txtEdit.Height = Me.ClientRectangle.Height - sb.Height
     End Sub
     Public Sub cmdFindNext_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdFindNext.Click
+        Dim lngPos As Integer
         On Error Resume Next
 
         txtEdit.Focus()
@@ -59,11 +60,15 @@ Partial Friend Class frmEdit
         ' Both sides are upper-cased, so the search ignores case. InStr is 1-based and returns 0
         ' on a miss. Example: text "abcabc", find "bc", lngStart 0 gives 2, so SelectionStart is 1
         ' and lngStart 3. The next search from 4 gives 5, so SelectionStart is 4.
-        txtEdit.SelectionStart = InStr(lngStart + 1, UCase(txtEdit.Text), UCase(strFind))
-        ' A miss and a match at the very first character both end with SelectionStart 0.
-        If txtEdit.SelectionStart > 0 Then
-            txtEdit.SelectionStart = txtEdit.SelectionStart - 1
+        lngPos = InStr(lngStart + 1, UCase(txtEdit.Text), UCase(strFind))
+        ' A miss selects nothing, so Replace has nothing to overwrite, and the next search starts
+        ' again from the top.
+        If lngPos = 0 Then
+            txtEdit.SelectionLength = 0
+            lngStart = 0
+            Exit Sub
         End If
+        txtEdit.SelectionStart = lngPos - 1
 
         lngStart = txtEdit.SelectionStart + Len(strFind)
         txtEdit.SelectionLength = Len(strFind) ' Selection of text
@@ -73,7 +78,8 @@ Partial Friend Class frmEdit
         Me.Hide()
     End Sub
     Private Sub cmdReplace_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdReplace.Click
-        txtEdit.SelectedText = txtReplace.Text
+        ' Only a match that Find Next selected is replaced; after a miss nothing is selected.
+        If txtEdit.SelectionLength > 0 Then txtEdit.SelectedText = txtReplace.Text : ChangesNotSaved = True
 
         Call cmdFindNext_Click(cmdFindNext, New EventArgs())
     End Sub
@@ -89,6 +95,8 @@ Partial Friend Class frmEdit
         ' Replace here compares case-sensitively while Find Next ignores case, so the two can
         ' disagree on what matches.
         txtEdit.Text = Replace(txtEdit.Text, txtFind.Text, txtReplace.Text)
+        ' Marked here, as a return to the form resets the length baseline (OrgTextLen).
+        ChangesNotSaved = True
 
     End Sub
     ''' <summary>
@@ -386,7 +394,8 @@ L0:
                     blnCancel = True
                 ElseIf intAns = MsgBoxResult.Yes Then
                     Call mnuSaveFile_Click(mnuSaveFile, New System.EventArgs())
-                    ChangesNotSaved = False
+                    ' A cancelled or failed save leaves ChangesNotSaved set and keeps the form open.
+                    blnCancel = ChangesNotSaved
                 End If
             End If
         End If
@@ -441,6 +450,8 @@ L0:
             ElseIf intAns = MsgBoxResult.Yes Then
 
                 Call mnuSaveFile_Click(mnuSaveFile, New System.EventArgs())
+                ' A cancelled or failed save leaves ChangesNotSaved set: the editor stays open.
+                If ChangesNotSaved Then Exit Sub
             End If
         End If
         ' Cleared so that the FormClosing prompt depends only on the length check.
@@ -448,8 +459,10 @@ L0:
         Me.Close()
     End Sub
     Public Sub mnuCopy_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuCopy.Click, CopyToolStripMenuItem.Click
+        ' Clipboard.SetText rejects an empty string, so with no selection nothing is done and the
+        ' clipboard keeps what it held.
+        If txtEdit.SelectedText = "" Then Exit Sub
         My.Computer.Clipboard.Clear()
-        ' Clipboard.SetText rejects an empty string, so with no selection this raises.
         My.Computer.Clipboard.SetText(txtEdit.SelectedText)
         ' After a copy or cut, Cut and Copy stay disabled until a paste re-enables them.
         mnuCut.Enabled = False
@@ -460,11 +473,14 @@ L0:
     Public Sub mnuCut_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuCut.Click, CutToolStripMenuItem.Click
         Dim lngOldStart As Integer
 
+        ' As in Copy, no selection leaves the clipboard and the text as they were.
+        If txtEdit.SelectedText = "" Then Exit Sub
         My.Computer.Clipboard.Clear()
         strLastDTxt = txtEdit.Text ' Save backup text 
         lngOldStart = txtEdit.SelectionStart
         My.Computer.Clipboard.SetText(txtEdit.SelectedText)
         txtEdit.SelectedText = ""
+        ChangesNotSaved = True
         txtEdit.SelectionStart = lngOldStart
         mnuCut.Enabled = False
         mnuCopy.Enabled = False
@@ -571,6 +587,8 @@ errHandler:
 
         strLastDTxt = txtEdit.Text ' Save backup text
         txtEdit.SelectedText = My.Computer.Clipboard.GetText
+        ' Marked here, as a return to the form resets the length baseline (OrgTextLen).
+        ChangesNotSaved = True
         mnuCut.Enabled = True
         mnuCopy.Enabled = True
         mnuPaste.Enabled = False
@@ -711,14 +729,15 @@ errHandler:
                     ' the first pair with 1.6 and 1.3 in the second add (0.3 + 0.3) / 2 = 0.3 to
                     ' TempLT1.
                     If Mid(strLines(lngLine), 79, 1) = "." And Mid(strLines(lngLine), 87, 1) = "." Then
-                        ' Outside this branch dblTemp and dblTemp2 keep whatever the last S line
-                        ' set.
+                        ' A line without the second pair sets both to 0, so the sums below add
+                        ' nothing for it.
                         dblTemp = Val(Mid(strLines(lngLine), 78, 7))
                         dblTemp2 = Val(Mid(strLines(lngLine), 86, 7))
 
                         TempLT1 = TempLT1 + (dblRunDist - dblPeriod + dblTemp - dblTemp2) / 2
                     Else
                         TempLT1 = TempLT1 + dblRunDist - dblPeriod
+                        dblTemp = 0 : dblTemp2 = 0
                     End If
 
                     ' The pair order alternates by line. On odd counts the first pair goes to
@@ -1081,7 +1100,8 @@ errHandler:
         Select Case e.KeyCode
             Case Keys.Insert
             Case Keys.Delete
-                If Len(txtEdit.SelectedText) > 0 Then txtEdit.Text.Remove(1, Len(txtEdit.SelectedText))
+                ' The selection is removed here, where it starts, and the key is not passed on.
+                If Len(txtEdit.SelectedText) > 0 Then txtEdit.SelectedText = "" : e.SuppressKeyPress = True
             Case Keys.V
         End Select
 

@@ -48,7 +48,7 @@ Friend Class frmInstParEditor
         DGV1.Rows.Add("Job-spec Inst Num (nnn)", Mid(Record, 1, 3))
         ' Mid positions are 1-based. A short record gives a shorter or empty field instead of an
         ' error.
-        DGV1.Rows.Add("Make", Mid(Record, 4, 16))
+        DGV1.Rows.Add("Make", Mid(Record, 4, 18))
         DGV1.Rows.Add("Model", Mid(Record, 22, 8))
         DGV1.Rows.Add("Type", Mid(Record, 30, 22))
         DGV1.Rows.Add("Serial Num", Mid(Record, 52, 10))

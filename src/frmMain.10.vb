@@ -83,9 +83,10 @@ Err_Handler:
     Private Sub mnuPrintReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintReport.Click
         Dim ErrMsg, ErrLoc, Filename As String, strFromFile(0) As String
         ' The last four characters, taken as the extension with its dot, are dropped before adding
-        ' "_rpt.txt". For example, "C:\job\line1.tra" becomes "C:\job\line1_rpt.txt".
-        Filename = VB.Left(TraFileName, Len(TraFileName) - 4) + "_rpt.txt"
+        ' "_rpt.txt". For example, "C:\job\line1.tra" becomes "C:\job\line1_rpt.txt". With no
+        ' file open the name is too short for that, and the handler reports it.
         On Error GoTo Err_Handler
+        Filename = VB.Left(TraFileName, Len(TraFileName) - 4) + "_rpt.txt"
         FTA(Filename, strFromFile, "", ErrMsg, False) 'FTA copes better with unfound file
         ' Any error from FTA ends the command quietly, with no message or log.
         Select Case ErrMsg
@@ -115,10 +116,10 @@ Err_Handler:
     End Sub
 
     Private Sub mnuPrintTraOutput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintTraOutput.Click
-        Dim ErrMsg, ErrLoc As String, strFromFile(0) As String, InFile As String
+        Dim ErrMsg As String = "", ErrLoc As String, strFromFile(0) As String, InFile As String
         ' The name is built the same way, with "_out.txt": "line1.tra" becomes "line1_out.txt".
-        InFile = VB.Left(TraFileName, Len(TraFileName) - 4) + "_out.txt"
         On Error GoTo Err_Handler
+        InFile = VB.Left(TraFileName, Len(TraFileName) - 4) + "_out.txt"
         FTA(InFile, strFromFile, "", ErrMsg, False) 'FTA copes better with unfound file
         Select Case ErrMsg
             Case ""
@@ -225,9 +226,9 @@ Err_Handler:
         CompareMeasurements(CompareCol, ErrMsg, False)
         If ErrMsg <> "" Then GoTo Err_Handler
 
-        ' ErrLoc holds the report path here. Replace changes every ".tra" in the path,
-        ' case-sensitively, so "C:\job\a.tra" becomes "C:\job\a.rpt".
-        ErrLoc = Replace(TraFileName, ".tra", ".rpt")
+        ' ErrLoc holds the report path here. Only the extension changes, whatever its case, so
+        ' "C:\job\a.tra" becomes "C:\job\a.rpt" and "C:\job\A.TRA" becomes "C:\job\A.rpt".
+        ErrLoc = System.IO.Path.ChangeExtension(TraFileName, ".rpt")
 
         ATF(ErrLoc, CompareCol, FileType, ErrMsg, 0) 'Append to .rpt file
         ViewFile(ErrLoc, True, 0, "Distance Comparison", "N", False)
@@ -446,7 +447,9 @@ Get_No_of_Stations:
             .InitialDirectory = GetSetting(My.Application.Info.Title, "Settings", "LastTraDirectory")
             .Filter = "Horizontal Distances (*.hds)|*.hds"
             .DefaultExt = "hds"
-            .ShowDialog()
+            ' The dialog keeps the last name it gave (a .tra of File New, an earlier .hds), so a
+            ' cancel ends the command without writing.
+            If .ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
         End With
         strOutFile = SFD1.FileName
         ' An empty file name ends the command without writing.
@@ -458,10 +461,10 @@ Get_No_of_Stations:
         With dlgInputPubData.DGV1
             For Each dgr As DataGridViewRow In .Rows
                 ' Rows with an empty first cell are skipped. Each other row is written as three
-                ' comma-separated values: cells 0, 1 and 2.
+                ' comma-separated values: cells 0, 1 and 2 (an empty one as an empty value).
                 If Not IsNothing(dgr.Cells(0).Value) Then PrintLine(intChan, dgr.Cells(0).Value.ToString + "," +
-                              dgr.Cells(1).Value.ToString + "," +
-                              dgr.Cells(2).Value.ToString)
+                              CStr(dgr.Cells(1).Value) + "," +
+                              CStr(dgr.Cells(2).Value))
             Next
         End With
         FileClose(intChan)

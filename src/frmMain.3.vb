@@ -87,7 +87,7 @@ sysErr:
     End Sub
 
     Public Sub PrintDoc(strHeader1 As String, strHeader2 As String, ByRef arrPrtStr() As String,
-                        strErrMsg As String)
+                        ByRef strErrMsg As String)
         Dim intMaxLineLen As Short
 
         Try
@@ -100,8 +100,9 @@ sysErr:
                 Exit Sub
             End If
 
-            ' The lines are copied into the form-level array because the PrintPage handler reads
-            ' them from there, not from this argument.
+            ' The lines and headers are copied into the form-level fields because the PrintPage
+            ' handler reads them from there, not from these arguments.
+            Me.strHeader1 = strHeader1 : Me.strHeader2 = strHeader2
             ReDim arrPrint(UBound(arrPrtStr))
             For intArrayIndex = LBound(arrPrtStr) To UBound(arrPrtStr)
                 ' intMaxLineLen starts at 0, so an array of empty lines falls into the first case.
@@ -196,21 +197,22 @@ sysErr:
 
         e.Graphics.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
 
-        ' Headers are drawn only on the first page, while no line has been printed yet. The body
-        ' then starts at row 3 with one header, row 5 with two, and row 1 otherwise.
+        ' Headers are drawn only on the first page, while no line has been printed yet, centred
+        ' across the page in row 1 and row 3. The body then starts at row 3 with one header, row 5
+        ' with two, and row 1 otherwise.
         If (intArrayIndex = 0) And (strHeader1 <> "") Then
             stHdrLen = e.Graphics.MeasureString(strHeader1, PF).Width
             stHdrHgt = e.Graphics.MeasureString(strHeader1, PF).Height
-            intX = PageWidth - (MarginRight - stHdrLen) / 2
-            intY = MarginTop + (MaxHeight - stHdrHgt) / 2
+            intX = (PageWidth - stHdrLen) / 2
+            intY = MarginTop + stHdrHgt
             e.Graphics.DrawString(strHeader1, PF, Brushes.Black, intX, intY)
 
             intStartLine = 3
             If strHeader2 <> "" Then
                 stHdrLen = e.Graphics.MeasureString(strHeader2, PF).Width
                 stHdrHgt = e.Graphics.MeasureString(strHeader2, PF).Height
-                intX = PageWidth - (MarginRight - stHdrLen) / 2
-                intY = MarginTop + (MaxHeight - stHdrHgt) / 2
+                intX = (PageWidth - stHdrLen) / 2
+                intY = intY + stHdrHgt * 2
                 e.Graphics.DrawString(strHeader2, PF, Brushes.Black, intX, intY)
                 intStartLine = 5
             End If
@@ -221,18 +223,19 @@ sysErr:
         End If
 
         intX = MarginLeft
-        ' With no header drawn, the row height is measured from arrPrint(1), so the array needs at
-        ' least two entries. Locals reset on every page, so each later page measures it again.
-        If stHdrHgt = 0 Then stHdrHgt = e.Graphics.MeasureString(arrPrint(1), PF).Height
+        ' With no header drawn, the row height is that of one line of PF (an empty string measures
+        ' 0). Locals reset on every page, so each later page measures it again.
+        If stHdrHgt = 0 Then stHdrHgt = e.Graphics.MeasureString("X", PF).Height
 
         For shtlp = intStartLine To intMaxLines
             ' Rows are placed by position, not by flow: row 3 with a 16-unit line height lands at
             ' MarginTop + 48.
             intY = MarginTop + shtlp * stHdrHgt
             ' A line starting with a form feed, Chr(12), ends the page early. That line is skipped
-            ' rather than printed.
+            ' rather than printed, and the page counts as full: the next one starts after it.
             If Strings.Left(arrPrint(intArrayIndex), 1) = Chr(12) Then
                 intArrayIndex += 1
+                shtlp = intMaxLines + 1
                 Exit For
             Else
                 e.Graphics.DrawString(arrPrint(intArrayIndex), PF, Brushes.Black, intX, intY)
@@ -248,8 +251,9 @@ sysErr:
         Next
 
         ' HasMorePages must be set on every page. Each extra page adds one to intPgNum, which
-        ' PrintDoc reports as the page count.
-        If intArrayIndex = UBound(arrPrint) And (shtlp <= intMaxLines Or arrPrint(intArrayIndex) = "") Then
+        ' PrintDoc reports as the page count. A form feed on the last line leaves the index past
+        ' UBound: nothing is left to print.
+        If intArrayIndex > UBound(arrPrint) OrElse (intArrayIndex = UBound(arrPrint) And (shtlp <= intMaxLines Or arrPrint(intArrayIndex) = "")) Then
             e.HasMorePages = False
         Else
             e.HasMorePages = True

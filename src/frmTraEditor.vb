@@ -60,8 +60,9 @@ Friend Class frmTraEditor
             Case "1", "2"
                 Text = "Instrument"
                 NumItems = 18
-                ' Mid positions are 1-based, and each field starts where the previous one ends.
-                ' Manufacturer covers 4-21, so Model starts at 22.
+                ' An Inst.par line, in the columns frmInstParEditor reads and saves. Mid positions
+                ' are 1-based, and each field starts where the previous one ends. Manufacturer
+                ' covers 4-21, so Model starts at 22.
                 DGV1.Rows.Add("JSI (nnn)", Microsoft.VisualBasic.Left(Record, 3))
                 DGV1.Rows.Add("Manufacturer (18a/n)", Mid(Record, 4, 18))
                 DGV1.Rows.Add("Model (8a/n)", Mid(Record, 22, 8))
@@ -72,14 +73,16 @@ Friend Class frmTraEditor
                 DGV1.Rows.Add("Ang Res", Mid(Record, 70, 4))
                 DGV1.Rows.Add("Units", Mid(Record, 74, 1))
                 DGV1.Rows.Add("Dist Res", Mid(Record, 75, 4))
-                DGV1.Rows.Add("Units of Dist Res", Mid(Record, 80, 2))
-                DGV1.Rows.Add("Ht trib to center of scope", Mid(Record, 82, 5))
+                DGV1.Rows.Add("Units of Dist Res", Mid(Record, 79, 2))
+                DGV1.Rows.Add("Ht trib to center of scope", Mid(Record, 81, 6))
                 DGV1.Rows.Add("Ht Units", Mid(Record, 87, 2))
                 DGV1.Rows.Add("Constant", Mid(Record, 90, 7))
                 DGV1.Rows.Add("Refractive Index", Mid(Record, 98, 6))
                 DGV1.Rows.Add("Std Err", Mid(Record, 105, 4))
                 DGV1.Rows.Add("Std Err (PPM)", Mid(Record, 110, 4))
                 DGV1.Rows.Add("Lambda (microns)", Mid(Record, 115, 6))
+                ' The key checks of the same fields in frmInstParEditor.
+                strKeySet = "143331114142422222"
             Case "A"
                 Text = "Angle Set"
                 NumItems = 13
@@ -317,7 +320,32 @@ ErrHandler:
                 strLine = strLine & Space(2) & Fmt3(DGV1.Rows(11).Cells(1).Value, 10)
                 strLine = strLine & " " & Fmt3(DGV1.Rows(12).Cells(1).Value, 8)
                 strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 1)
-            Case "I", "1", "2"
+            Case "1", "2"
+
+                For i = 1 To 18
+                    DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)
+                Next i
+                ' The Inst.par layout, as frmInstParEditor saves it: the JSI (whose first digit is
+                ' the type) in 1-3, then each field in the columns SetUpForm reads.
+                strLine = Fmt(DGV1.Rows(1).Cells(1).Value, "000")
+                strLine = strLine & Fmt3(DGV1.Rows(2).Cells(1).Value, 18)
+                strLine = strLine & Fmt3(DGV1.Rows(3).Cells(1).Value, 8)
+                strLine = strLine & Fmt3(DGV1.Rows(4).Cells(1).Value, 22)
+                strLine = strLine & Fmt3(DGV1.Rows(5).Cells(1).Value, 10)
+                strLine = strLine & Fmt(DGV1.Rows(6).Cells(1).Value, "00000")
+                strLine = strLine & Fmt(DGV1.Rows(7).Cells(1).Value, "000")
+                strLine = strLine & Fmt(DGV1.Rows(8).Cells(1).Value, "0000")
+                strLine = strLine & Fmt3(DGV1.Rows(9).Cells(1).Value, 1)
+                strLine = strLine & Fmt(DGV1.Rows(10).Cells(1).Value, "0000")
+                strLine = strLine & Fmt3(DGV1.Rows(11).Cells(1).Value, 2)
+                strLine = strLine & Fmt3(DGV1.Rows(12).Cells(1).Value, 6)
+                strLine = strLine & Fmt3(DGV1.Rows(13).Cells(1).Value, 2)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(14).Cells(1).Value, 7)
+                strLine = strLine & " " & Fmt3(DGV1.Rows(15).Cells(1).Value, 6)
+                strLine = strLine & " " & Fmt(DGV1.Rows(16).Cells(1).Value, "00.0")
+                strLine = strLine & " " & Fmt(DGV1.Rows(17).Cells(1).Value, "00.0")
+                strLine = strLine & " " & Fmt3(DGV1.Rows(18).Cells(1).Value, 6)
+            Case "I"
 
                 For i = 1 To 16
                     DGV1.Rows(CType(i, Integer)).Cells(1).Value = Trim(DGV1.Rows(CType(i, Integer)).Cells(1).Value)

@@ -100,22 +100,39 @@ Public Class EditorTests
         Assert.Equal(Mid(strI, 46, 30), Mid(strOut, 46, 30))
         Assert.Equal("MM", Mid(strOut, 80, 2))
         Assert.Equal({100.0, 1, 0, 0, 286.3, 1, 1.5, 0.658}, {Val(Mid(strOut, 42, 4)), Val(Mid(strOut, 76, 4)), Val(Mid(strOut, 82, 5)), Val(Mid(strOut, 90, 7)), Val(Mid(strOut, 98, 6)), Val(Mid(strOut, 105, 4)), Val(Mid(strOut, 110, 4)), Val(Mid(strOut, 115, 6))})
+
+        ' a type 1 line (an Inst.par line) after a C line: its own key checks (a letter is taken
+        ' in the make), and saved back in its columns
+        Dim strP As String = "1" & Mid(File.ReadAllLines(Path.Combine(Calibrate.My.MyProject.Application.Info.DirectoryPath, "Inst.par"))(1), 2)
+        Dim frm As New frmTraEditor
+        frm.SetUpForm("C0010 ", 1)
+        frm.Show()
+        frm.SetUpForm(strP, 1)
+        frm.DGV1.CurrentCell = frm.DGV1.Rows(2).Cells(1)
+        Dim k As New KeyPressEventArgs("l"c)
+        GetType(frmTraEditor).GetMethod("TextBox_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {Nothing, k})
+        Assert.Equal("L"c, k.KeyChar)
+        frm.Close()
+        Assert.Equal(strP, SaveUnchanged(strP))
     End Sub
 
     <Fact>
     Public Sub AnInstParLineEditedInItsRecordEditorKeepsItsColumns()
         Dim strLine As String = File.ReadAllLines(Path.Combine(Calibrate.My.MyProject.Application.Info.DirectoryPath, "Inst.par"))(1)
-        Dim strFile As String = TempFile(strLine & vbCrLf, ".par")
-        Dim frm As frmEdit = LoadEditor(strFile, 1)
-        Using c As New ModalCloser
-            c.Answer = Function(f) EditRow(f, 14, "-0.0342")
-            Call New frmMain().SetupEditor(".par")
-        End Using
-        frm.mnuSaveFile_Click(frm.mnuSaveFile, EventArgs.Empty)
+        ' the make fills 4-21 (18 characters) in the second line
+        For Each strLine In {strLine, Left(strLine, 3) & "LEICA GEOSYSTEMS A" & Mid(strLine, 22)}
+            Dim strFile As String = TempFile(strLine & vbCrLf, ".par")
+            Dim frm As frmEdit = LoadEditor(strFile, 1)
+            Using c As New ModalCloser
+                c.Answer = Function(f) EditRow(f, 14, "-0.0342")
+                Call New frmMain().SetupEditor(".par")
+            End Using
+            frm.mnuSaveFile_Click(frm.mnuSaveFile, EventArgs.Empty)
 
-        Dim strOut As String = File.ReadAllLines(strFile)(0)
-        Assert.Equal(Left(strLine, 89) & "-0.0342" & Mid(strLine, 97), strOut)
-        File.Delete(strFile)
+            Dim strOut As String = File.ReadAllLines(strFile)(0)
+            Assert.Equal(Left(strLine, 89) & "-0.0342" & Mid(strLine, 97), strOut)
+            File.Delete(strFile)
+        Next
     End Sub
 
     <Fact>
@@ -153,6 +170,27 @@ Public Class EditorTests
             Call New frmMain().mnuEditDistanceFile.PerformClick()
         End Using
         Assert.Equal(arrDists.Select(Function(a) String.Join(",", a)).ToArray(), File.ReadAllLines(strFile))
+
+        ' a row whose distance is left empty is written with an empty distance; another run
+        ' whose save dialog is cancelled writes nothing
+        File.Delete(strFile)
+        For Each strLast In {Nothing, "999"}
+            Using c As New ModalCloser
+                c.Inputs.Enqueue("3")
+                c.Answer = Function(f)
+                               If f.Controls.OfType(Of Button).Any(Function(b) b.Text = "Save") Then Return DialogResult.Cancel
+                               If Not TypeOf f Is dlgInputPubData Then Return If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes)
+                               Dim dgv As DataGridView = DirectCast(f, dlgInputPubData).DGV1
+                               If dgv.Rows(2).IsNewRow Then dgv.Rows.Add()
+                               dgv.Rows(2).SetValues("20", "30", strLast)
+                               If strLast Is Nothing Then c.Files.Enqueue(strFile)
+                               DirectCast(f, dlgInputPubData).OK_Button.PerformClick()
+                               Return DialogResult.None
+                           End Function
+                Call New frmMain().mnuEditDistanceFile.PerformClick()
+            End Using
+            Assert.Equal({"10,20,100.0101", "10,30,200.0401", "20,30,"}, File.ReadAllLines(strFile))
+        Next
         File.Delete(strFile)
     End Sub
 
@@ -173,6 +211,58 @@ Public Class EditorTests
             frm.PrintDoc("", "", arrLines, ErrMsg)
             Assert.Equal("", ErrMsg)
             Assert.Contains(c.Seen, Function(s) s.EndsWith(": " & strSeen))
+        End Using
+    End Sub
+
+    Private Class FailingController
+        Inherits Drawing.Printing.StandardPrintController
+        Public Overrides Sub OnStartPrint(document As Drawing.Printing.PrintDocument, e As Drawing.Printing.PrintEventArgs)
+            Throw New IOException("printer offline")
+        End Sub
+    End Class
+
+    ' Prints through the preview controller; returns the messages and the first page.
+    Private Shared Function Printed(strH1 As String, strH2 As String, arrLines As String(), ByRef ErrMsg As String, Optional ctl As Drawing.Printing.PrintController = Nothing) As Tuple(Of List(Of String), Drawing.Bitmap)
+        Dim frm As New frmMain
+        Dim ppc As New Drawing.Printing.PreviewPrintController
+        frm.PrintDocument1.PrintController = If(ctl, ppc)
+        Using c As New ModalCloser
+            c.Answer = Function(f) DialogResult.OK
+            frm.PrintDoc(strH1, strH2, arrLines, ErrMsg)
+            Dim pages = If(ctl Is Nothing, ppc.GetPreviewPageInfo(), {})
+            Return Tuple.Create(c.Seen, If(pages.Length > 0, New Drawing.Bitmap(pages(0).Image), Nothing))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub PrintDocPutsHeadersAtTheTopEndsOnAFormFeedAndReportsAFailure()
+        Dim ErrMsg As String = ""
+        ' one line, a form feed last or before the last line: every line, no error message (the
+        ' print dialog shows none)
+        For Each t In {New With {.Lines = {"L1"}, .Pages = 1}, New With {.Lines = {"L1", Chr(12)}, .Pages = 1}, New With {.Lines = {"L1", Chr(12), "L2"}, .Pages = 2}}
+            Assert.Equal({": " & t.Pages & " Pages sent to printer"}, Printed("", "", t.Lines, ErrMsg).Item1.Select(Function(s) s.Substring(s.IndexOf(":"))).Where(Function(s) s <> ": "))
+        Next
+        ' two headers, centred in rows 1 and 3, the text from row 5: three bands of ink, evenly
+        ' spaced at the top of the page
+        Dim page As Drawing.Bitmap = Printed("HEADER ONE", "HEADER TWO", {"L1"}, ErrMsg).Item2
+        Dim inkRows = Enumerable.Range(0, page.Height).Where(Function(y) Enumerable.Range(0, page.Width).Any(Function(x) page.GetPixel(x, y).GetBrightness() < 0.5)).ToArray()
+        Dim tops = inkRows.Where(Function(y, i) i = 0 OrElse inkRows(i - 1) <> y - 1).ToArray()
+        Assert.Equal(3, tops.Length)
+        Assert.InRange(tops(2), 0, page.Height \ 4)
+        Assert.InRange(tops(2) - tops(1), tops(1) - tops(0) - 2, tops(1) - tops(0) + 2)
+        Dim inkX = Enumerable.Range(0, page.Width).Where(Function(x) page.GetPixel(x, tops(0) + 3).GetBrightness() < 0.5).ToArray()
+        Assert.InRange(inkX.First() + inkX.Last(), page.Width - 20, page.Width + 20)
+        ' a printer failure comes back in ErrMsg
+        Printed("", "", {"L1"}, ErrMsg, New FailingController)
+        Assert.Equal("printer offline", ErrMsg)
+
+        ' Print Report and Print Output with no .tra open report it in a message
+        TraFileName = ""
+        Dim frm As New frmMain
+        Using c As New ModalCloser
+            frm.mnuPrintReport.PerformClick()
+            frm.mnuPrintTraOutput.PerformClick()
+            Assert.Equal(2, c.Seen.Count)
         End Using
     End Sub
 
@@ -214,5 +304,63 @@ Public Class EditorTests
             Assert.Equal({"", "P     JO", "U     ME", "D0010002", "D0010003"}, frm.txtEdit.Lines.Select(Function(l) Left(l, 8)).ToArray())
         End Using
         File.Delete(strFile)
+    End Sub
+
+    Private Shared Sub Invoke(frm As frmEdit, strSub As String, e As EventArgs)
+        GetType(frmEdit).GetMethod(strSub, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {frm.txtEdit, e})
+    End Sub
+
+    <Fact>
+    Public Sub EditorLeavesTheTextOnAMissOrNoSelectionAndKeepsUnsavedChanges()
+        Dim frm As frmEdit = LoadEditor(TempFile(String.Join(vbCrLf, TraLines) & vbCrLf, ".tra"), 1)
+        frm.EditFileName = ""
+        Using c As New ModalCloser
+            ' Yes to "Save Changes?", Cancel in the save dialog
+            c.Answer = Function(f) If(f.Controls.OfType(Of Button).Any(Function(b) b.Text = "Save"), DialogResult.Cancel, DialogResult.Yes)
+            frm.Show()
+            frm.mnuFind.PerformClick()
+            Dim strText As String = frm.txtEdit.Text
+            ' a miss selects nothing, so Replace changes nothing
+            frm.txtFind.Text = "QQQ"
+            frm.txtReplace.Text = "ZZ"
+            frm.cmdFindNext_Click(Nothing, EventArgs.Empty)
+            Assert.Equal(0, frm.txtEdit.SelectionLength)
+            frm.cmdReplace.PerformClick()
+            ' Copy and Cut with nothing selected keep the clipboard and the text
+            frm.txtEdit.Select(3, 0)
+            Clipboard.SetText("KEEP")
+            frm.mnuCopy_Click(Nothing, EventArgs.Empty)
+            frm.mnuCut_Click(Nothing, EventArgs.Empty)
+            Assert.Equal("KEEP", Clipboard.GetText())
+            Assert.Equal(strText, frm.txtEdit.Text)
+            ' Delete takes the whole text when all of it is selected
+            frm.txtEdit.SelectAll()
+            Invoke(frm, "txtEdit_KeyDown", New KeyEventArgs(Keys.Delete))
+            Assert.Equal("", frm.txtEdit.Text)
+
+            ' a paste, a return to the window, then Close: Save Changes? is asked, and a
+            ' cancelled save dialog keeps the editor open (Close menu and the window's own close)
+            frm.mnuPaste_Click(Nothing, EventArgs.Empty)
+            Invoke(frm, "frmEdit_Activated", EventArgs.Empty)
+            frm.mnuCloseEditor_Click(Nothing, EventArgs.Empty)
+            Assert.Contains(c.Seen, Function(s) s.EndsWith("Save Changes?"))
+            Assert.True(frm.Visible)
+            frm.Close()
+            Assert.False(frm.IsDisposed)
+            Assert.Equal("KEEP", frm.txtEdit.Text)
+            c.Answer = Function(f) DialogResult.No
+            frm.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RecomputeSumsOnlyTheSecondReadingsOfTheLinesThatHaveThem()
+        Dim frm As New frmEdit With {.EditFileName = "run.bok"}
+        ' S lines: front and back reading in 5-12 and 27-34, the second pair in 78-84 and 86-92
+        Dim S = Function(a As String, b As String, c2 As String) "S   " & a & Space(14) & b & Space(43) & c2
+        frm.txtEdit.Text = String.Join(vbLf, {"B", S("1.50000 ", "1.20000 ", "1.60000 1.30000"), S("1.40000 ", "1.00000 ", ""),
+                                              S("1.10000 ", "1.00000 ", "1.20000 1.00000"), "E"})
+        frm.mnuRecomp_Click(Nothing, EventArgs.Empty)
+        Assert.Contains("N BF = 0.40000  FB = 0.90000  aFB = 0.80000", frm.txtEdit.Text)
     End Sub
 End Class

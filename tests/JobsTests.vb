@@ -175,6 +175,21 @@ Public Class JobsTests
         Assert.Equal("0010  0020  001   15  F   149.9997   149.9995   0.2   1.7", rpt(1))
         Assert.Equal("0010  0020  001   39  B   149.9992   149.9995  -0.2   1.7", rpt(2))
         Assert.Equal("0030  0040  001   59  B   970.0036   970.0031   0.5   2.0", rpt(12))
+
+        ' Tools > Compare Measurements on a .TRA (upper case): the list goes to the .rpt, and the
+        ' .TRA stays as it was
+        Dim strTra As String = Path.ChangeExtension(TraFileName, ".TRA")
+        File.Move(TraFileName, strTra)
+        TraFileName = strTra
+        Dim strBefore As String = File.ReadAllText(strTra)
+        Dim frm As New frmMain
+        Using c As New ModalCloser
+            frm.mnuCompMeas_Click(Nothing, EventArgs.Empty)
+        End Using
+        CloseViewers()
+        frm.Dispose()
+        Assert.Equal(strBefore, File.ReadAllText(strTra))
+        Assert.Equal(rpt, Lines(Path.ChangeExtension(strTra, ".rpt")))
     End Sub
 
     <Fact>
