@@ -792,6 +792,7 @@ errHandler:
         Next lngLine
 
         txtEdit.Text = Join(strLines, Chr(10))
+        ChangesNotSaved = True
 
         Exit Sub
 
@@ -969,6 +970,8 @@ errHandler:
             arrData = Split(txtEdit.Text, Chr(10)) 'Convert string into a string array.
             SortStringList(arrData, intColNum)
             txtEdit.Text = Join(arrData, Chr(10))  'Convert from array to string.
+            ' A sort keeps the length, so the close check would not see it.
+            ChangesNotSaved = True
         End If
 
         Exit Sub

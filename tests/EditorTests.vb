@@ -316,7 +316,7 @@ Public Class EditorTests
         frm.EditFileName = ""
         Using c As New ModalCloser
             ' Yes to "Save Changes?", Cancel in the save dialog
-            c.Answer = Function(f) If(f.Controls.OfType(Of Button).Any(Function(b) b.Text = "Save"), DialogResult.Cancel, DialogResult.Yes)
+            c.Answer = Function(f) If(f.Controls.OfType(Of Button).Any(Function(b) b.Text = "Save"), DialogResult.Cancel, If(f.Controls.OfType(Of TextBox).Any(), DialogResult.OK, DialogResult.Yes))
             frm.Show()
             frm.mnuFind.PerformClick()
             Dim strText As String = frm.txtEdit.Text
@@ -333,6 +333,10 @@ Public Class EditorTests
             frm.mnuCut_Click(Nothing, EventArgs.Empty)
             Assert.Equal("KEEP", Clipboard.GetText())
             Assert.Equal(strText, frm.txtEdit.Text)
+            ' a sort keeps the length: it is marked as a change
+            c.Inputs.Enqueue("2")
+            frm.mnuToolsSort.PerformClick()
+            Assert.True(frm.ChangesNotSaved)
             ' Delete takes the whole text when all of it is selected
             frm.txtEdit.SelectAll()
             Invoke(frm, "txtEdit_KeyDown", New KeyEventArgs(Keys.Delete))
@@ -340,6 +344,7 @@ Public Class EditorTests
 
             ' a paste, a return to the window, then Close: Save Changes? is asked, and a
             ' cancelled save dialog keeps the editor open (Close menu and the window's own close)
+            frm.ChangesNotSaved = False
             frm.mnuPaste_Click(Nothing, EventArgs.Empty)
             Invoke(frm, "frmEdit_Activated", EventArgs.Empty)
             frm.mnuCloseEditor_Click(Nothing, EventArgs.Empty)
