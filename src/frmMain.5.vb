@@ -99,7 +99,8 @@ Partial Public Class frmMain
                 .Title = "Save baseline data file"
                 .InitialDirectory = GetSetting(My.Application.Info.Title, "Settings", "LastTraDirectory", "")
                 .DefaultExt = ".hds"
-                .ShowDialog()
+                ' The dialog keeps the last name it gave, so a cancel ends the command without writing.
+                If .ShowDialog() = Windows.Forms.DialogResult.Cancel Then Exit Sub
 
             End With
 
@@ -112,8 +113,8 @@ Partial Public Class frmMain
             For Each objRow As DataGridViewRow In dlgInputPubData.DGV1.Rows
 
                 If Not IsNothing(objRow.Cells(0).Value) Then
-                    PrintLine(x, objRow.Cells(0).Value.ToString & "," & objRow.Cells(1).Value.ToString & "," & _
-                                objRow.Cells(2).Value.ToString)
+                    PrintLine(x, objRow.Cells(0).Value.ToString & "," & CStr(objRow.Cells(1).Value) & "," & _
+                                CStr(objRow.Cells(2).Value))
 
                 End If
 
