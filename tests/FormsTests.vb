@@ -128,7 +128,10 @@ Public Class FormsTests
         For Each f In forms
             f.Show()
         Next
-        CloseAllForms()
+        ' a form an earlier test left with unsaved changes asks to save them: No
+        Using c As New ModalCloser With {.Answer = Function(f) DialogResult.No}
+            CloseAllForms()
+        End Using
         Assert.All(forms, Sub(f) Assert.True(f.IsDisposed))
     End Sub
 End Class
