@@ -1,7 +1,6 @@
 #Region "Microsoft ® .Net 2.0 Code"
 Imports System.Drawing.Printing
 Imports System.Data.OleDb
-Imports Calibrate.Module1
 Imports System.Drawing
 
 #End Region
