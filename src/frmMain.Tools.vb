@@ -18,9 +18,9 @@ Partial Public Class frmMain
         Dim atmdata() As String
         Dim readvals() As String
         Dim blnStartRead, bln1stVer As Boolean
-        Dim TDistance As Single
-        Dim BaroPressure, TMP As Single
-        Dim HoursAgo As Date
+        Dim Humidity As Single
+        Dim BaroPressure, Temperature As Single
+        Dim DLineTime As Date
         Dim ParsedReading As String = ""
         Dim LastpassThru As Long = 0
         Dim WriteDesc As String = ""
@@ -29,7 +29,7 @@ Partial Public Class frmMain
         Dim Instid As String = Space(4)
         Dim strDate As String = ""
         Dim strTime As String = ""
-        Dim tmp_af As Date
+        Dim ReadingTime As Date
 
         ReDim atmdata(0)
         ReDim readvals(0)
@@ -78,7 +78,7 @@ Partial Public Class frmMain
             If Strings.Left(tra(s), 1) = "D" Then
                 ' D lines hold their timestamp in columns 61-79 and instrument ids in columns 2-5
                 ' or 6-9.
-                HoursAgo = CDate(Mid(tra(s), 61, 19))
+                DLineTime = CDate(Mid(tra(s), 61, 19))
                 If FreeOrInst = "I" Then
                     Instid = Mid(tra(s), 2, 4)
                 Else
@@ -110,7 +110,7 @@ Partial Public Class frmMain
                             If UBound(readvals) > 5 Then
                                 ' First layout: column 1 is a "yyyy-MM-dd HH:mm:ss" timestamp;
                                 ' rows with fewer than 7 fields are not parsed.
-                                tmp_af = Date.ParseExact(readvals(1), "yyyy-MM-dd HH:mm:ss", Nothing)
+                                ReadingTime = Date.ParseExact(readvals(1), "yyyy-MM-dd HH:mm:ss", Nothing)
                             End If
                         End If
                     Else
@@ -127,23 +127,23 @@ Partial Public Class frmMain
                             If UBound(readvals) > 0 Then
                                 ' Second layout: column 1 is a numeric day count passed to
                                 ' DaysToDate.
-                                tmp_af = DaysToDate(Val(readvals(1)))
+                                ReadingTime = DaysToDate(Val(readvals(1)))
                             End If
                         End If
                     End If
                     ' Example: a D line at 10:00:00 matches readings from 10:00:00 up to 10:00:29.
-                    If tmp_af >= HoursAgo And tmp_af < DateAdd("s", MAX_SEARCH, HoursAgo) Then
+                    If ReadingTime >= DLineTime And ReadingTime < DateAdd("s", MAX_SEARCH, DLineTime) Then
                         ' First layout reads columns 2, 4 and 6; the other reads 2, 5 and 8. The
-                        ' value written with the H suffix is the one read into TDistance.
+                        ' value written with the H suffix is the one read into Humidity.
                         If bln1stVer And UBound(readvals) > 5 Then
-                            TMP = Val(readvals(2))
-                            TDistance = Val(readvals(4))
+                            Temperature = Val(readvals(2))
+                            Humidity = Val(readvals(4))
                             BaroPressure = Val(readvals(6))
                             BaroPressure = PSIToMB(BaroPressure) 'changed to mb
 
                         ElseIf UBound(readvals) > 7 Then
-                            TMP = Val(readvals(2))
-                            TDistance = Val(readvals(5))
+                            Temperature = Val(readvals(2))
+                            Humidity = Val(readvals(5))
                             BaroPressure = Val(readvals(8))
                             BaroPressure = PSIToMB(BaroPressure) 'changed to mb
                         End If
@@ -152,10 +152,10 @@ Partial Public Class frmMain
                         Else
                             Instid = Mid(tra(s), 6, 4)
                         End If
-                        strDate = Format(tmp_af, "MM-dd-yyyy")
-                        strTime = Format(tmp_af, "HH:mm:ss")
+                        strDate = Format(ReadingTime, "MM-dd-yyyy")
+                        strTime = Format(ReadingTime, "HH:mm:ss")
                         WriteDesc = Mid(tra(s), 80, 1)
-                        ParsedReading = "W" & Space(3) & Fmt(TMP.ToString, "##0.0") & "C " & Fmt(BaroPressure.ToString, "###0.0") & "MB " & Fmt(TDistance.ToString, "#00") & "H" & Space(20) & Instid & Space(7) & Fmt(InstJSI, "000") & "  " & strDate & " " & strTime & WriteDesc
+                        ParsedReading = "W" & Space(3) & Fmt(Temperature.ToString, "##0.0") & "C " & Fmt(BaroPressure.ToString, "###0.0") & "MB " & Fmt(Humidity.ToString, "#00") & "H" & Space(20) & Instid & Space(7) & Fmt(InstJSI, "000") & "  " & strDate & " " & strTime & WriteDesc
                         ' Appending inside the same element puts the W line directly under its D
                         ' line when the array is written out.
                         tra(s) = tra(s) & vbCrLf & ParsedReading
@@ -223,7 +223,7 @@ bottom:
         Call SaveErrorInfo(Err.Description, "", Me.Name, "frmMain.CheckLoadFiles")
         Exit Sub
     End Sub
-    Private Sub FontToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles mnuFont.Click
+    Private Sub mnuFont_Click(sender As Object, e As EventArgs) Handles mnuFont.Click
         Dim DResult As DialogResult
         Dim FontName As String = ""
         On Error GoTo bottom
@@ -250,7 +250,7 @@ bottom:
         Dim ErrMsg As String = ""
         Dim InstPtr As Integer
         Dim wildinstname As String = ""
-        Dim wildpom As String = ""
+        Dim wildmake As String = ""
         Dim wildmodel As String = ""
         Dim stroutput As String = ""
         Dim WildSer As String = ""
@@ -267,10 +267,10 @@ bottom:
         Else
             Call modTSInterface.GetEquipData(gblIJSI, wildinstname, ErrMsg)
         End If
-        wildpom = Trim(Mid(wildinstname, 4, 8))
+        wildmake = Trim(Mid(wildinstname, 4, 8))
         wildmodel = Trim(Mid(wildinstname, 22, 8))
         ' Only LEICA instruments are queried. Any other maker exits without a message.
-        Select Case wildpom
+        Select Case wildmake
             Case "LEICA"
                 ' Serial settings given as baud, parity, data bits, stop bits.
                 TSParams = "9600,E,7,1"
