@@ -14,13 +14,12 @@ Partial Public Class frmMain
         ' and the decode loop both rely on exactly that count, so all three must change together.
         Dim strConfig(25) As String
         Dim strConfigResults(25) As String
-        Dim strGetConfig As String = ""
+        Dim strPortSettings As String = ""
         Dim intloop As Integer
         Dim intJSI As Integer
         Dim strEquipData As String = ""
-        Dim temp1 As String = ""
-        Dim temp2 As String = ""
-        Dim temp3 As String = ""
+        Dim strMake As String = ""
+        Dim strModel As String = ""
         ' A runtime error anywhere below jumps to Err_Handler. That includes a failure inside the
         ' serial exchange, which would leave the wait cursor set.
         On Error GoTo Err_Handler
@@ -43,11 +42,11 @@ Partial Public Class frmMain
         End If
 
         'Determine the make of the instrument
-        temp1 = Trim(Mid(strEquipData, 4, 8))
-        temp2 = Trim(Mid(strEquipData, 22, 8))
-        Select Case temp1
+        strMake = Trim(Mid(strEquipData, 4, 8))
+        strModel = Trim(Mid(strEquipData, 22, 8))
+        Select Case strMake
             Case "LEICA"
-                strGetConfig = "9600,E,7,1"
+                strPortSettings = "9600,E,7,1"
                 strConfig(0) = "GET/I/WI12" & vbCrLf
                 strConfig(1) = "GET/I/WI13" & vbCrLf
                 strConfig(2) = "GET/I/WI58" & vbCrLf
@@ -89,14 +88,14 @@ Partial Public Class frmMain
 
         ' In the common serial settings format this reads as 9600 baud, even parity, 7 data bits
         ' and 1 stop bit.
-        strGetConfig = "9600,E,7,1"
+        strPortSettings = "9600,E,7,1"
 
         ' The exchange runs on the UI thread, so the wait cursor is the only sign of activity
         ' until it returns.
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor	    	'change cursor
         ' Replies come back in strConfigResults at the same index as their query. A non-empty
         ' strResult means the exchange failed.
-        WildTS(gblComPort, strGetConfig, gblTSTimeOut, strConfig, strConfigResults, strResult)
+        WildTS(gblComPort, strPortSettings, gblTSTimeOut, strConfig, strConfigResults, strResult)
         System.Windows.Forms.Cursor.Current = Cursors.Default 			        'change cursor
 
         If strResult <> "" Then
@@ -364,8 +363,7 @@ Partial Public Class frmMain
             If strResult = "" Then
                 ' Join gives one line per array entry, blank entries included, so the output
                 ' always has 26 lines.
-                temp3 = Join(strConfigResults, vbCrLf)
-                ViewFile(temp3, False, 0, "Configuration", "N", False)
+                ViewFile(Join(strConfigResults, vbCrLf), False, 0, "Configuration", "N", False)
             Else
                 strResult = WildError(strResult)
                 GoTo Err_Handler
