@@ -35,7 +35,7 @@ Partial Public Class frmMain
         Dim Choice As String = vbNullString
         Dim Choices As String = vbNullString
         Dim PreviousSession As String = vbNullString
-        Dim ProjTitle As String = vbNullString
+        Dim UserName As String = vbNullString
 
         SupportFilePath = My.Application.Info.DirectoryPath & "\"
         '*-Sets up Recent Menu - Recently used files
@@ -58,9 +58,9 @@ Partial Public Class frmMain
         mnuAnalyze.Enabled = False
         mnuAdjust.Enabled = False
         mnuTools.Enabled = False
-        ProjTitle = My.User.Name
-        If InStr(ProjTitle, "\") > 0 Then
-            ProjTitle = Mid(ProjTitle, InStrRev(ProjTitle, "\") + 1)
+        UserName = My.User.Name
+        If InStr(UserName, "\") > 0 Then
+            UserName = Mid(UserName, InStrRev(UserName, "\") + 1)
         End If
         currentdate = Now
         sDate = currentdate.ToShortDateString
@@ -96,7 +96,7 @@ Partial Public Class frmMain
 
         ' Prompts at 30 days or more; a setting 45 days old gives 45, which is not below 30.
         If Not DateDiff(DateInterval.Day, prevDate, currentdate) < 30 Then
-            Dim msgLastUpdate As String = "Good " & daynightmsg & " " & ProjTitle & "." & vbCrLf & "It has been a month or more since you last checked for updates." & vbCrLf & "Would you like to check now?"
+            Dim msgLastUpdate As String = "Good " & daynightmsg & " " & UserName & "." & vbCrLf & "It has been a month or more since you last checked for updates." & vbCrLf & "Would you like to check now?"
             answer = MsgBox(msgLastUpdate, MsgBoxStyle.YesNo, My.Application.Info.Title)
             ' This method saves LastUpdate only when the user declines.
             If answer = MsgBoxResult.Yes Then
@@ -149,7 +149,6 @@ Partial Public Class frmMain
         Dim projTitle As String = ""
         Dim COPName As String = ""
         Dim PrevForm As String = ""
-        Dim tempstring As String = ""
 
 
         ' Errors jump to bad, which closes open files and logs the error.
@@ -195,10 +194,9 @@ Partial Public Class frmMain
             End If
         End With
         DesFile = OFD1.FileName 'return filename to other sub.
-        tempstring = Path.GetDirectoryName(DesFile) & "\"
 
 
-        SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", tempstring)
+        SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", Path.GetDirectoryName(DesFile) & "\")
         ' Strips a four-character extension, so "C:\b\line.des" gives "C:\b\line.hdr",
         ' "C:\b\line.inx", "C:\b\line_des.err" and "C:\b\line_poi.csv".
         HdrFile = Strings.Left(DesFile, Len(DesFile) - 4) & ".hdr"
