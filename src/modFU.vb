@@ -311,7 +311,6 @@ errorHandler:
         Dim intJ As Integer
         Dim intDot As Integer = InStrRev(strFileName, ".")
         Dim intFiC As Integer = 1
-        Dim Tutu As String = ""
 
         On Error GoTo errorHandler
         ErrMsg = ""
@@ -677,7 +676,7 @@ errorHandler:
     Public Sub UnixToDOS(ByRef strFilename As String, _
                          ByRef Msg As String)
         Dim strFileCon As String = ""
-        Dim strTextDOS As String = ""
+        Dim strErrMsg As String = ""
         Dim fi As Int16
         Dim fo As Int16
         Dim intLOF As Integer
@@ -691,7 +690,7 @@ errorHandler:
         If My.Computer.FileSystem.FileExists(strFilename) Then
             Dim attr As FileAttributes = File.GetAttributes(strFilename)
             If attr = FileAttributes.ReadOnly Then
-                strTextDOS = strFilename & " is read-only!"
+                strErrMsg = strFilename & " is read-only!"
                 Exit Sub
             End If
         End If
@@ -776,7 +775,7 @@ NextLoop:       '*** comes here if last byte is vbCR
 errorHandler:
         FileClose()
         Msg = Err.Description
-        SaveErrorInfo(Err.Description, strTextDOS, "ModFU", "UnixToDOS")
+        SaveErrorInfo(Err.Description, strErrMsg, "ModFU", "UnixToDOS")
 
     End Sub
 
@@ -1417,7 +1416,7 @@ ErrHandler:
                                ByVal strCboType As String, _
                                ByVal strRegion As String)
         Dim arrLines() As String
-        Dim strCountryFile As String = ""
+        Dim strErrMsg As String = ""
         Dim fi As Int16
         Dim i As Integer
         Dim intLine As Integer
@@ -1438,9 +1437,9 @@ ErrHandler:
         If SupportFilePath = "" Then
             SupportFilePath = My.Application.Info.DirectoryPath & "\"
         End If
-        FTS(SupportFilePath & "Country.dat", strText, strCountryFile)
+        FTS(SupportFilePath & "Country.dat", strText, strErrMsg)
         ' A read failure exits without clearing the list or showing a message.
-        If strCountryFile <> "" Then
+        If strErrMsg <> "" Then
             Exit Sub
         End If
 
@@ -1511,8 +1510,8 @@ ErrHandler:
         cbo.SelectionStart = 0
         Exit Sub
 errorHandler:
-        MsgBox("Unable to load " & strCboType & " combobox" & vbCrLf & strCountryFile)
-        SaveErrorInfo(Err.Description, strCountryFile, "modFU", "LoadComboRegion")
+        MsgBox("Unable to load " & strCboType & " combobox" & vbCrLf & strErrMsg)
+        SaveErrorInfo(Err.Description, strErrMsg, "modFU", "LoadComboRegion")
     End Sub
 
     Public Sub RemPathFromFileArray(ByRef arrFile() As String, _
@@ -1582,7 +1581,7 @@ errorHandler:
     ''' </summary>
     Public Sub AnalyzeFile(ByRef InFile As String, _
                         ByRef OutFile As String)
-        Dim strError As String
+        Dim strCharName As String
         Dim fi As Int16
         Dim fo As Int16
         Dim strChar As String
@@ -1600,85 +1599,85 @@ errorHandler:
             If lngCount Mod 1000 = 0 Then
                 frmMain.PB.Value = lngCount \ 1000
             End If
-            strError = ""
+            strCharName = ""
             intAsc = Asc(strChar)
             Select Case intAsc
                 Case 0
-                    strError = "Null"
+                    strCharName = "Null"
                 Case 1
-                    strError = "SOH"
+                    strCharName = "SOH"
                 Case 2
-                    strError = "SOT"
+                    strCharName = "SOT"
                 Case 3
-                    strError = "EOT"
+                    strCharName = "EOT"
                 Case 6
-                    strError = "ACK"
+                    strCharName = "ACK"
                 Case 7
-                    strError = "Bell"
+                    strCharName = "Bell"
                 Case 8
-                    strError = "Bsp"
+                    strCharName = "Bsp"
                 Case 9
-                    strError = "H Tab"
+                    strCharName = "H Tab"
                 Case 10
-                    strError = "LF"
+                    strCharName = "LF"
                 Case 11
-                    strError = "V Tab"
+                    strCharName = "V Tab"
                 Case 12
-                    strError = "FF"
+                    strCharName = "FF"
                 Case 13
-                    strError = "CR"
+                    strCharName = "CR"
                 Case 14
-                    strError = "Shift out"
+                    strCharName = "Shift out"
                 Case 15
-                    strError = "Shift in"
+                    strCharName = "Shift in"
                 Case 16
-                    strError = "Data link escape"
+                    strCharName = "Data link escape"
                 Case 17
-                    strError = "Device control 1"
+                    strCharName = "Device control 1"
                 Case 18
-                    strError = "Device control 2"
+                    strCharName = "Device control 2"
                 Case 19
-                    strError = "Device control 3"
+                    strCharName = "Device control 3"
                 Case 20
-                    strError = "Device control 4"
+                    strCharName = "Device control 4"
                 Case 21
-                    strError = "NAC"
+                    strCharName = "NAC"
                 Case 22
-                    strError = "Synchronous idic"
+                    strCharName = "Synchronous idic"
                 Case 23
-                    strError = "End of transmission block"
+                    strCharName = "End of transmission block"
                 Case 24
-                    strError = "Cancel"
+                    strCharName = "Cancel"
                 Case 25
-                    strError = "End of medium"
+                    strCharName = "End of medium"
                 Case 26
-                    strError = "Substitute"
+                    strCharName = "Substitute"
                 Case 27
-                    strError = "Escape"
+                    strCharName = "Escape"
                 Case 28
-                    strError = "File separator"
+                    strCharName = "File separator"
                 Case 29
-                    strError = "Group separator"
+                    strCharName = "Group separator"
                 Case 30
-                    strError = "Record separator"
+                    strCharName = "Record separator"
                 Case 31
-                    strError = "Unit separator"
+                    strCharName = "Unit separator"
                 Case 32 To 125
-                    strError = strChar
+                    strCharName = strChar
                 Case 127
-                    strError = "Delete"
+                    strCharName = "Delete"
                 Case 128 To 175
-                    strError = "Extended ASCII character"
+                    strCharName = "Extended ASCII character"
                 Case 176
-                    strError = "Degree symbol"
+                    strCharName = "Degree symbol"
                 Case 177 To 255
-                    strError = "Extended ASCII character"
+                    strCharName = "Extended ASCII character"
                 Case Else
-                    strError = "Other"
+                    strCharName = "Other"
             End Select
-            If strError <> "" Then
+            If strCharName <> "" Then
                 Print(fo, lngCount)
-                Print(fo, TAB(14), strError)
+                Print(fo, TAB(14), strCharName)
                 PrintLine(fo, TAB(40), intAsc)
             End If
         Loop
@@ -1761,7 +1760,7 @@ errorHandler:
         Dim arrLines() As String
         Dim intLastLine As Integer
         Dim intLine As Integer
-        Dim strFileCon As String = ""
+        Dim strErrMsg As String = ""
         Dim frmNew As New frmEdit
         Dim intFontSize As Integer = Val(GetSetting(My.Application.Info.Title, "Settings", "Font Size", "10"))
         Dim intWidth As Integer
@@ -1787,8 +1786,8 @@ errorHandler:
                 frmNew.EditFileName = FName
                 frmNew.Tag = FName
                 frmNew.Text = strCaption
-                FTS(FName, strIn, strFileCon)
-                If strFileCon <> "" Then
+                FTS(FName, strIn, strErrMsg)
+                If strErrMsg <> "" Then
                     Exit Sub
                 End If
                 If InStr(strIn, vbCrLf) > 0 Then
@@ -1799,7 +1798,7 @@ errorHandler:
                     frmNew.blnUnix = True
                 End If
             Else
-                strFileCon = "File not found!"
+                strErrMsg = "File not found!"
                 Exit Sub
             End If
         Else                                        '*** we are using text variable instead
@@ -1881,8 +1880,8 @@ errorHandler:
         Exit Sub
 errorHandler:
         FileClose()
-        MsgBox(strFileCon & vbCrLf & Err.Description, , "View File")
-        SaveErrorInfo(Err.Description, strFileCon, "modFU", "ViewFile")
+        MsgBox(strErrMsg & vbCrLf & Err.Description, , "View File")
+        SaveErrorInfo(Err.Description, strErrMsg, "modFU", "ViewFile")
     End Sub
 
     ''' <summary>
