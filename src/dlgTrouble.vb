@@ -12,10 +12,10 @@ Public Class dlgTrouble
         Dim IFile As Integer
         Dim VersionInfo As String = ""
         Dim Email As String = txtEmail.Text
-        Dim ServerDir As String = ""
+        Dim ServerAddress As String = ""
         Dim ServerFileName As String = ""
         Dim LastFolder As String = ""
-        Dim str1 As String = ""
+        Dim strResponse As String = ""
         Dim FormsLoaded As String = GetFormsLoaded()
         Dim FormsVisible As String = GetFormsVisible()
         Dim strError As String = ""
@@ -48,7 +48,7 @@ Public Class dlgTrouble
 
         Email = txtEmail.Text
         If Email = "" Then
-            ' The placeholder is used for the report and as the FTP password but is not saved, so
+            ' This address is used for the report and as the FTP password but is not saved, so
             ' a blank address stays blank next time.
             Email = "DSWorldUser@survey.example"
         Else
@@ -76,8 +76,8 @@ Public Class dlgTrouble
                     Application.DoEvents()
                     ' Each server name gets a month-day-hour-minute-second prefix; two files with
                     ' the same name sent within the same second get the same server name.
-                    ServerDir = "ftp://ftp.survey.example/incoming/reports/" & Format(Now(), "MMdd-HHmmss") & "-" & ServerFileName
-                    FtpUpldFile("anonymous", Email, ServerDir, ServerFileName, str1, ErrMessageTotal)
+                    ServerAddress = "ftp://ftp.survey.example/incoming/reports/" & Format(Now(), "MMdd-HHmmss") & "-" & ServerFileName
+                    FtpUpldFile("anonymous", Email, ServerAddress, ServerFileName, strResponse, ErrMessageTotal)
                     ' The first failed upload stops the rest, and no report is sent.
                     If ErrMessageTotal <> "" Then GoTo Err_Handler
                     Application.DoEvents()
@@ -121,8 +121,8 @@ Public Class dlgTrouble
         DelayStart = DateAndTime.Timer
         Do While DateAndTime.Timer - DelayStart < 0.2
         Loop
-        ServerDir = "ftp://ftp.survey.example/incoming/reports/" & Format(Now(), "MMdd-HHmmss") & "-" & ServerFileName
-        FtpUpldFile("anonymous", Email, ServerDir, ServerFileName, str1, ErrMessageTotal)
+        ServerAddress = "ftp://ftp.survey.example/incoming/reports/" & Format(Now(), "MMdd-HHmmss") & "-" & ServerFileName
+        FtpUpldFile("anonymous", Email, ServerAddress, ServerFileName, strResponse, ErrMessageTotal)
         If ErrMessageTotal <> "" Then GoTo Err_Handler
 
         ' trouble.txt is a relative name, so it resolves against the current directory, which the

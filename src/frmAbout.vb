@@ -12,10 +12,10 @@ Friend Class frmAbout
         Dim I As Integer
         Dim Desc As String = "Computer Information: " & vbCrLf
         Dim Info As String = "Serial Ports: "
-        Dim temp As String
-        For Each temp In My.Computer.Ports.SerialPortNames
-            Info = Info & temp & " "
-        Next temp
+        Dim PortName As String
+        For Each PortName In My.Computer.Ports.SerialPortNames
+            Info = Info & PortName & " "
+        Next PortName
 
         Dim IPAddress As String = ""
         Dim host As Net.IPHostEntry = Net.Dns.GetHostEntry(Net.Dns.GetHostName())
@@ -132,7 +132,7 @@ Friend Class frmAbout
     End Sub
 
     Private Sub btnClearReg_Click(sender As Object, e As System.EventArgs) Handles btnClearReg.Click
-        On Error GoTo L0
+        On Error GoTo Err_Handler
         Dim strMsg As String
         Dim msgVal As MsgBoxResult
 
@@ -144,14 +144,14 @@ Friend Class frmAbout
         msgVal = MsgBox(strMsg, MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "Clear Program Registry Settings")
         If msgVal = MsgBoxResult.No Then Exit Sub
 
-        ' If the key is absent, DeleteSubKeyTree raises an error, which L0 reports and logs.
+        ' If the key is absent, DeleteSubKeyTree raises an error, which Err_Handler reports and logs.
         My.Computer.Registry.CurrentUser.DeleteSubKeyTree("Software\VB and VBA Program Settings\" & My.Application.Info.Title)
 
         dlgSplashMsg.lblMsg.Text = "Done!"
         dlgSplashMsg.Show()
-        ' This exit keeps the success path from falling into the L0 handler.
+        ' This exit keeps the success path from falling into Err_Handler.
         Exit Sub
-L0: MsgBox(Err.Description)
+Err_Handler: MsgBox(Err.Description)
         SaveErrorInfo(Err.Description, "", Me.Name, "btnClearReg.Click")
     End Sub
 
