@@ -593,7 +593,7 @@ errorHandler:
                 If EOF(fi) Then
                     Exit Do
                 End If
-                If Buff = Chr(13) Then      'remove CR
+                If Buff = vbCr Then      'remove CR
                     j = j + 1
                 Else
                     FilePut(fi2, Buff)
@@ -718,11 +718,11 @@ errorHandler:
                 End If
                 ' Every LF becomes CRLF and existing CRs are dropped, so "a" CRLF "b" LF "c" CR
                 ' becomes "a" CRLF "b" CRLF "c".
-                If Buff = Chr(10) Then
-                    Buff = Chr(13) & Buff
+                If Buff = vbLf Then
+                    Buff = vbCr & Buff
                     FilePut(fo, Buff)
                     j = j + 1
-                ElseIf Buff = Chr(13) Then
+                ElseIf Buff = vbCr Then
                     'do nothing
                 Else
                     FilePut(fo, Buff)
