@@ -13,7 +13,7 @@ Partial Public Class frmMain
         Dim tra() As String
         Dim ErrMsg As String = ""
         Dim InstFile As String = ""
-        Dim Temp As String = ""
+        Dim FileType As String = ""
         Dim s, t As Long
         Dim atmdata() As String
         Dim readvals() As String
@@ -45,7 +45,7 @@ Partial Public Class frmMain
             MsgBox("Traverse file not found!")
             Exit Sub
         End If
-        Call FTA(TraFileName, tra, Temp, ErrMsg, False)
+        Call FTA(TraFileName, tra, FileType, ErrMsg, False)
         If ErrMsg <> "" Then GoTo bottom
         With OFD1
             .Title = "Import Atmospheric Data"
@@ -72,7 +72,7 @@ Partial Public Class frmMain
             FreeOrInst = InputBox("Enter location of datalogger (I for instrument, R for reflector:", "Input Datalogger Data", "I")
         End If
 
-        Call FTA(InstFile, atmdata, Temp, ErrMsg, False)
+        Call FTA(InstFile, atmdata, FileType, ErrMsg, False)
         If ErrMsg <> "" Then GoTo bottom
         For s = LBound(tra) To UBound(tra)
             If Strings.Left(tra(s), 1) = "D" Then
@@ -167,7 +167,7 @@ Partial Public Class frmMain
                 Next t
             End If
         Next s
-        Call ATF(TraFileName, tra, Temp, ErrMsg, 0)
+        Call ATF(TraFileName, tra, FileType, ErrMsg, 0)
         If ErrMsg <> "" Then GoTo bottom
         MsgBox("Import complete!")
         Exit Sub
@@ -184,12 +184,12 @@ bottom:
     Public Sub CheckLoadFiles(ByRef ErrMsg As String)
         Dim ff(0) As String
         Dim s As Short
-        Dim strLine As String = ""
+        Dim strFileType As String = ""
         Dim KeyWord As String = ""
         Dim Value As String = ""
         On Error GoTo bottom
 
-        Call FTA(My.Application.Info.DirectoryPath & "\Calibrate.ini", ff, strLine, ErrMsg, False)
+        Call FTA(My.Application.Info.DirectoryPath & "\Calibrate.ini", ff, strFileType, ErrMsg, False)
 
         For s = LBound(ff) To UBound(ff)
             Dim eq As Short = InStr(1, ff(s), "=")
