@@ -8,24 +8,24 @@ Partial Public Class frmMain
 	Inherits System.Windows.Forms.Form
 	
     Private Sub CreateAnAdjustmentFileToolStripMenuItem_Click(sender As Object, e As EventArgs)
-        Dim LN(999) As String
+        Dim InstRecs(999) As String
         Dim P1, P2, PCount As Short
-        Dim Ln2(9999) As Short
+        Dim StaIndex(9999) As Short
         Dim DATFile, LCode, PC As Short
         Dim PI, PLa As Single
-        Dim PObs2 As String
-        Dim RFile(), SP, FNew As String
+        Dim TDesig As String
+        Dim RFile(), strErr, FNew As String
         Dim BDesLen As Short
         Dim TDr As Single
         Dim AnsBut As MsgBoxResult
         Dim TPinNum, PFrDes, PToDes As Short
         Dim TLat, TLong, TOHt, tsta, TGHt, TPCS, THO As String
-        Dim tmp2 As String
-        Dim tmp3 As String
-        Dim tzn As String
-        Dim twettemp As Single
-        Dim tpress As Single
-        Dim tpressure As Single
+        Dim strConst As String
+        Dim strWRec As String
+        Dim strJobRec As String
+        Dim tTemp As Single
+        Dim tHumid As Single
+        Dim tWetTemp As Single
         Dim PLn, NumPnts As Short
 
         ' The same record length opens the description file and divides its size into records.
@@ -34,9 +34,9 @@ Partial Public Class frmMain
         On Error GoTo ErrorHandler
 
         ReDim RFile(0)
-        FTA(TraFileName, RFile, FNew, SP, False)
-        ' A non-empty SP jumps to the handler, which shows SP with the error.
-        If SP <> "" Then GoTo ErrorHandler
+        FTA(TraFileName, RFile, FNew, strErr, False)
+        ' A non-empty strErr jumps to the handler, which shows strErr with the error.
+        If strErr <> "" Then GoTo ErrorHandler
         'trap for no tra file; error trap exits but then need to test for no tra
         If VB.Right(LCase(TraFileName), 4) = ".tra" Then
             FNew = Replace(LCase(TraFileName), ".tra", ".dat")
@@ -58,10 +58,10 @@ Partial Public Class frmMain
         DATFile = FreeFile()
         FileOpen(DATFile, FNew, OpenMode.Output, OpenAccess.Write, OpenShare.Shared)
 
-        ReadTravFile(SP, tzn)
+        ReadTravFile(strErr, strJobRec)
 
         Print(DATFile, " ")
-        Print(DATFile, Mid(tzn, 3, 20))
+        Print(DATFile, Mid(strJobRec, 3, 20))
         Print(DATFile, gblCounty)
         PrintLine(DATFile, TAB(42), gblState)
 
@@ -80,9 +80,9 @@ Partial Public Class frmMain
                 FileGet(LCode, Desc, PC)
                 PCount = PCount + 1
                 '12/7/06 was '1' - Start point; should be 2.
-                Ln2(Val(Desc.SSNum)) = PCount
+                StaIndex(Val(Desc.SSNum)) = PCount
 
-                PObs2 = Trim(RemNull(Desc.Designation))
+                TDesig = Trim(RemNull(Desc.Designation))
                 TLat = RemNull(Desc.Latitude)
                 ' Drops the seventh character, so 6 plus 5 characters fill the 11 columns between
                 ' tab 37 and tab 48.
@@ -100,7 +100,7 @@ Partial Public Class frmMain
                 TPCS = Trim(RemNull(Desc.SPCSZone1))
                 THO = Trim(RemNull(Desc.HOrder))
                 Print(DATFile, TAB(2), tsta)
-                Print(DATFile, TAB(7), PObs2)
+                Print(DATFile, TAB(7), TDesig)
                 Print(DATFile, TAB(37), TLat)
                 Print(DATFile, TAB(48), TLong)
                 Print(DATFile, TAB(60), TOHt)
@@ -113,36 +113,36 @@ Partial Public Class frmMain
             PrintLine(DATFile, "")
         End If
 
-        ' This first pass must finish before the D pass, because D lines read LN by pin number.
-        ' The pin is a 3-digit field, so it always fits in LN(0 to 999).
+        ' This first pass must finish before the D pass, because D lines read InstRecs by pin number.
+        ' The pin is a 3-digit field, so it always fits in InstRecs(0 to 999).
         For PC = LBound(RFile) To UBound(RFile)
             Select Case VB.Left(RFile(PC), 1)
                 Case "I"
                     TPinNum = Val(Mid(RFile(PC), 46, 3))
-                    LN(TPinNum) = RFile(PC)
-                    PLn = Val(Mid(LN(TPinNum), 50, 3))
+                    InstRecs(TPinNum) = RFile(PC)
+                    PLn = Val(Mid(InstRecs(TPinNum), 50, 3))
                     ' A code outside these ranges, such as 1 to 419 or 900 and up, writes no point
-                    ' line. LN still keeps the record for later lookups.
+                    ' line. InstRecs still keeps the record for later lookups.
                     Select Case (PLn)
                         Case 0   'Computed
                             Print(DATFile, "R99")
-                            Print(DATFile, Mid(LN(TPinNum), 31, 6))
-                            PrintLine(DATFile, TAB(15), Mid(LN(TPinNum), 3, 27))
+                            Print(DATFile, Mid(InstRecs(TPinNum), 31, 6))
+                            PrintLine(DATFile, TAB(15), Mid(InstRecs(TPinNum), 3, 27))
                         'GPS w Ortho Ht
                         Case 420 To 423
                             Print(DATFile, "R90")
-                            Print(DATFile, Mid(LN(TPinNum), 31, 6))
-                            PrintLine(DATFile, TAB(15), Mid(LN(TPinNum), 3, 27))
+                            Print(DATFile, Mid(InstRecs(TPinNum), 31, 6))
+                            PrintLine(DATFile, TAB(15), Mid(InstRecs(TPinNum), 3, 27))
                         'GPS Ellipsoid Height Only
                         Case 440 To 443
                             Print(DATFile, "R92")
-                            Print(DATFile, Mid(LN(TPinNum), 31, 6))
-                            PrintLine(DATFile, TAB(15), Mid(LN(TPinNum), 3, 27))
+                            Print(DATFile, Mid(InstRecs(TPinNum), 31, 6))
+                            PrintLine(DATFile, TAB(15), Mid(InstRecs(TPinNum), 3, 27))
                         Case 500 To 899 '500-899 Other
                             Print(DATFile, "P00")
-                            Print(DATFile, Mid(LN(TPinNum), 31, 6))
+                            Print(DATFile, Mid(InstRecs(TPinNum), 31, 6))
                             Print(DATFile, TAB(11), "0")
-                            PrintLine(DATFile, TAB(15), Mid(LN(TPinNum), 3, 27))
+                            PrintLine(DATFile, TAB(15), Mid(InstRecs(TPinNum), 3, 27))
                     End Select
             End Select
         Next
@@ -157,8 +157,8 @@ Partial Public Class frmMain
 
                     ' P1, P2, PLa and PI come from the latest H record above this line. Before any
                     ' H record they are zero.
-                    Print(DATFile, Ln2(P1).ToString("00"))
-                    Print(DATFile, Ln2(P2).ToString("00"))
+                    Print(DATFile, StaIndex(P1).ToString("00"))
+                    Print(DATFile, StaIndex(P2).ToString("00"))
                     Print(DATFile, Mid(RFile(PC), 61, 2)) 'degree
                     Print(DATFile, Mid(RFile(PC), 64, 2)) 'min
                     Print(DATFile, Mid(RFile(PC), 69, 2)) 'sec
@@ -168,20 +168,20 @@ Partial Public Class frmMain
                     ' instead.
                     If Mid(RFile(PC), 40, 1) <> "T" Then
                         Print(DATFile, "00")
-                        Print(DATFile, Mid(LN(PFrDes), 31, 6))
-                        Print(DATFile, TAB(25), Mid(LN(PFrDes), 93, 4))
+                        Print(DATFile, Mid(InstRecs(PFrDes), 31, 6))
+                        Print(DATFile, TAB(25), Mid(InstRecs(PFrDes), 93, 4))
                         Print(DATFile, TAB(35), Fmt(PLa, "0.000"))
                         Print(DATFile, TAB(40), "00")
-                        Print(DATFile, TAB(42), Mid(LN(PToDes), 31, 6))
-                        TDr = Val(Mid(LN(PToDes), 90, 7))
-                        tmp2 = Fmt(TDr, "#0.0000")
+                        Print(DATFile, TAB(42), Mid(InstRecs(PToDes), 31, 6))
+                        TDr = Val(Mid(InstRecs(PToDes), 90, 7))
+                        strConst = Fmt(TDr, "#0.0000")
                         ' The decimal point is implied, so 12.5 becomes 12.5000 and is written as
                         ' 125000.
-                        tmp2 = Replace(tmp2, ".", "")
-                        Print(DATFile, TAB(48), tmp2)
+                        strConst = Replace(strConst, ".", "")
+                        Print(DATFile, TAB(48), strConst)
                         Print(DATFile, TAB(60), Fmt(PI, "0.000"))
                     Else
-                        PLn = Val(Mid(LN(PFrDes), 50, 3))
+                        PLn = Val(Mid(InstRecs(PFrDes), 50, 3))
                         Select Case PLn
                             Case 420 To 423
                                 Print(DATFile, "90")
@@ -190,29 +190,29 @@ Partial Public Class frmMain
                             Case Else
                                 Print(DATFile, "00")
                         End Select
-                        Print(DATFile, Mid(LN(PFrDes), 31, 6))
+                        Print(DATFile, Mid(InstRecs(PFrDes), 31, 6))
                     End If
                     Print(DATFile, Mid(RFile(PC), 11, 9))
                     Select Case Mid(RFile(PC), 40, 1)
                         Case " ", "U" 'compass mode
                             Print(DATFile, TAB(74), " ")
                             PrintLine(DATFile, TAB(80), "1")
-                            Print(DATFile, Ln2(P1).ToString("00"))
-                            Print(DATFile, Ln2(P2).ToString("00"))
-                            Print(DATFile, Mid(tmp3, 61, 2)) 'degree
-                            Print(DATFile, Mid(tmp3, 64, 2)) 'min
-                            Print(DATFile, Mid(tmp3, 69, 2)) 'sec
-                            Print(DATFile, Mid(tmp3, 72, 2)) 'reverse deg
-                            Print(DATFile, Mid(tmp3, 75, 2)) 'reverse min 
-                            Print(DATFile, TAB(15), twettemp.ToString("#0.0"))
+                            Print(DATFile, StaIndex(P1).ToString("00"))
+                            Print(DATFile, StaIndex(P2).ToString("00"))
+                            Print(DATFile, Mid(strWRec, 61, 2)) 'degree
+                            Print(DATFile, Mid(strWRec, 64, 2)) 'min
+                            Print(DATFile, Mid(strWRec, 69, 2)) 'sec
+                            Print(DATFile, Mid(strWRec, 72, 2)) 'reverse deg
+                            Print(DATFile, Mid(strWRec, 75, 2)) 'reverse min 
+                            Print(DATFile, TAB(15), tTemp.ToString("#0.0"))
                             Print(DATFile, TAB(20), "C")
-                            Print(DATFile, TAB(21), twettemp.ToString("#0.0"))
+                            Print(DATFile, TAB(21), tTemp.ToString("#0.0"))
                             Print(DATFile, TAB(26), "C")
-                            Print(DATFile, TAB(33), Mid(tmp3, 12, 6))
+                            Print(DATFile, TAB(33), Mid(strWRec, 12, 6))
                             ' Any unit other than IN, MB or MM leaves column 52 blank.
-                            If Mid(tmp3, 18, 2) = "IN" Or Mid(tmp3, 18, 2) = "MB" Then
+                            If Mid(strWRec, 18, 2) = "IN" Or Mid(strWRec, 18, 2) = "MB" Then
                                 Print(DATFile, TAB(52), " ")
-                            ElseIf Mid(tmp3, 18, 2) = "MM" Then
+                            ElseIf Mid(strWRec, 18, 2) = "MM" Then
                                 Print(DATFile, TAB(52), "M")
                             End If
                             PrintLine(DATFile, TAB(80), "2")
@@ -241,12 +241,12 @@ Partial Public Class frmMain
                     PLa = Val(Mid(RFile(PC), 11, 8)) + Val(Mid(RFile(PC), 28, 7))
                     PI = Val(Mid(RFile(PC), 20, 8)) + Val(Mid(RFile(PC), 35, 7))
                 Case "W"
-                    tmp3 = RFile(PC)
-                    twettemp = Val(Mid(tmp3, 5, 5))
+                    strWRec = RFile(PC)
+                    tTemp = Val(Mid(strWRec, 5, 5))
                     'convert if in Fahrenheit
-                    If Mid(tmp3, 10, 1) = "F" Then twettemp = FtoC(twettemp)
-                    tpress = Val(Mid(tmp3, 21, 3))
-                    tpressure = TWet(twettemp, tpress)
+                    If Mid(strWRec, 10, 1) = "F" Then tTemp = FtoC(tTemp)
+                    tHumid = Val(Mid(strWRec, 21, 3))
+                    tWetTemp = TWet(tTemp, tHumid)
             End Select
         Next
         PrintLine(DATFile, "")
@@ -257,7 +257,7 @@ ErrorHandler:
         ' FileClose with no argument closes every open file, including the description file if the
         ' error came mid-loop.
         FileClose()
-        MsgBox(Err.Description & vbCrLf & SP)
-        SaveErrorInfo((Err.Description), SP, Name, "frmMain.CreateAnAdjustmentFileToolStripMenuItem.Click")
+        MsgBox(Err.Description & vbCrLf & strErr)
+        SaveErrorInfo((Err.Description), strErr, Name, "frmMain.CreateAnAdjustmentFileToolStripMenuItem.Click")
     End Sub
 End Class
