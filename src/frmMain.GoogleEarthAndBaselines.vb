@@ -5,21 +5,21 @@ Partial Public Class frmMain
 
     Private Sub mnuViewGE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewGE.Click
         Dim FrState() As String, StLimit As String, EndLimit As String, p As Short
-        Dim lastSSN As Short, strError As String, SsPtNum As Short, Q As Short, RecSave As Short
+        Dim FromSSN As Short, strError As String, ToSSN As Short, Q As Short, RecSave As Short
         Dim TotRecs As Integer, RecsIndex As Short, NMProj As String, LastRec As Short
         Dim SaveRecNum As Short, RsLatDeg As Double, RsLonDeg As Double, NSFlag As String
         Dim i As Short, EWFlag As String, GEKMLFileName As String, TraverseLine As String, LineVals() As String
         Dim NMFrom() As String
         Dim TravConBegDes() As String
         Dim FrComb() As String, MaxComb As Integer, TrNum As String, TravName As String, TotalTravs As Double
-        Dim Des() As String, StartPt As Double, EndPt As Double, TNum As Integer, TrFromDes() As String
+        Dim Des() As String, StartPt As Double, EndPt As Double, RecLen As Integer, TrFromDes() As String
         Dim TrFrom() As Integer, TrTo() As Integer
         Dim LatArr(9999) As Double, LonArr(9999) As Double
         Dim SSNum(9999) As String
         Dim NMNum As String
-        Dim TestStr As String
+        Dim strVMNums As String
 
-        On Error GoTo L1
+        On Error GoTo ErrHandler
 
         ReDim NMFrom(5)
         ReDim TravConBegDes(0)
@@ -38,10 +38,10 @@ Partial Public Class frmMain
         If NSFlag = "S" Then LatArr(0) = -LatArr(0)      'South Latitude
         If EWFlag = "W" Then LonArr(0) = -LonArr(0)      'West Longitude
 
-        TNum = Len(Desc)
+        RecLen = Len(Desc)
         ' Record count is file size over record size, e.g. 51200 / 512 gives 100 records, so
         ' LastRec is 99.
-        TotRecs = FileLen(DesFile) / TNum
+        TotRecs = FileLen(DesFile) / RecLen
         LastRec = TotRecs - 1
 
         PB.Value = 0
@@ -49,7 +49,7 @@ Partial Public Class frmMain
         sbStatusBar.Items(0).Text = "Creating .kml file"
         System.Windows.Forms.Application.DoEvents()
 
-        ' This Do runs once. Success leaves through Exit Sub, while Exit Do drops into L1 so the
+        ' This Do runs once. Success leaves through Exit Sub, while Exit Do drops into ErrHandler so the
         ' error gets reported.
         Do 'Create a .kml type file
 
@@ -82,28 +82,28 @@ Partial Public Class frmMain
                         ' both ends.
                         SSNum(RecsIndex) = Trim(Desc.Designation)
                         If Trim(Desc.Latitude) <> "" And Trim(Desc.Longitude) <> "" Then
-                            TestStr = ""
+                            strVMNums = ""
                             ' Non-blank VM numbers are joined with spaces. If VMNum is blank but a
                             ' later one is not, a leading space remains.
                             Select Case Trim(Desc.VMNum)
                                 Case Is <> ""
-                                    TestStr = Trim(Desc.VMNum)
+                                    strVMNums = Trim(Desc.VMNum)
                             End Select
                             Select Case Trim(Desc.VMNum2)
                                 Case Is <> ""
-                                    TestStr = TestStr + " " + Trim(Desc.VMNum2)
+                                    strVMNums = strVMNums + " " + Trim(Desc.VMNum2)
                             End Select
                             Select Case Trim(Desc.VMNum3)
                                 Case Is <> ""
-                                    TestStr = TestStr + " " + Trim(Desc.VMNum3)
+                                    strVMNums = strVMNums + " " + Trim(Desc.VMNum3)
                             End Select
                             Select Case Trim(Desc.VMNum4)
                                 Case Is <> ""
-                                    TestStr = TestStr + " " + Trim(Desc.VMNum4)
+                                    strVMNums = strVMNums + " " + Trim(Desc.VMNum4)
                             End Select
-                            Call GooglePlacePt(q, Trim(Desc.Designation), Trim(Desc.PID), Trim(Desc.Designation), Desc.Hemi1, Desc.Latitude, Desc.Hemi2, Desc.Longitude, Trim(Desc.OHt), Desc.HOrder, Desc.VOrder, Trim(Desc.VSource), "Both", NMNum, NMFrom, Trim(Desc.SurfMkr), Trim(Desc.SurfSet), Trim(Desc.Stamping), Trim(Desc.StabOver), Trim(Desc.Condition), "", NMProj, TestStr, strError)
+                            Call GooglePlacePt(q, Trim(Desc.Designation), Trim(Desc.PID), Trim(Desc.Designation), Desc.Hemi1, Desc.Latitude, Desc.Hemi2, Desc.Longitude, Trim(Desc.OHt), Desc.HOrder, Desc.VOrder, Trim(Desc.VSource), "Both", NMNum, NMFrom, Trim(Desc.SurfMkr), Trim(Desc.SurfSet), Trim(Desc.Stamping), Trim(Desc.StabOver), Trim(Desc.Condition), "", NMProj, strVMNums, strError)
                             If strError <> "" Then
-                                GoTo L1
+                                GoTo ErrHandler
                             End If
                         End If
                     End If
@@ -116,7 +116,7 @@ Partial Public Class frmMain
             If strError <> "" Then Exit Do
 
             Call RemBlanksInArray(TravConBegDes, TrFromDes, strError)
-            If strError <> "" Then GoTo L1
+            If strError <> "" Then GoTo ErrHandler
 
             For i = LBound(TrFromDes) To UBound(TrFromDes)
                 ' Only connections starting with "D" or "A" are drawn.
@@ -125,11 +125,11 @@ Partial Public Class frmMain
 
                         ' Characters 2-5 are the from station number and 6-9 the to station
                         ' number, e.g. "D00120045" plots 12 to 45.
-                        lastSSN = Val(Mid(TrFromDes(i), 2, 4))
-                        SsPtNum = Val(Mid(TrFromDes(i), 6, 4))
+                        FromSSN = Val(Mid(TrFromDes(i), 2, 4))
+                        ToSSN = Val(Mid(TrFromDes(i), 6, 4))
                         ' Only element 0 was sign-adjusted above, so the longitudes here are
                         ' negated as they are passed.
-                        Call GooglePlotLine(q, SSNum(lastSSN) + " - " + SSNum(SsPtNum), LatArr(lastSSN), -LonArr(lastSSN), LatArr(SsPtNum), -LonArr(SsPtNum), "WhtLin", strError, False)
+                        Call GooglePlotLine(q, SSNum(FromSSN) + " - " + SSNum(ToSSN), LatArr(FromSSN), -LonArr(FromSSN), LatArr(ToSSN), -LonArr(ToSSN), "WhtLin", strError, False)
                 End Select
             Next i
 
@@ -162,7 +162,7 @@ Partial Public Class frmMain
             Exit Sub
         Loop
 
-L1:
+ErrHandler:
         ' The .kml file is closed so that the next export can open it again.
         If q > 0 Then FileClose(q)
         ' After Exit Do Err.Description is empty, so only strError shows.
@@ -173,10 +173,10 @@ L1:
     Private Sub mnuViewPubCBLData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuViewPubCBLData.Click
         'Displays the published calibration data for the designation file for the state identified in the designation file.
 
-        Dim strError As String, RecsIndex As Short, StAbbrev As String, GetNGSCB As String, FileContent As String
+        Dim strError As String, RecsIndex As Short, StAbbrev As String, strCBLUrl As String, FileContent As String
         Dim LineCounter As Short, FileTitle As String, i As Integer
 
-        On Error GoTo L1
+        On Error GoTo ErrHandler
         ' The state is taken from record 0.
         Call ReadRecord(DesFile, RecsIndex, 0)
         StAbbrev = Desc.State
@@ -187,9 +187,9 @@ L1:
         ' A cancelled or blank InputBox returns an empty string, so nothing is downloaded.
         If Trim(RemNull(StAbbrev)) <> "" Then
             ' The state is lowercased in the address, e.g. "TX" requests ".../BASELINES/tx".
-            GetNGSCB = BaseUrl + "/CBLINES/BASELINES/" + LCase(StAbbrev)
-            Call GetIntData(GetNGSCB, FileContent, gblTimeOut, 3, strError)
-            If strError <> "" Then GoTo L1
+            strCBLUrl = BaseUrl + "/CBLINES/BASELINES/" + LCase(StAbbrev)
+            Call GetIntData(strCBLUrl, FileContent, gblTimeOut, 3, strError)
+            If strError <> "" Then GoTo ErrHandler
 
             ' LF-only text is converted to CRLF for display. Text already holding CR is left as
             ' is.
@@ -198,7 +198,7 @@ L1:
         End If
         Exit Sub
 
-L1:
+ErrHandler:
         PB.Visible = False
         ' FileClose with no argument closes every open file.
         FileClose()
