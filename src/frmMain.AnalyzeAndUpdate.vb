@@ -9,10 +9,10 @@ Partial Public Class frmMain
         ' ** Analyze observations to a specific instrument
         ' ******************************************************************
 
-        Dim F(9999) As String
+        Dim arrDesig(9999) As String
         Dim FT() As String
-        Dim FLine(9999) As Double
-        Dim StrLine(999) As String
+        Dim arrElev(9999) As Double
+        Dim arrInst(999) As String
         Dim intJSI As Integer
         Dim sngFixedError As Single
         Dim sngDy As Single
@@ -21,23 +21,23 @@ Partial Public Class frmMain
         Dim sngT, sngDF, sngMeanDiff, sngTConst As Double
         Dim sngCn(210) As Double
         Dim strMsg As String = ""
-        Dim strInstl As String = ""
+        Dim strFileType As String = ""
         Dim strSpec As String = ""
         Dim y, w, x, intObs As Short
         Dim lngSum2, lngSumresid, lngSumtotresid, lngTotsq As Double
-        Dim strSquareLine As String = ""
-        Dim strTrainstl As String = ""
+        Dim strErrRpt As String = ""
+        Dim strBLDesig As String = ""
         Dim strSepChar As String = ""
         Dim Iend As Short
-        Dim intCaltype As Short = -999
+        Dim intPPMError As Short = -999
         Dim strOutFile As String = ""
         Dim strInstName As String = ""
-        Dim TraDist, StatPubDist As Double
+        Dim SlopeDist, HorzDist As Double
         Dim sngVarinst, sngCdy, sngCorr, sngSlopeErr, sngConstErr, sngSlopeDistErr, FVar As Double
         Dim strPublineinst As String = ""
         Dim strfile As String = ""
         Dim PubLine(0) As String
-        Dim Square(0) As String
+        Dim arrTraFile(0) As String
 
         On Error GoTo Err_Sb
 
@@ -126,17 +126,17 @@ Partial Public Class frmMain
 
         intJSI = Val(InputBox("Enter Instrument JSI" & vbCrLf & "or blank for all instruments", "Adjust"))
 
-        FTA(strfile, PubLine, strInstl, strMsg, False)
+        FTA(strfile, PubLine, strFileType, strMsg, False)
 
         If strMsg <> "" Then GoTo Err_Sb
 
-        FTA(TraFileName, Square, strInstl, strMsg, False)
+        FTA(TraFileName, arrTraFile, strFileType, strMsg, False)
 
         If strMsg <> "" Then GoTo Err_Sb
 
-        CorrectSlopeDist(Square, StrLine, F, FLine, intJSI, strTrainstl, strSquareLine)
+        CorrectSlopeDist(arrTraFile, arrInst, arrDesig, arrElev, intJSI, strBLDesig, strErrRpt)
 
-        If strSquareLine <> "" Then GoTo Err_Sb
+        If strErrRpt <> "" Then GoTo Err_Sb
 
         For y = LBound(PubLine) To UBound(PubLine)
 
@@ -171,9 +171,9 @@ Partial Public Class frmMain
                     StaK(w) = Val(FT(0))
                     StaL(w) = Val(FT(1))
                     PubDist(w) = Val(FT(2))
-                    GetDistance(Square, intJSI, StaK(w), StaL(w), "E", TraDist, StatPubDist, ObsDist(w), strMsg)
+                    GetDistance(arrTraFile, intJSI, StaK(w), StaL(w), "E", SlopeDist, HorzDist, ObsDist(w), strMsg)
 
-                    If strMsg <> "" Then GetDistance(Square, intJSI, StaK(w), StaL(w), "U", TraDist, StatPubDist, ObsDist(w), strMsg)
+                    If strMsg <> "" Then GetDistance(arrTraFile, intJSI, StaK(w), StaL(w), "U", SlopeDist, HorzDist, ObsDist(w), strMsg)
                     If strMsg <> "" Then GoTo Err_Sb
 
                     w += 1
@@ -203,18 +203,18 @@ Partial Public Class frmMain
 
         Do
 
-            intCaltype = Val(InputBox("Enter the manufacturer's stated error in PPM:", "Calibrate", "2"))
+            intPPMError = Val(InputBox("Enter the manufacturer's stated error in PPM:", "Calibrate", "2"))
 
-            If intCaltype > 0 And intCaltype < 11 Then Exit Do
+            If intPPMError > 0 And intPPMError < 11 Then Exit Do
 
             MsgBox("Invalid entry!  Please try again")
 
         Loop
 
 
-        For y = LBound(Square) To UBound(Square)
+        For y = LBound(arrTraFile) To UBound(arrTraFile)
 
-            If Strings.Left(Square(y), 1) = "J" Then strInstName = Trim(Mid(Square(y), 3, 38)) & " " & Mid(Square(y), 61, 10) : Exit For
+            If Strings.Left(arrTraFile(y), 1) = "J" Then strInstName = Trim(Mid(arrTraFile(y), 3, 38)) & " " & Mid(arrTraFile(y), 61, 10) : Exit For
 
         Next y
 
@@ -228,11 +228,11 @@ Partial Public Class frmMain
         PrintLine(x, strInstName)
         PrintLine(x, "      INSTRUMENT NUMBER: " & intJSI.ToString)
         PrintLine(x, "      MANUFACTURER'S SPECIFICATIONS: " & sngFixedError.ToString & " MM")
-        PrintLine(x, "                                   + " & intCaltype.ToString("###.#") & " PPM")
+        PrintLine(x, "                                   + " & intPPMError.ToString("###.#") & " PPM")
 
         For y = 0 To DistDim - 1
 
-            If intCaltype <> -999.999 Then
+            If intPPMError <> -999.999 Then
 
                 intObs = intObs + 1
 
@@ -240,7 +240,7 @@ Partial Public Class frmMain
 
                 sngScDist = PubDist(y) / 1000
 
-                sngInvPt = ((sngScDist * intCaltype) ^ 2 + sngFixedError ^ 2)
+                sngInvPt = ((sngScDist * intPPMError) ^ 2 + sngFixedError ^ 2)
 
                 sngCr = sngCr + sngScDist / sngInvPt
 
@@ -280,7 +280,7 @@ Partial Public Class frmMain
 
         End If
 
-        If intCaltype <> -999.999 Then
+        If intPPMError <> -999.999 Then
 
             sngDF = sngDistsq * sngSumD2 - sngCr ^ 2
 
@@ -382,7 +382,7 @@ Err_Sb:
 
         FileClose()
 
-        MsgBox(Err.Description & vbCrLf & strMsg & vbCrLf & strSquareLine)
+        MsgBox(Err.Description & vbCrLf & strMsg & vbCrLf & strErrRpt)
 
         SaveErrorInfo(Err.Description, strMsg, Name, "mnuAnalyze.Click")
 
@@ -391,12 +391,12 @@ Err_Sb:
     Private Sub mnuWebToolsUpdateProg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWebToolsUpdateProg.Click
 
         Dim z As Short
-        Dim strInstl As String = ""
-        Dim strLine2() As String
+        Dim strFileType As String = ""
+        Dim arrUpdateList() As String
         Dim FT() As String
         Dim aa As Integer
         Dim strMsg As String = ""
-        Dim y, k As DateTime
+        Dim dtListed, dtLocal As DateTime
         Dim intSize As Integer
         Dim blnDone, blnExe As Boolean
         Dim strAboutVer As String = ""
@@ -438,9 +438,9 @@ Err_Sb:
 
         If System.IO.File.Exists("update.txt") Then
 
-            ReDim strLine2(0)
+            ReDim arrUpdateList(0)
 
-            FTA("update.txt", strLine2, strInstl, strMsg, False)
+            FTA("update.txt", arrUpdateList, strFileType, strMsg, False)
 
             If strMsg <> "" Then GoTo Err_Hand
 
@@ -451,11 +451,11 @@ Err_Sb:
 
         End If
 
-        For z = LBound(strLine2) To UBound(strLine2) - 1
+        For z = LBound(arrUpdateList) To UBound(arrUpdateList) - 1
 
-            If strLine2(z) <> "" Then
+            If arrUpdateList(z) <> "" Then
 
-                FT = Split(strLine2(z), ", ")
+                FT = Split(arrUpdateList(z), ", ")
 
                 If Val(FT(3)) > Val(strAboutVer) Then
 
@@ -468,11 +468,11 @@ Err_Sb:
 
                 If System.IO.File.Exists(FT(0)) Then
 
-                    y = CDate(FT(1))
+                    dtListed = CDate(FT(1))
 
-                    k = File.GetLastWriteTime(FT(0))
+                    dtLocal = File.GetLastWriteTime(FT(0))
 
-                    If k < y Then
+                    If dtLocal < dtListed Then
 
                         With dlgHttp
                             .Top = Me.Top + (Me.Height - .Height) \ 2
@@ -623,9 +623,7 @@ Err_Sb:
 
         End If
 
-        Dim dtmLastUpdata As DateTime = Now()
-
-        strLastUpdate = dtmLastUpdata.ToString
+        strLastUpdate = Now().ToString
 
         SaveSetting(My.Application.Info.Title, "Settings", "LastUpdate", strLastUpdate)
 
