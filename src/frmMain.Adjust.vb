@@ -10,22 +10,22 @@ Partial Public Class frmMain
 
         Dim distList() As String
         Dim stationNames(9999) As String, elev(9999) As Double
-        Dim result() As String, accession As String
+        Dim result() As String, fileType As String
         'for sorting list using SortStringList
-        Dim NeedToSort() As String, Tracks(999) As String
+        Dim traLines() As String, instRecs(999) As String
         Dim MeanDistArr() As Double
-        Dim baseAz, backAz, baseLen As Double, fixedarr() As Double, stdError As Double
+        Dim baseAz, backAz, baseLen As Double, adjDists() As Double, stdError As Double
         Dim rptfil As String = ""
         Dim justaccession As String
         Dim encodetime As DateTime
-        Dim ssn As String = ""
-        Dim tempfile As String = ""
+        Dim errMsg As String = ""
+        Dim hdsFile As String = ""
         Dim i As Integer, h As Integer, j As Integer
         Dim readStat As Integer
         Dim errCount As Integer
         Dim ohtcorr As Double
-        Dim skipj As Integer
-        Dim oj As Integer, hj As Integer
+        Dim adjIndex As Integer
+        Dim prevFrom As Integer, prevTo As Integer
         Dim FromStation As Integer
         Dim ToStation As Integer
         Dim errtxt1 As String = ""
@@ -37,10 +37,10 @@ Partial Public Class frmMain
         Dim twntxt As String = ""
         Dim BaseDesig As String = ""
         Dim rpttxt As String = ""
-        Dim ehint As Double, ghint As Double, rerr As Double, ge As Double
+        Dim instHt As Double, instElev As Double, targetHt As Double, targetElev As Double
         Dim slopeDist As Double, markError As Double
         justaccession = Space(8)
-        accession = ""
+        fileType = ""
 
         On Error GoTo ErrHandler
 
@@ -55,9 +55,9 @@ Partial Public Class frmMain
         End If
 
         encodetime = DateAndTime.Now
-        GetHighestSSN(ssn)
-        ' A non-empty ssn carries an error message to the handler.
-        If ssn <> "" Then GoTo ErrHandler
+        GetHighestSSN(errMsg)
+        ' A non-empty errMsg carries the error to the handler.
+        If errMsg <> "" Then GoTo ErrHandler
 
         'find o pt elev and coords
 
@@ -82,12 +82,12 @@ Partial Public Class frmMain
         If elev(0) = 0 Then elev(0) = Val(InputBox("Enter elevation of O MTS point:"))
 
 
-        ReDim NeedToSort(0), distList(0), MeanDistArr(0), fixedarr(0)
-        FTA(TraFileName, NeedToSort, accession, ssn, False)
+        ReDim traLines(0), distList(0), MeanDistArr(0), adjDists(0)
+        FTA(TraFileName, traLines, fileType, errMsg, False)
 
         'check code for all .tra file errors
-        ChkTravFile(NeedToSort, errtxt1, errCount, ssn)
-        If ssn <> "" Then GoTo ErrHandler
+        ChkTravFile(traLines, errtxt1, errCount, errMsg)
+        If errMsg <> "" Then GoTo ErrHandler
 
         ' Nothing is adjusted or written while the .tra file has errors.
         If errCount > 0 Then
@@ -100,25 +100,25 @@ Partial Public Class frmMain
         ' A blank entry gives Val 0, which selects every instrument below.
         jsi = CInt(Val(InputBox("Enter Instrument JSI" & vbCrLf & "or blank for all instruments", "Adjust")))
 
-        CorrectSlopeDist(NeedToSort, Tracks, stationNames, elev, jsi, BaseDesig, errtxt1)
+        CorrectSlopeDist(traLines, instRecs, stationNames, elev, jsi, BaseDesig, errtxt1)
 
         'test for baselines
-        For i = LBound(NeedToSort) To UBound(NeedToSort)
-            If Strings.Left(NeedToSort(i), 1) = "D" Then
+        For i = LBound(traLines) To UBound(traLines)
+            If Strings.Left(traLines(i), 1) = "D" Then
 
-                If Val(Mid(NeedToSort(i), 46, 3)) = jsi Or jsi = 0 Then
+                If Val(Mid(traLines(i), 46, 3)) = jsi Or jsi = 0 Then
                     ReDim Preserve distList(j)
 
                     ' Put the lower station number first so both directions of one line share a
                     ' key and sort together, e.g. "0003" to "0001" becomes "0001 0003" plus the
                     ' 9-character distance.
-                    If Val(Mid(NeedToSort(i), 2, 4)) < Val(Mid(NeedToSort(i), 6, 4)) Then
+                    If Val(Mid(traLines(i), 2, 4)) < Val(Mid(traLines(i), 6, 4)) Then
 
-                        distList(j) = Mid(NeedToSort(i), 2, 4) & " " & Mid(NeedToSort(i), 6, 4) & Mid(NeedToSort(i), 20, 9)
+                        distList(j) = Mid(traLines(i), 2, 4) & " " & Mid(traLines(i), 6, 4) & Mid(traLines(i), 20, 9)
 
                     Else
 
-                        distList(j) = Mid(NeedToSort(i), 6, 4) & " " & Mid(NeedToSort(i), 2, 4) & Mid(NeedToSort(i), 20, 9)
+                        distList(j) = Mid(traLines(i), 6, 4) & " " & Mid(traLines(i), 2, 4) & Mid(traLines(i), 20, 9)
 
                     End If
 
@@ -131,28 +131,28 @@ Partial Public Class frmMain
 
         If j = 0 Then
             If distList(0) = 0 Then
-                ssn = "No distances found for instrument " & jsi.ToString & "!"
+                errMsg = "No distances found for instrument " & jsi.ToString & "!"
                 GoTo ErrHandler
             End If
         End If
 
         SortStringList(distList, 3)
 
-        ComputeMeanDist(distList, MeanDistArr, ssn)
-        If ssn <> "" Then GoTo ErrHandler
+        ComputeMeanDist(distList, MeanDistArr, errMsg)
+        If errMsg <> "" Then GoTo ErrHandler
 
-        AdjDistances(MeanDistArr, fixedarr, stdError, ssn)
-        If ssn <> "" Then GoTo ErrHandler
+        AdjDistances(MeanDistArr, adjDists, stdError, errMsg)
+        If errMsg <> "" Then GoTo ErrHandler
 
-        For i = LBound(NeedToSort) To UBound(NeedToSort)
+        For i = LBound(traLines) To UBound(traLines)
 
-            If Strings.Left(NeedToSort(i), 1) = "D" Then
+            If Strings.Left(traLines(i), 1) = "D" Then
 
-                If Val(Mid(NeedToSort(i), 46, 3)) = jsi Or jsi = 0 Then
+                If Val(Mid(traLines(i), 46, 3)) = jsi Or jsi = 0 Then
 
                     ' Columns 87 to 90 get the constant in millimetres, e.g. 0.0123 m gives
                     ' "12.3", the same width as the text it replaces.
-                    NeedToSort(i) = Strings.Left(NeedToSort(i), 86) & Fmt(fixedarr(0) * 1000, "#0.0") & Mid(NeedToSort(i), 91)
+                    traLines(i) = Strings.Left(traLines(i), 86) & Fmt(adjDists(0) * 1000, "#0.0") & Mid(traLines(i), 91)
 
                 End If
 
@@ -170,13 +170,13 @@ Partial Public Class frmMain
         Space(48) & "LIST OF ADJUSTED DISTANCES (" & ShortTime & ")" & vbCrLf & vbCrLf
         rpttxt = rpttxt & Space(86) & "ADJ. DIST.(M)   ADJ. DIST.(M)      STD." & vbCrLf &
         "    FROM STATION" & Space(20) & "ELEV.(M)  TO STATION" & Space(22) & "ELEV.(M)   HORIZONTAL     MARK - MARK   ERROR(MM)" & vbCrLf
-        tempfile = Replace(BbkObsFile, ".bbk", ".hds")
+        hdsFile = Replace(BbkObsFile, ".bbk", ".hds")
 
         ' Open file for output.
         i = FreeFile()
-        FileOpen(i, tempfile, OpenMode.Output)
+        FileOpen(i, hdsFile, OpenMode.Output)
 
-        skipj = 0
+        adjIndex = 0
 
         'create hansen file and the result array
         For j = LBound(distList) To UBound(distList)
@@ -185,31 +185,31 @@ Partial Public Class frmMain
             ToStation = CInt(Val(Mid(distList(j), 6, 4)))
             ' Repeated observations of one pair sit next to each other after the sort, so only the
             ' first of each run is written, consuming the next adjusted distance.
-            If FromStation <> oj Or ToStation <> hj Then
-                skipj += 1
+            If FromStation <> prevFrom Or ToStation <> prevTo Then
+                adjIndex += 1
                 ' A blank line separates groups whose from-station number increased.
-                If FromStation > oj Then rpttxt &= vbCrLf
-                mm = HZToMM(LatRad(0), baseAz, fixedarr(skipj), elev(0), elev(FromStation), elev(ToStation))
+                If FromStation > prevFrom Then rpttxt &= vbCrLf
+                mm = HZToMM(LatRad(0), baseAz, adjDists(adjIndex), elev(0), elev(FromStation), elev(ToStation))
 
-                PrintLine(i, FromStation.ToString & "," & ToStation.ToString & "," & Fmt(fixedarr(skipj), "###0.0000"))
+                PrintLine(i, FromStation.ToString & "," & ToStation.ToString & "," & Fmt(adjDists(adjIndex), "###0.0000"))
 
                 rpttxt = rpttxt & Space(4) & Fmt3(stationNames(FromStation), 30) & "  " & Fmt(elev(FromStation), "###0.000") & "  " &
-                    Fmt3(stationNames(ToStation), 30) & " " & Fmt(elev(ToStation), "###0.000") & Space(5) & Fmt(fixedarr(skipj), "###0.0000") & Space(5) & Fmt(mm, "###0.0000") & Space(8) & Fmt(stdError, "0.0") & vbCrLf
+                    Fmt3(stationNames(ToStation), 30) & " " & Fmt(elev(ToStation), "###0.000") & Space(5) & Fmt(adjDists(adjIndex), "###0.0000") & Space(5) & Fmt(mm, "###0.0000") & Space(8) & Fmt(stdError, "0.0") & vbCrLf
 
-                oj = FromStation
-                hj = ToStation
+                prevFrom = FromStation
+                prevTo = ToStation
 
             End If
 
-            ' Element 0 of fixedarr holds the instrument constant and elements 1 to UBound the
+            ' Element 0 of adjDists holds the instrument constant and elements 1 to UBound the
             ' adjusted lines, so the loop stops once every adjusted line is written.
-            If skipj = UBound(fixedarr) Then Exit For
+            If adjIndex = UBound(adjDists) Then Exit For
 
         Next j
 
         FileClose(i)
 
-        rpttxt = rpttxt & vbCrLf & "Computed instrument constant for instrument " & jsi.ToString & ": " & Fmt(fixedarr(0) * 1000, "#0.0") & " mm"
+        rpttxt = rpttxt & vbCrLf & "Computed instrument constant for instrument " & jsi.ToString & ": " & Fmt(adjDists(0) * 1000, "#0.0") & " mm"
 
         ' Desc was overwritten by the station search, so record 0 is reread for the header
         ' records.
@@ -268,57 +268,57 @@ Partial Public Class frmMain
         ohtcorr = elev(0)
 
 
-        For n As Integer = LBound(NeedToSort) To UBound(NeedToSort)
+        For n As Integer = LBound(traLines) To UBound(traLines)
 
 
-            ' ghint and ge persist into later D records, so each D record uses the most recent
+            ' instElev and targetElev persist into later D records, so each D record uses the most recent
             ' preceding H record and zero before any, which makes record order matter.
-            If Strings.Left(NeedToSort(n), 1) = "H" Then
+            If Strings.Left(traLines(n), 1) = "H" Then
 
-                FromStation = CInt(Val(Mid(NeedToSort(n), 2, 4)))
-                ToStation = CInt(Val(Mid(NeedToSort(n), 6, 4)))
-                ehint = Val(Mid(NeedToSort(n), 28, 7))
-                ghint = ehint + elev(FromStation)
-                rerr = Val(Mid(NeedToSort(n), 35, 7))
-                ge = rerr + elev(ToStation)
+                FromStation = CInt(Val(Mid(traLines(n), 2, 4)))
+                ToStation = CInt(Val(Mid(traLines(n), 6, 4)))
+                instHt = Val(Mid(traLines(n), 28, 7))
+                instElev = instHt + elev(FromStation)
+                targetHt = Val(Mid(traLines(n), 35, 7))
+                targetElev = targetHt + elev(ToStation)
 
             End If
 
-            If Strings.Left(NeedToSort(n), 1) = "D" Then
+            If Strings.Left(traLines(n), 1) = "D" Then
 
-                FromStation = CInt(Val(Mid(NeedToSort(n), 2, 4)))
-                ToStation = CInt(Val(Mid(NeedToSort(n), 6, 4)))
+                FromStation = CInt(Val(Mid(traLines(n), 2, 4)))
+                ToStation = CInt(Val(Mid(traLines(n), 6, 4)))
                 ReadRecord(DesFile, readStat, FromStation)
 
-                slopeDist = Val(Mid(NeedToSort(n), 20, 9))
+                slopeDist = Val(Mid(traLines(n), 20, 9))
 
-                markError = HZToMM(LatRad(0), baseAz, slopeDist, ohtcorr, ghint, ge)
+                markError = HZToMM(LatRad(0), baseAz, slopeDist, ohtcorr, instElev, targetElev)
 
                 '52 records
                 ReDim result(19)
 
                 result(0) = "52"
-                result(1) = Mid(NeedToSort(n), 2, 4)
-                result(2) = Mid(NeedToSort(n), 50, 5) 'time arc
+                result(1) = Mid(traLines(n), 2, 4)
+                result(2) = Mid(traLines(n), 50, 5) 'time arc
                 ' A blank arc time becomes zeros so the fixed field is not empty.
                 If Trim(result(2)) = "" Then result(2) = "00000"
 
-                result(3) = Mid(NeedToSort(n), 42, 3)
-                result(4) = Mid(NeedToSort(n), 46, 3)
+                result(3) = Mid(traLines(n), 42, 3)
+                result(4) = Mid(traLines(n), 46, 3)
                 result(5) = Fmt(Val(Desc.GHt) * 10, "###0")
                 ' Elevation in tenths with at least two digits, e.g. 12.34 gives "123".
                 result(6) = Fmt(elev(FromStation) * 10, "###00")
                 ' The date as YYMMDD from the MM-dd-yyyy of the D record.
-                result(7) = Mid(NeedToSort(n), 69, 2) & Mid(NeedToSort(n), 61, 2) & Mid(NeedToSort(n), 64, 2)
-                result(8) = Replace(Mid(NeedToSort(n), 72, 5), ":", "") 'time
-                result(9) = Mid(NeedToSort(n), 80, 1)
-                result(10) = Mid(NeedToSort(n), 6, 4)
+                result(7) = Mid(traLines(n), 69, 2) & Mid(traLines(n), 61, 2) & Mid(traLines(n), 64, 2)
+                result(8) = Replace(Mid(traLines(n), 72, 5), ":", "") 'time
+                result(9) = Mid(traLines(n), 80, 1)
+                result(10) = Mid(traLines(n), 6, 4)
 
                 ReadRecord(DesFile, readStat, ToStation)
                 result(11) = Fmt(Val(Desc.GHt) * 10, "###0")
                 result(12) = Fmt(elev(ToStation) * 10, "###00")
                 result(13) = "V"
-                result(14) = Mid(NeedToSort(n), 81, 2)
+                result(14) = Mid(traLines(n), 81, 2)
                 result(15) = " 5"
 
                 ' Scaled and zero-padded to at least five digits, e.g. 0.0012 gives "00012".
@@ -332,20 +332,20 @@ Partial Public Class frmMain
 
         Next n
 
-        ' Slot 0 of Tracks is never read; only non-empty slots give 70 records.
+        ' Slot 0 of instRecs is never read; only non-empty slots give 70 records.
         For v As Integer = 1 To 999
-            If Tracks(v) <> "" Then
+            If instRecs(v) <> "" Then
                 ReDim result(8)
 
                 result(0) = "70"
-                result(1) = Mid(Tracks(v), 46, 3)
-                result(2) = Mid(Tracks(v), 50, 3)
-                result(3) = Mid(Tracks(v), 76, 4)
-                result(4) = Mid(Tracks(v), 80, 2)
-                result(5) = Mid(Tracks(v), 3, 18)  'times
-                result(6) = Mid(Tracks(v), 54, 22)  'rest of rec
-                result(7) = Mid(Tracks(v), 22, 8) 'bm
-                result(8) = Mid(Tracks(v), 31, 10)
+                result(1) = Mid(instRecs(v), 46, 3)
+                result(2) = Mid(instRecs(v), 50, 3)
+                result(3) = Mid(instRecs(v), 76, 4)
+                result(4) = Mid(instRecs(v), 80, 2)
+                result(5) = Mid(instRecs(v), 3, 18)  'times
+                result(6) = Mid(instRecs(v), 54, 22)  'rest of rec
+                result(7) = Mid(instRecs(v), 22, 8) 'bm
+                result(8) = Mid(instRecs(v), 31, 10)
                 Call CreateHBbkRec(CShort(i), result)
 
             End If
@@ -364,10 +364,10 @@ Partial Public Class frmMain
         rptfil = TraFileName
         ' Drops the last four characters, e.g. "base.tra" gives "base_out.txt".
         rptfil = Strings.Left(TraFileName, Len(TraFileName) - 4) & "_out.txt"
-        ATF(rptfil, NeedToSort, "DOS", ssn, 0)
+        ATF(rptfil, traLines, "DOS", errMsg, 0)
 
         rptfil = Strings.Left(TraFileName, Len(TraFileName) - 4) & "_rpt.txt"
-        STF(rptfil, rpttxt, ssn)
+        STF(rptfil, rpttxt, errMsg)
         ' Errors from the slope correction replace the report on screen, though all files are
         ' already written.
         If errtxt1 <> "" Then
@@ -382,8 +382,8 @@ ErrHandler:
         ' With no arguments, FileClose closes every open file, releasing whichever output was open
         ' when the error occurred.
         FileClose()
-        MsgBox(Err.Description & vbCrLf & ssn)
-        SaveErrorInfo(Err.Description, ssn, Name, "mnuAdjust.Click")
+        MsgBox(Err.Description & vbCrLf & errMsg)
+        SaveErrorInfo(Err.Description, errMsg, Name, "mnuAdjust.Click")
 
     End Sub
 
