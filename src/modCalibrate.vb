@@ -22,23 +22,23 @@ Module modCalibrate
        ByRef arrElev() As Double, intInstNum As Integer, ByRef strBLDesig As String, ByRef strErrRpt As String)
         Dim X As Integer 'counter
         Dim intPt1, intPt2 As Integer 'points in arrFile
-        Dim dblHiInstrum, dblHiRefl, D0, c0, D1, DMid As Double 'variables for work
+        Dim dblHiInstrum, dblHiRefl, dblAz12, dblAz21, D1, dblGeoDist As Double 'variables for work
         Dim dblLat(0 To 2), dblLon(0 To 2) As Double 'latitude, longitude in radians
         Dim DHorz, CorrSD As Double 'horizontal distance, corrected slope distance
         Dim strTemp As String
-        Dim PPM, dblFreq, dblRefIdx As Double
+        Dim PPM, dblWavelength, dblRefIdx As Double
         Dim sngTemp(0 To 2) As Double 'temperature
         Dim sngPress(0 To 2) As Double 'pressure
         Dim sngHumid(0 To 2) As Double 'humidity
 
         strTemp = ""
         Dim strDesFile As String
-        Dim lngSSN As Integer
+        Dim intStatus As Integer
 
         strDesFile = DesFile
         ' This fills Desc with the LowSSN record before the loop, which is where arrElev(0) comes
         ' from.
-        ReadRecord(strDesFile, lngSSN, LowSSN)
+        ReadRecord(strDesFile, intStatus, LowSSN)
         arrElev(0) = Val(Desc.OHt) 'used to default height of instrument, if set.
         For X = LBound(arrFile) To UBound(arrFile)
             Select Case Left(arrFile(X), 1)
@@ -55,8 +55,8 @@ Module modCalibrate
                     If Val(Mid(arrFile(X), 46, 3)) = intInstNum Or intInstNum = 0 Then
                         'get designation, elevation, and lat/lon of first point
                         'same with 2nd point
-                        ReadRecord(strDesFile, lngSSN, intPt1)
-                        If lngSSN = 0 Then
+                        ReadRecord(strDesFile, intStatus, intPt1)
+                        If intStatus = 0 Then
                             arrDesig(intPt1) = Trim(Desc.Designation)
                             arrElev(intPt1) = Val(Desc.OHt)
                             dblLat(1) = DMSToRad(Desc.Latitude)
@@ -76,13 +76,13 @@ Module modCalibrate
                             End If
                         Else
                             strErrRpt = strErrRpt & "Point " & intPt1.ToString & " not found in description file!" & vbCrLf
-                            ' D0 is the azimuth argument later passed to ReduceToHz, so it needs
+                            ' dblAz12 is the azimuth argument later passed to ReduceToHz, so it needs
                             ' some value for EarthRad even when the point is missing.
                             dblLat(1) = PI / 4 'dummy values to continue computations
-                            D0 = PI / 4
+                            dblAz12 = PI / 4
                         End If
-                        ReadRecord(strDesFile, lngSSN, intPt2)
-                        If lngSSN = 0 Then
+                        ReadRecord(strDesFile, intStatus, intPt2)
+                        If intStatus = 0 Then
                             arrDesig(intPt2) = Trim(Desc.Designation)
                             dblLat(2) = DMSToRad(Desc.Latitude)
                             dblLon(2) = DMSToRad(Desc.Longitude)
@@ -102,7 +102,7 @@ Module modCalibrate
                             End If
                             ' GeoInv runs only when both points were read, since it needs both
                             ' positions.
-                            GeoInv(dblLat(1), dblLon(1), dblLat(2), dblLon(2), D0, c0, DMid)
+                            GeoInv(dblLat(1), dblLon(1), dblLat(2), dblLon(2), dblAz12, dblAz21, dblGeoDist)
                         Else
                             strErrRpt = strErrRpt & "Point " & intPt2.ToString & " not found in description file!" & vbCrLf
                         End If
@@ -235,7 +235,7 @@ Module modCalibrate
                         If D1 = 0 Or D1 > 2000 Then
                             strErrRpt = strErrRpt & "Invalid distance:" & vbCrLf & arrFile(X) & vbCrLf
                         End If
-                        PPM = RefIndex(sngTemp(0), sngPress(0), sngHumid(0), dblFreq, dblRefIdx) 'Calculate refractive index for wavelength
+                        PPM = RefIndex(sngTemp(0), sngPress(0), sngHumid(0), dblWavelength, dblRefIdx) 'Calculate refractive index for wavelength
                         Debug.Print("PPM: " & Fmt(PPM, "##0.0"))
                         ' Everything past column 90 is replaced by the PPM value.
                         arrFile(X) = Left(arrFile(X), 90) & Fmt(PPM, "##0.0")
@@ -244,9 +244,9 @@ Module modCalibrate
                         CorrSD = D1 + ((PPM * D1) * 10 ^ -6)
                         Debug.Print("Corrected slope distance: " & Fmt(CorrSD, "###0.0000"))
                         ' The heights come from the last H record read, and arrElev(0) is the
-                        ' reference height that the result is reduced to. D0 holds the azimuth
+                        ' reference height that the result is reduced to. dblAz12 holds the azimuth
                         ' from GeoInv, used only for the earth radius.
-                        DHorz = ReduceToHz(dblLat(1), D0, arrElev(0), arrElev(intPt1), dblHiInstrum, arrElev(intPt2), _
+                        DHorz = ReduceToHz(dblLat(1), dblAz12, arrElev(0), arrElev(intPt1), dblHiInstrum, arrElev(intPt2), _
                            dblHiRefl, CorrSD)
                         Debug.Print("Horizontal distance: " & Fmt(DHorz, "###0.0000"))
                         Debug.Print("")
@@ -284,9 +284,9 @@ Module modCalibrate
                         If dblRefIdx < 253 Or dblRefIdx > 311 Then
                             strErrRpt = strErrRpt & "Invalid index of ref: " & dblRefIdx.ToString & vbCrLf & arrFile(X) & vbCrLf
                         End If
-                        dblFreq = Val(Mid(arrFile(X), 115, 6)) 'read in carrier wavelength
-                        If dblFreq < 0.55 Or dblFreq > 0.91 Then
-                            strErrRpt = strErrRpt & "Invalid carrier wavelength: " & dblFreq.ToString & vbCrLf & arrFile(X) & vbCrLf
+                        dblWavelength = Val(Mid(arrFile(X), 115, 6)) 'read in carrier wavelength
+                        If dblWavelength < 0.55 Or dblWavelength > 0.91 Then
+                            strErrRpt = strErrRpt & "Invalid carrier wavelength: " & dblWavelength.ToString & vbCrLf & arrFile(X) & vbCrLf
                         End If
                     End If
                 Case "J"
@@ -522,30 +522,30 @@ Module modCalibrate
     ''' </summary>
     Public Sub ComputeMeanDist(ByRef arrDist() As String, ByRef arrMnDist() As Double, ByRef ErrMsg As String)
         Dim i, count, n As Integer
-        Dim temp As Double
+        Dim dblSum As Double
 
         'compute mean distance(s) and put in arrMnDist
         For i = LBound(arrDist) To UBound(arrDist)
             ' The run state is started only at index 0, so arrDist must start at 0.
             If i = 0 Then 'first time through
                 count = 1
-                temp = Val(Mid(arrDist(i), 10))
+                dblSum = Val(Mid(arrDist(i), 10))
                 n = 1 'number of distinct distances
                 ReDim arrMnDist(0 To n)
-                arrMnDist(n) = temp
+                arrMnDist(n) = dblSum
                 Debug.Print(n.ToString & " " & arrMnDist(n).ToString)
             Else
                 If Left(arrDist(i), 9) = Left(arrDist(i - 1), 9) Then
                     count = count + 1
-                    temp = temp + Val(Mid(arrDist(i), 10))
+                    dblSum = dblSum + Val(Mid(arrDist(i), 10))
                     ' A running mean: 100.001 and then 100.003 give 100.002.
-                    arrMnDist(n) = temp / count
+                    arrMnDist(n) = dblSum / count
                 Else
                     n = n + 1
                     ReDim Preserve arrMnDist(0 To n)
                     count = 1
-                    temp = Val(Mid(arrDist(i), 10))
-                    arrMnDist(n) = temp
+                    dblSum = Val(Mid(arrDist(i), 10))
+                    arrMnDist(n) = dblSum
                 End If
             End If
         Next i
@@ -607,7 +607,7 @@ Module modCalibrate
         Dim arrInRaw(0) As String
         Dim arrPtsName(0) As String
         Dim ShortDesig As String = ""
-        Dim ConvOld, DirAng As Double
+        Dim dblWavelength, dblRefIdx As Double
         Dim dtmTime As Date
         Dim R As Integer
         Dim RawSlopeDist As Double
@@ -814,11 +814,10 @@ Module modCalibrate
                         ' the H record.
                         sngInstHt = sngInstHt - Val(Mid(PtRemarks, 81, 6))
                         sngInstOffset = Val(Mid(PtRemarks, 81, 6))
-                        ' DirAng and ConvOld come from the same columns that CorrectSlopeDist
-                        ' reads as refraction index and carrier wavelength, and RefIndex receives
-                        ' them in those roles.
-                        DirAng = Val(Mid(PtRemarks, 98, 6))
-                        ConvOld = Val(Mid(PtRemarks, 115, 6))
+                        ' The refraction index and the carrier wavelength come from the same columns
+                        ' that CorrectSlopeDist reads them from.
+                        dblRefIdx = Val(Mid(PtRemarks, 98, 6))
+                        dblWavelength = Val(Mid(PtRemarks, 115, 6))
                         intReflJSI = 0
                         PtRemarks = RefCode
                         GetEquipData(intReflJSI, PtRemarks, ErrMsg)
@@ -891,7 +890,7 @@ Module modCalibrate
                         ' must use the same unit. RefIndex needs mm Hg.
                         If PressCode = "MB" Then sngAvgPress = MBToMM(sngAvgPress)
                         If PressCode = "IN" Then sngAvgPress = INToMM(sngAvgPress)
-                        sngPPM = RefIndex(sngAvgTemp, sngAvgPress, sngHumid, ConvOld, DirAng)
+                        sngPPM = RefIndex(sngAvgTemp, sngAvgPress, sngHumid, dblWavelength, dblRefIdx)
                         dtmTime = CDate(obsDate & " " & obsTime)
                         PrintHRec(R, intPt1 * 10, intPt2 * 10, sngInstHt, sngReflHt, sngInstOffset, sngReflOffset, gblObs, intInstJSI, "     ", intReflJSI, dtmTime, ErrMsg)
 
