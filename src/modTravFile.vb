@@ -91,7 +91,7 @@ Module modTravFile
         Next
 
         ' Matching records with sets 1, 2 and 4 give 5; gaps are never filled.
-        Return CShort(LargestSet + 1S)
+        Return LargestSet + 1S
 
     End Function
 
@@ -352,7 +352,7 @@ Module modTravFile
         Dim strTZ2 As String = ""
         Dim dtNow As Date
         Dim blnDst As Boolean
-        Dim TheDate As String = ""
+        Dim strTZAbbr As String = ""
 
         ' An empty strDate means now: the current date and time replace both strings, and strTime
         ' is ignored. Otherwise strDate and strTime together must parse as a date. CDate raises an
@@ -369,7 +369,7 @@ Module modTravFile
         End If
 
         'Get the time zone code for the date of observation
-        GetTZ(gblCountry, gblState, gblCounty, dtNow, strTZ1, TheDate, blnDst, ErrMsg)
+        GetTZ(gblCountry, gblState, gblCounty, dtNow, strTZ1, strTZAbbr, blnDst, ErrMsg)
         ' strTZ1 is ByVal. Any code GetTZ puts into it is printed in column 80 here but is never
         ' seen by the caller.
         If ErrMsg <> "" Then
@@ -588,7 +588,7 @@ Module modTravFile
             Exit Sub
         End If
 
-        GetEquipData(CShort(intJSI), strInstData, ErrMsg)
+        GetEquipData(intJSI, strInstData, ErrMsg)
         If ErrMsg <> "" Then
             Exit Sub
         End If
@@ -1136,16 +1136,16 @@ Module modTravFile
                         dblSlopeM = Val(Mid$(arrTraFile(intLines), 11, 9))
                         dblHorzM = Val(Mid$(arrTraFile(intLines), 20, 9))
                         strDist(intK) = Trim$(Mid$(arrTraFile(intLines), 20, 9))
-                        intK += CShort(1)
+                        intK += 1S
                         ' strDist always keeps one empty slot at the end. Two matches fill
                         ' strDist(0) and strDist(1) and leave strDist(2) empty.
-                        ReDim Preserve strDist(CInt(intK))
+                        ReDim Preserve strDist(intK)
                     ElseIf Val(Mid$(arrTraFile(intLines), 2, 4)) = intToPt And Val(Mid$(arrTraFile(intLines), 6, 4)) = intFromPt Then
                         dblSlopeM = Val(Mid$(arrTraFile(intLines), 11, 9))
                         dblHorzM = Val(Mid$(arrTraFile(intLines), 20, 9))
-                        strDist(CInt(intK)) = Trim$(Mid$(arrTraFile(intLines), 20, 9))
-                        intK += CShort(1)
-                        ReDim Preserve strDist(CInt(intK))
+                        strDist(intK) = Trim$(Mid$(arrTraFile(intLines), 20, 9))
+                        intK += 1S
+                        ReDim Preserve strDist(intK)
                     End If
                 End If
             End If
@@ -1218,7 +1218,7 @@ Module modTravFile
         Dim strDates As String
 
         Dim intD As Integer
-        Dim intMD As Integer
+        Dim intH As Integer
         Dim intJ As Integer
         Dim intP As Integer
         Dim intU As Integer
@@ -1226,11 +1226,11 @@ Module modTravFile
 
         Dim arrStr() As String
 
-        Dim StrT(0) As String
-        Dim StrT1(0) As String
+        Dim arrPrismRecs(0) As String
+        Dim arrTSRecs(0) As String
 
-        Dim intM As Integer
-        Dim intU2 As Integer
+        Dim intTS As Integer
+        Dim intPrism As Integer
 
         Dim strCode As String = ""
         Dim strPrev As String = ""
@@ -1261,23 +1261,23 @@ Module modTravFile
 
                     'Three possibilities: the user left blank, keyed a space, or keyed a 0.
                     If Trim$(Mid$(strLineIn, 2, 4)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 2-5 - Occupied point number missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 2-5 - Occupied point number missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 2, 4)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 2-5 - Occupied point number zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 2-5 - Occupied point number zero" & vbCrLf
                     End If
 
                     If Trim$(Mid$(strLineIn, 6, 4)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 6-9 - Forsight point number missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 6-9 - Forsight point number missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 6, 4)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 6-9 - Forsight point number zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 6-9 - Forsight point number zero" & vbCrLf
                     End If
 
                     'Check the slope distance. The procedure FArrayToTYpes has already checked the data type and in the case of NaN (i.e. the
                     'distance is blank) it has been set to 0.
                     If Trim$(Mid$(strLineIn, 11, 9)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 11-19 - Slope distance missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 11-19 - Slope distance missing" & vbCrLf
                     ElseIf Val(Trim$(Mid$(strLineIn, 11, 9))) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 11-19 - Slope distance zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 11-19 - Slope distance zero" & vbCrLf
                     End If
 
                     'Check the distance type. Is it a valid distance type? If the field is blank, then the section for " " in the select  
@@ -1288,7 +1288,7 @@ Module modTravFile
                         ' record is therefore reported as missing its type rather than having an
                         ' invalid one.
                         Case " ", ""
-                            strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 40 - Distance type missing" & vbCrLf
+                            strRptFile &= "Line " & (intLines + 1).ToString & " Col 40 - Distance type missing" & vbCrLf
 
                             'Distance code is accepted.
                         Case "U"
@@ -1304,23 +1304,23 @@ Module modTravFile
                         Case "T"
 
                         Case Else
-                            strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 40 - Invalid distance type" & vbCrLf
+                            strRptFile &= "Line " & (intLines + 1).ToString & " Col 40 - Invalid distance type" & vbCrLf
 
                     End Select
 
                     'Check for observer initials
                     If Trim$(Mid$(strLineIn, 42, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 42-44 - Observer initials missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 42-44 - Observer initials missing" & vbCrLf
                     End If
 
                     'Check the JSI of the instrument
                     If Trim$(Mid$(strLineIn, 46, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 46-48 - TS JSI missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 46-48 - TS JSI missing" & vbCrLf
                     End If
 
                     'Check the JSI of the target
                     If Trim$(Mid$(strLineIn, 56, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 56-58 - Reflector JSI missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 56-58 - Reflector JSI missing" & vbCrLf
                     End If
 
                     ' Columns 61-70 hold MM-dd-yyyy; this rebuilds them as yyyyMMdd for
@@ -1331,21 +1331,21 @@ Module modTravFile
                     'A blank date is considered invalid. Invalid date causes the date test to fail, 
                     'and then the entire traverse is rejected.
                     If Not isValidDate(strDates) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 61-70 - Invalid date" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 61-70 - Invalid date" & vbCrLf
                     End If
 
                     'Check the observation time
                     If Not isValidTime(Mid$(strLineIn, 72, 8), "HH:MM:SS") Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 72-79 - Invalid time" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 72-79 - Invalid time" & vbCrLf
                     End If
 
                     'Check the time zone code
                     If Trim$(Mid$(strLineIn, 80, 1)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 80 - Time zone missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 80 - Time zone missing" & vbCrLf
                     End If
 
                 Case "H"
-                    intMD += 1
+                    intH += 1
 
                     'Check the occupied point number. Find the length of the string after all spaces have been removed. If this
                     'length is 0, a space was probably keyed. If this is not zero, but the value of the string is 0, then
@@ -1353,44 +1353,44 @@ Module modTravFile
 
                     'Three possibilities: the user left blank, keyed a space, or keyed a 0.
                     If Trim$(Mid$(strLineIn, 2, 4)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 2-5 - Occupied point number missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 2-5 - Occupied point number missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 2, 4)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 2-5 - Occupied point number zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 2-5 - Occupied point number zero" & vbCrLf
                     End If
 
                     If Trim$(Mid$(strLineIn, 6, 4)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 6-9 - Forsight point number missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 6-9 - Forsight point number missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 6, 4)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 6-9 - Forsight point number zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 6-9 - Forsight point number zero" & vbCrLf
                     End If
 
                     'Check the height of the TS
                     If Trim$(Mid$(strLineIn, 28, 7)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 28-34 - Height of TS missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 28-34 - Height of TS missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 28, 7)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 28-34 - Height of TS zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 28-34 - Height of TS zero" & vbCrLf
                     End If
 
 
                     'Check the target height
                     If Trim$(Mid$(strLineIn, 35, 7)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 35-41 - Height of reflector missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 35-41 - Height of reflector missing" & vbCrLf
                     ElseIf Val(Mid$(strLineIn, 35, 7)) = 0 Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 35-41 - Height of reflector zero" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 35-41 - Height of reflector zero" & vbCrLf
                     End If
 
                     If Trim$(Mid$(strLineIn, 42, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 42-44 - Observer initials missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 42-44 - Observer initials missing" & vbCrLf
                     End If
 
                     'Check the JSI of the instrument
                     If Trim$(Mid$(strLineIn, 46, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 46-48 - TS JSI missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 46-48 - TS JSI missing" & vbCrLf
                     End If
 
                     'Check the JSI of the target
                     If Trim$(Mid$(strLineIn, 56, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 56-58 - Reflector JSI missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 56-58 - Reflector JSI missing" & vbCrLf
                     End If
 
                     strDates = Mid$(strLineIn, 67, 4) & Mid$(strLineIn, 61, 2) & Mid$(strLineIn, 64, 2)
@@ -1398,38 +1398,38 @@ Module modTravFile
                     'A blank date is considered invalid. Invalid date causes the date test to fail, 
                     'and then the entire traverse is rejected.
                     If Not isValidDate(strDates) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 61-70 - Invalid date" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 61-70 - Invalid date" & vbCrLf
                     End If
 
                     If Not isValidTime(Mid$(strLineIn, 72, 8), "HH:MM:SS") Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 72-79 - Invalid time" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 72-79 - Invalid time" & vbCrLf
                     End If
 
                     'Check the time zone code
                     If Trim$(Mid$(strLineIn, 80, 1)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 80 - Time zone missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 80 - Time zone missing" & vbCrLf
                     End If
 
                 Case "I"
                     If Mid$(strLineIn, 54, 13) = "TOTAL STATION" Then
                         ' Total station lines are kept whole for the duplicate test after the
                         ' loop.
-                        ReDim Preserve StrT1(intM)
-                        StrT1(intM) = strLineIn
-                        intM += 1
+                        ReDim Preserve arrTSRecs(intTS)
+                        arrTSRecs(intTS) = strLineIn
+                        intTS += 1
 
                         'Check the refractive index.
 
                         'Three possibilities: the user left blank, keyed a space, or keyed a 0.
                         If Trim$(Mid$(strLineIn, 98, 6)) = "" Then
-                            strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 98-103 - Refractive index missing" & vbCrLf
+                            strRptFile &= "Line " & (intLines + 1).ToString & " Col 98-103 - Refractive index missing" & vbCrLf
                         End If
                     End If
 
                     If Mid$(strLineIn, 54, 5) = "PRISM" Then
-                        ReDim Preserve StrT(intU2)
-                        StrT(intU2) = strLineIn
-                        intU2 += 1
+                        ReDim Preserve arrPrismRecs(intPrism)
+                        arrPrismRecs(intPrism) = strLineIn
+                        intPrism += 1
                     End If
 
                 Case "J"
@@ -1440,16 +1440,16 @@ Module modTravFile
                     'A blank date is considered invalid. Invalid date causes the date test to fail, 
                     'and then the entire traverse is rejected.
                     If Not isValidDate(strDates) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 61-70 - Invalid date" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 61-70 - Invalid date" & vbCrLf
                     End If
 
                     If Not isValidTime(Mid$(strLineIn, 72, 8), "HH:MM:SS") Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 72-79 - Invalid time" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 72-79 - Invalid time" & vbCrLf
                     End If
 
                     'Check the time zone code
                     If Trim$(Mid$(strLineIn, 80, 1)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 80 - Time zone missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 80 - Time zone missing" & vbCrLf
                     End If
 
                 Case "P"
@@ -1465,40 +1465,40 @@ Module modTravFile
 
                     'Check the temperature
                     If Trim$(Mid$(strLineIn, 5, 5)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 5-9 - Temperature missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 5-9 - Temperature missing" & vbCrLf
                     ElseIf Not IsValidTemp(Val(Mid$(strLineIn, 5, 5)), Mid$(strLineIn, 10, 1)) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 5-9 - Invalid Temperature" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 5-9 - Invalid Temperature" & vbCrLf
                     End If
 
                     'Check the temperature unit
                     If Trim$(Mid$(strLineIn, 10, 1)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 10 - Temperature units missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 10 - Temperature units missing" & vbCrLf
                     End If
 
 
                     'Check the pressure.
                     If Trim$(Mid$(strLineIn, 12, 6)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 12-17 - Pressure missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 12-17 - Pressure missing" & vbCrLf
                     ElseIf Not isValidPress(Val(Mid$(strLineIn, 12, 6)), Mid$(strLineIn, 18, 2)) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 12-17 - Invalid pressure" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 12-17 - Invalid pressure" & vbCrLf
                     End If
 
                     'Check the pressure units.
                     If Trim$(Mid$(strLineIn, 18, 2)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 18-19 - Pressure units missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 18-19 - Pressure units missing" & vbCrLf
                     End If
 
                     'Check the relative humidity.
                     If Trim$(Mid$(strLineIn, 21, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 21-23 - % humidity missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 21-23 - % humidity missing" & vbCrLf
                     ElseIf Not IsNumeric(Mid$(strLineIn, 21, 3)) OrElse Not isValidHumid(CDbl(Mid$(strLineIn, 21, 3))) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 21-23 - Invalid humidity" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 21-23 - Invalid humidity" & vbCrLf
                     End If
 
 
                     'Check the JSI of the weather instrument
                     If Trim$(Mid$(strLineIn, 56, 3)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 56-58 - JSI of weather inst misssing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 56-58 - JSI of weather inst misssing" & vbCrLf
                     End If
 
                     strDates = Mid$(strLineIn, 67, 4) & Mid$(strLineIn, 61, 2) & Mid$(strLineIn, 64, 2)
@@ -1507,17 +1507,17 @@ Module modTravFile
                     'A blank date is considered invalid. Invalid date causes the date test to fail, 
                     'and then the entire traverse is rejected.
                     If Not isValidDate(strDates) Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 61-70 - Invalid date" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 61-70 - Invalid date" & vbCrLf
                     End If
 
 
                     If Not isValidTime(Mid$(strLineIn, 72, 8), "HH:MM:SS") Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 72-79 - Invalid time" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 72-79 - Invalid time" & vbCrLf
                     End If
 
                     'Check the time zone code
                     If Trim$(Mid$(strLineIn, 80, 1)) = "" Then
-                        strRptFile &= "Line " & (intLines + CInt(1S)).ToString & " Col 80 - Time zone missing" & vbCrLf
+                        strRptFile &= "Line " & (intLines + 1).ToString & " Col 80 - Time zone missing" & vbCrLf
                     End If
 
             End Select
@@ -1546,16 +1546,16 @@ Module modTravFile
         End If
 
         'Warning message if total station information is not included in the tra file
-        If intM = 0 Then
+        If intTS = 0 Then
             strRptFile &= "No Total Station records found" & vbCrLf
         End If
 
         'Warning message if reflector information is not included in the tra file
-        If intU2 = 0 Then
+        If intPrism = 0 Then
             strRptFile &= "No Reflector records found" & vbCrLf
         End If
 
-        If intMD = 0 Then
+        If intH = 0 Then
             strRptFile &= "No height records found" & vbCrLf
         End If
 
@@ -1569,16 +1569,16 @@ Module modTravFile
 
         ' Sorting brings identical lines together, so only lines that match character for
         ' character count as duplicates. The loop stops at the first pair and gives one message
-        ' however many there are. With no TS records StrT1 holds a single "", which the <> "" test
+        ' however many there are. With no TS records arrTSRecs holds a single "", which the <> "" test
         ' keeps from matching.
-        Array.Sort(StrT1)
+        Array.Sort(arrTSRecs)
 
-        For intLines = LBound(StrT1) To UBound(StrT1)
-            If StrT1(intLines) <> "" And StrT1(intLines) = strPrev Then
+        For intLines = LBound(arrTSRecs) To UBound(arrTSRecs)
+            If arrTSRecs(intLines) <> "" And arrTSRecs(intLines) = strPrev Then
                 strRptFile &= "Duplicate TS records found" & vbCrLf
                 Exit For
             Else
-                strPrev = StrT1(intLines)
+                strPrev = arrTSRecs(intLines)
             End If
 
         Next
