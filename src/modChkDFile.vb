@@ -46,7 +46,7 @@ Partial Module modChkDFile
             ReDim Preserve arrPids(intCount)
             ' Characters 5-10 of each piece after splitting on "@" are kept. The first piece is
             ' the text before the first "@", so arrPids(0) comes from it.
-            arrPids(intCount) = Mid(arrTempPids(CInt(X)), 5, 6)
+            arrPids(intCount) = Mid(arrTempPids(X), 5, 6)
             intCount += 1S
         Next X
 
@@ -60,7 +60,7 @@ Partial Module modChkDFile
         Dim blnTWMk As Boolean
         Dim blnV As Boolean
 
-        Dim btX As DateTime
+        Dim dtIDBDate As DateTime
 
         Dim intA As Short
         Dim intAccum As Short
@@ -88,13 +88,13 @@ Partial Module modChkDFile
         Dim strFSTRec As String = ""
         Dim strDesig As String = ""
         Dim strDescSSN(9999) As String
-        Dim strDescTXT As String = ""
-        Dim strMkYr As String = ""
+        Dim strRptType As String = ""
+        Dim strMCode As String = ""
         Dim strCond As String = ""
         Dim strDate As String = ""
         Dim strScale As String = ""
         Dim strLink As String = ""
-        Dim strYe As String = ""
+        Dim strTextStat As String = ""
 
         blnNoIntConn = False
 
@@ -144,12 +144,12 @@ Partial Module modChkDFile
             ' Each record is a one-character identifier followed by a fixed length per type, e.g.
             ' D is 1 + 191 = 192 characters. A wrong length misaligns every later read. Any
             ' unlisted character is consumed one at a time and ignored.
-            GetFixedString(strFSTRec, 1S, F1)
+            GetFixedString(strFSTRec, 1, F1)
 
             Select Case strFSTRec ' get record identifier
                 Case "D"
 
-                    GetFixedString(strDescRec, 191S, F1)
+                    GetFixedString(strDescRec, 191, F1)
 
                     ' Prefixing the identifier makes the Mid column numbers count the identifier
                     ' as column 1.
@@ -169,11 +169,11 @@ Partial Module modChkDFile
                 Case "A"
                     If blnA = True Then PrintLine(F2, "--(ERROR) Duplicate project title record found.") : PrntSSNErr(F2)
                     'GET PROJECT TITLE FROM FILE
-                    GetFixedString(strDescRec, 280S, F1)
+                    GetFixedString(strDescRec, 280, F1)
                     strD1 = "A" & strDescRec
                     'DISPLAY PROJECT TITLE TO FILE
-                    PrintLine(F2, "PROJECT: " & Trim(Mid(strD1, 2S, 70S)))
-                    PrintLine(F2, New String("-"c, 80S))
+                    PrintLine(F2, "PROJECT: " & Trim(Mid(strD1, 2, 70)))
+                    PrintLine(F2, New String("-"c, 80))
 
                     'CHECK PROJECT TITLE INFORMATION
                     ChkProjTitle(strD1, F2)
@@ -182,7 +182,7 @@ Partial Module modChkDFile
 
                 Case "B"
                     If blnB = True Then PrintLine(F2, "--(ERROR) Duplicate project comment record found.") : PrntSSNErr(F2)
-                    GetFixedString(strDescRec, 770S, F1)
+                    GetFixedString(strDescRec, 770, F1)
                     strD1 = "B" & strDescRec
                     ChkProjCom(strD1, F2) 'CHECK PROJECT COMMENT INFORMATION
                     blnB = True
@@ -215,15 +215,15 @@ Partial Module modChkDFile
                     NumDesc += 1S
 
 
-                    GetFixedString(strDescRec, 584S, F1)
+                    GetFixedString(strDescRec, 584, F1)
                     strD1 = "@" & strDescRec
 
 
 
                     'check to see if description is loadable
-                    strCond = Mid(strDescRec, 198S, 5S)
+                    strCond = Mid(strDescRec, 198, 5)
                     ' A T or W anywhere in the five condition characters sets the flag.
-                    If InStr(1S, strCond, "T") > 0S Or InStr(1S, strCond, "W") > 0S Then
+                    If InStr(1, strCond, "T") > 0 Or InStr(1, strCond, "W") > 0 Then
                         blnTWMk = True
                     Else
                         blnTWMk = False
@@ -232,31 +232,31 @@ Partial Module modChkDFile
 
                     ' Four characters give at most 9999, which stays within the 0-9999 per-SSN
                     ' arrays. Non-numeric text gives 0.
-                    SSN = CShort(Val(Mid(strD1, 2S, 4S)))
-                    strDesig = Trim(Mid(strD1, 6S, 6S))
-                    CCode = Mid(strD1, 12S, 1S)
+                    SSN = CShort(Val(Mid(strD1, 2, 4)))
+                    strDesig = Trim(Mid(strD1, 6, 6))
+                    CCode = Mid(strD1, 12, 1)
                     Dim arrIDBMarks(0) As String
 
                     ' The lookup is skipped for a blank designation, when there is no IDB data, or
                     ' when record column 579 is "X".
-                    If strDesig <> "" And blnNoIntConn = False And Mid(strD1, 579S, 1S) <> "X" Then
+                    If strDesig <> "" And blnNoIntConn = False And Mid(strD1, 579, 1) <> "X" Then
                         ' Each mark is searched from the start of arrIDBData, so the database
                         ' rows need not be in the order of the file.
                         intCount = 0
                         Do
                             If intCount > UBound(arrIDBData) Then Exit Do
-                            If InStr(arrIDBData(intCount), "|") > 0S Then
+                            If InStr(arrIDBData(intCount), "|") > 0 Then
                                 arrIDBMarks = Split(arrIDBData(intCount), "|")
 
-                                If arrIDBMarks(4S) = strDesig Then
-                                    If arrIDBMarks(13S) = "X" Then
+                                If arrIDBMarks(4) = strDesig Then
+                                    If arrIDBMarks(13) = "X" Then
                                         Print(F2, "--(ERROR) Mark already listed as destroyed (X) in the NGS IDB")
                                         PrintLine(F2, " condition code [" & CCode & "].")
                                         PrntSSNErr(F2)
                                     End If
-                                    ' When no designation matches, btX keeps the date from the
+                                    ' When no designation matches, dtIDBDate keeps the date from the
                                     ' last match and that value is passed to ChkDescHdr.
-                                    btX = CnvDt2(Trim(arrIDBMarks(10S)))
+                                    dtIDBDate = CnvDt2(Trim(arrIDBMarks(10)))
                                     Exit Do
                                 End If
                             End If
@@ -266,42 +266,42 @@ Partial Module modChkDFile
 
                     Else
 
-                        ReDim arrIDBMarks(35S)
+                        ReDim arrIDBMarks(35)
 
                     End If
 
                     'update progress bar
-                    frmMain.sbStatusBar.Items(0S).Text = "Checking Description for SSN: " & Str(SSN)
+                    frmMain.sbStatusBar.Items(0).Text = "Checking Description for SSN: " & Str(SSN)
 
 
-                    ChkDescHdr(strD1, strYe, strMkYr, strDescTXT, blnTWMk, btX, F2)
+                    ChkDescHdr(strD1, strTextStat, strMCode, strRptType, blnTWMk, dtIDBDate, F2)
 
-                    strScale = Mid(strD1, 206S, 2S)
-                    strLink = Mid(strD1, 211S, 25S)
+                    strScale = Mid(strD1, 206, 2)
+                    strLink = Mid(strD1, 211, 25)
 
                     ' A repeated SSN overwrites the earlier description's entry, so the loading
                     ' lists show each SSN once.
-                    strDescSSN(SSN) = strDescTXT
+                    strDescSSN(SSN) = strRptType
                     blnV = False
                     intDesc += 1S
 
                 Case "G"
 
-                    GetFixedString(strDescRec, 16S, F1)
+                    GetFixedString(strDescRec, 16, F1)
                     strD1 = "G" & strDescRec
                     ChkUdgMark(strD1, F2)
                     intG += 1S
 
                 Case "H"
 
-                    GetFixedString(strDescRec, 57S, F1)
+                    GetFixedString(strDescRec, 57, F1)
                     strD1 = "H" & strDescRec
                     ChkReset(strD1, F2, blnPre1986)
                     intH += 1S
 
                 Case "J"
 
-                    GetFixedString(strDescRec, 83S, F1)
+                    GetFixedString(strDescRec, 83, F1)
                     intJ += 1S
 
                 Case "K"
@@ -313,14 +313,14 @@ Partial Module modChkDFile
                     ' L and T records belong to the most recent "@" header, so the flag is keyed
                     ' by the current SSN.
                     blnPos(SSN) = True ' have position for the ssn
-                    GetFixedString(strDescRec, 45S, F1)
+                    GetFixedString(strDescRec, 45, F1)
                     strD1 = "L" & strDescRec
                     ChkMkPos(strD1, strScale, strLink, F2)
 
                     intL += 1S
                 Case "M"
 
-                    GetFixedString(strDescRec, 31S, F1)
+                    GetFixedString(strDescRec, 31, F1)
 
                     intM += 1S
 
@@ -329,11 +329,11 @@ Partial Module modChkDFile
 
                     GetVarString(strDescRec, F1)
                     strD1 = "T" & strDescRec
-                    If Len(strDescRec) > 0S Then
+                    If Len(strDescRec) > 0 Then
                         ' The final character of the text is dropped before checking. Empty text
                         ' skips the check.
-                        strDescRec = Left(strDescRec, Len(strDescRec) - 1S)
-                        ChkDescText(strDescRec, strYe, strMkYr, F2, blnSupThreeChk)
+                        strDescRec = Left(strDescRec, Len(strDescRec) - 1)
+                        ChkDescText(strDescRec, strTextStat, strMCode, F2, blnSupThreeChk)
                     End If
 
                     ' This check runs on every T record, so the L record must come before the T
@@ -343,7 +343,7 @@ Partial Module modChkDFile
                     intT += 1S
                 Case "V"
                     blnV = True
-                    GetFixedString(strDescRec, 7S, F1)
+                    GetFixedString(strDescRec, 7, F1)
 
                     strD1 = "V" & strDescRec
 
@@ -374,20 +374,20 @@ Partial Module modChkDFile
             End Select
         End If
 
-        PrintLine(F2, New String("-"c, 80S))
+        PrintLine(F2, New String("-"c, 80))
         PrintLine(F2, "END OF WINDESC CHECK LISTING   DESCRIPTIONS PROCESSED:" & CStr(NumDesc))
-        PrintLine(F2, "NUMBER OF HEADER (D) RECORDS FOUND:             " & intD.ToString, TAB(55S), "ALLOWED: 1")
-        PrintLine(F2, "NUMBER OF PROJ TITLE (A) RECORDS FOUND:         " & intA.ToString, TAB(55S), "ALLOWED: 1")
-        PrintLine(F2, "NUMBER OF PROJ COMMENT (B) RECORDS FOUND:       " & intB.ToString, TAB(55S), "ALLOWED: 0-1")
-        PrintLine(F2, "NUMBER OF DESC HEADER (@) RECORDS FOUND:        " & intDesc.ToString, TAB(55S), "ALLOWED: 1-9999")
-        PrintLine(F2, "NUMBER OF UNDERGROUND MK (G) RECORDS FOUND:     " & intG.ToString, TAB(55S), "ALLOWED: 0-9999")
-        PrintLine(F2, "NUMBER OF RESET (H) RECORDS FOUND:              " & intH.ToString, TAB(55S), "ALLOWED: 0-9999")
-        PrintLine(F2, "NUMBER OF BOX SCORE (J) RECORDS FOUND:          " & intJ.ToString, TAB(55S), "ALLOWED: 0")
-        PrintLine(F2, "NUMBER OF RECOVERY HISTORY (K) RECORDS FOUND:   " & intK.ToString, TAB(55S), "ALLOWED: 0")
-        PrintLine(F2, "NUMBER OF POSITION (L) RECORDS FOUND:           " & intL.ToString, TAB(55S), "ALLOWED: 1-9999")
-        PrintLine(F2, "NUMBER OF ORTHOMETRIC HEIGHT (M) RECORDS FOUND: " & intM.ToString, TAB(55S), "ALLOWED: 0-9999")
-        PrintLine(F2, "NUMBER OF DESCRIPTIVE TEXT (T) RECORDS FOUND:   " & intT.ToString, TAB(55S), "ALLOWED: 1-9999")
-        PrintLine(F2, "NUMBER OF VERTICAL MARK (V) RECORDS FOUND:      " & intV.ToString, TAB(55S), "ALLOWED: 0-9999")
+        PrintLine(F2, "NUMBER OF HEADER (D) RECORDS FOUND:             " & intD.ToString, TAB(55), "ALLOWED: 1")
+        PrintLine(F2, "NUMBER OF PROJ TITLE (A) RECORDS FOUND:         " & intA.ToString, TAB(55), "ALLOWED: 1")
+        PrintLine(F2, "NUMBER OF PROJ COMMENT (B) RECORDS FOUND:       " & intB.ToString, TAB(55), "ALLOWED: 0-1")
+        PrintLine(F2, "NUMBER OF DESC HEADER (@) RECORDS FOUND:        " & intDesc.ToString, TAB(55), "ALLOWED: 1-9999")
+        PrintLine(F2, "NUMBER OF UNDERGROUND MK (G) RECORDS FOUND:     " & intG.ToString, TAB(55), "ALLOWED: 0-9999")
+        PrintLine(F2, "NUMBER OF RESET (H) RECORDS FOUND:              " & intH.ToString, TAB(55), "ALLOWED: 0-9999")
+        PrintLine(F2, "NUMBER OF BOX SCORE (J) RECORDS FOUND:          " & intJ.ToString, TAB(55), "ALLOWED: 0")
+        PrintLine(F2, "NUMBER OF RECOVERY HISTORY (K) RECORDS FOUND:   " & intK.ToString, TAB(55), "ALLOWED: 0")
+        PrintLine(F2, "NUMBER OF POSITION (L) RECORDS FOUND:           " & intL.ToString, TAB(55), "ALLOWED: 1-9999")
+        PrintLine(F2, "NUMBER OF ORTHOMETRIC HEIGHT (M) RECORDS FOUND: " & intM.ToString, TAB(55), "ALLOWED: 0-9999")
+        PrintLine(F2, "NUMBER OF DESCRIPTIVE TEXT (T) RECORDS FOUND:   " & intT.ToString, TAB(55), "ALLOWED: 1-9999")
+        PrintLine(F2, "NUMBER OF VERTICAL MARK (V) RECORDS FOUND:      " & intV.ToString, TAB(55), "ALLOWED: 0-9999")
         PrintLine(F2, "ERRORS:" & NumErrs.ToString)
         PrintLine(F2, "WARNINGS:" & NumWarn.ToString)
 
