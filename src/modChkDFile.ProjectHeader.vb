@@ -13,8 +13,8 @@ Partial Module modChkDFile
 
         Dim J As Short
         Dim ErrInSE As Boolean
-        Dim TempStr1 As String = ""
-        Dim TempStr As String
+        Dim strBadChar As String = ""
+        Dim strDMS As String
 
         'Program name must be CHKDDESC
         'or CHKDLOAD or DESC or DISCREP
@@ -142,7 +142,7 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         End If
 
-        ChkFCDate((Mid(DRec, 27, 8)), F2)
+        ChkFCDate(Mid(DRec, 27, 8), F2)
 
         ' The accession prefix is in columns 35-37 and is trimmed, so "A  " matches "A".
         Select Case Trim(Mid(DRec, 35, 3))
@@ -182,7 +182,7 @@ Partial Module modChkDFile
         ' The accession number is in columns 38-45. A blank one is an error only in-house.
         If Trim(Mid(DRec, 38, 8)) <> "" Then
             'Had a number, if GPS, need to be sure it is valid.
-            If Not IsNumeric((Trim(Mid(DRec, 38, 8)))) Then
+            If Not IsNumeric(Trim(Mid(DRec, 38, 8))) Then
                 'If It is not numeric, then it is in error
                 PrintLine(F2, "--(ERROR) Invalid accession number [" & Mid(DRec, 38, 8) & "].")
                 PrintLine(F2, "")
@@ -199,7 +199,7 @@ Partial Module modChkDFile
         End If
 
         ' The part code is in columns 46-49 and may be blank.
-        If Trim(Mid(DRec, 46, 4)) <> "" And Not IsAlphaNum((Trim(Mid(DRec, 46, 4)))) Then
+        If Trim(Mid(DRec, 46, 4)) <> "" And Not IsAlphaNum(Trim(Mid(DRec, 46, 4))) Then
             Print(F2, "--(ERROR) Part code [" & Mid(DRec, 46, 4))
             PrintLine(F2, "] is not in the range AAAA to 9999.")
             PrintLine(F2, "")
@@ -209,7 +209,7 @@ Partial Module modChkDFile
         If Trim(Mid(DRec, 50, 2)) <> "" Then
             ' The job code is in columns 50-51. The first character must be A-Z and the second
             ' must pass IsAlphaNum. A leading blank fails because Asc(" ") is below Asc("A").
-            If Asc(Mid(DRec, 50, 1)) < Asc("A") Or Asc(Mid(DRec, 50, 1)) > Asc("Z") Or Not IsAlphaNum((Mid(DRec, 51, 1))) Then
+            If Asc(Mid(DRec, 50, 1)) < Asc("A") Or Asc(Mid(DRec, 50, 1)) > Asc("Z") Or Not IsAlphaNum(Mid(DRec, 51, 1)) Then
                 Print(F2, "--(ERROR) Job code [" & Mid(DRec, 50, 2))
                 PrintLine(F2, "] is not in the range AA to Z9.")
                 PrintLine(F2, "")
@@ -248,7 +248,7 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         Else
             'Check against table
-            If ChkOrganCode((Mid(DRec, 53, 6))) = False Then
+            If ChkOrganCode(Mid(DRec, 53, 6)) = False Then
                 'Error, invalid agency code
                 PrintLine(F2, "--(ERROR) Submitting/reporting organization code [" & Mid(DRec, 53, 6) & "]")
                 PrintLine(F2, TAB(11), "in the project header record is invalid.")
@@ -276,9 +276,9 @@ Partial Module modChkDFile
                     NumErrs = NumErrs + 1
                 Else
                     'First char is OK, test others in ANSMPC set
-                    FindBadCharANSMPC((Mid(DRec, 59, 80)), TempStr1)
-                    If TempStr1 <> "" Then
-                        PrintLine(F2, "--(ERROR) Invalid character(s) [" & TempStr1 & "]")
+                    FindBadCharANSMPC(Mid(DRec, 59, 80), strBadChar)
+                    If strBadChar <> "" Then
+                        PrintLine(F2, "--(ERROR) Invalid character(s) [" & strBadChar & "]")
                         PrintLine(F2, TAB(11), "found in agency full name/definition.")
                         PrintLine(F2, "")
                         NumErrs = NumErrs + 1
@@ -287,7 +287,7 @@ Partial Module modChkDFile
             Else
                 'An existing agency code, check to insure that the
                 'agency name and code go together
-                If DoesONameMatchOCode((Trim(Mid(DRec, 59, 80))), (Mid(DRec, 53, 6))) = False Then
+                If DoesONameMatchOCode(Trim(Mid(DRec, 59, 80)), Mid(DRec, 53, 6)) = False Then
                     Print(F2, "--(ERROR) Submitting/reporting organization full name/definition")
                     PrintLine(F2, "[" & Trim(Mid(DRec, 59, 80)) & "]")
                     PrintLine(F2, TAB(11), "in the project header record is invalid for")
@@ -322,9 +322,9 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         End If
 
-        TempStr = Trim(Mid(DRec, 140, 12))
+        strDMS = Trim(Mid(DRec, 140, 12))
         ' The second argument is 90 for latitudes and 360 for longitudes.
-        If Not IsValidDMS(TempStr, 90) Then
+        If Not IsValidDMS(strDMS, 90) Then
             PrintLine(F2, "--(ERROR) Maximum latitude [" & Trim(Mid(DRec, 140, 12)) & "] is invalid.")
             PrintLine(F2, "")
             NumErrs = NumErrs + 1
@@ -343,8 +343,8 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         End If
 
-        TempStr = Trim(Mid(DRec, 153, 12))
-        If Not IsValidDMS(TempStr, 90) Then
+        strDMS = Trim(Mid(DRec, 153, 12))
+        If Not IsValidDMS(strDMS, 90) Then
             PrintLine(F2, "--(ERROR) Minimum latitude [" & Trim(Mid(DRec, 153, 12)) & "] is invalid.")
             PrintLine(F2, "")
             NumErrs = NumErrs + 1
@@ -377,8 +377,8 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         End If
 
-        TempStr = Trim(Mid(DRec, 166, 13))
-        If Not IsValidDMS(TempStr, 360) Then
+        strDMS = Trim(Mid(DRec, 166, 13))
+        If Not IsValidDMS(strDMS, 360) Then
             PrintLine(F2, "--(ERROR) Maximum longitude [" & Trim(Mid(DRec, 166, 13)) & "] is invalid.")
             PrintLine(F2, "")
             NumErrs = NumErrs + 1
@@ -396,8 +396,8 @@ Partial Module modChkDFile
             NumErrs = NumErrs + 1
         End If
 
-        TempStr = Trim(Mid(DRec, 180, 13))
-        If Not IsValidDMS(TempStr, 360) Then
+        strDMS = Trim(Mid(DRec, 180, 13))
+        If Not IsValidDMS(strDMS, 360) Then
             PrintLine(F2, "--(ERROR) Minimum longitude [" & Trim(Mid(DRec, 180, 13)) & "] is invalid.")
             PrintLine(F2, "")
             NumErrs = NumErrs + 1

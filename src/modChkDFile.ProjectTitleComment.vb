@@ -5,7 +5,7 @@ Partial Module modChkDFile
         Dim PhoneWarn As Boolean
         Dim BadChar As String = ""
         Dim WrnCR As Boolean
-        Dim OtherWarn As Boolean
+        Dim GeoPosWarn As Boolean
         ' A wrong length is counted but does not stop the checks below.
         If Len(DRec) <> 281 Then
             Print(F2, "--(ERROR) Invalid project title record length [")
@@ -26,7 +26,7 @@ Partial Module modChkDFile
             ' Records of 300 characters or more skip the scan. Then BadChar stays empty and the
             ' flags stay False, so no character or phone warnings are reported.
             If Len(DRec) < 300 Then
-                FindBadCharTitle(Mid(DRec, 2), BadChar, PhoneWarn, WrnCR, OtherWarn)
+                FindBadCharTitle(Mid(DRec, 2), BadChar, PhoneWarn, WrnCR, GeoPosWarn)
             End If
             If BadChar <> "" Then
                 PrintLine(F2, "--(ERROR) Invalid character(s) [" & BadChar & "] in project title.")
@@ -55,7 +55,7 @@ Partial Module modChkDFile
         Dim PhoneWarn As Boolean
         Dim BadChar As String = ""
         Dim WrnCR As Boolean
-        Dim OtherWarn As Boolean
+        Dim GeoPosWarn As Boolean
         If Len(DRec) <> 771 Then
             Print(F2, "--(ERROR) Invalid project comment record length [")
             PrintLine(F2, Len(DRec).ToString("####") & "], 771 characters expected.")
@@ -70,7 +70,7 @@ Partial Module modChkDFile
             End If
             ' Same rule as the title: records of 800 characters or more are not scanned.
             If Len(DRec) < 800 Then
-                FindBadCharTitle(Mid(DRec, 2), BadChar, PhoneWarn, WrnCR, OtherWarn)
+                FindBadCharTitle(Mid(DRec, 2), BadChar, PhoneWarn, WrnCR, GeoPosWarn)
             End If
             If BadChar <> "" Then
                 PrintLine(F2, "--(ERROR) Invalid character(s) [" & BadChar & "] in project comment.")
