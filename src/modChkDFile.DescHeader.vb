@@ -13,17 +13,17 @@ Partial Module modChkDFile
 	Private Sub ChkDescHdr(ByRef DRec As String, ByRef strTextStat As String, ByRef MCode As String, ByRef RptType As String, ByRef blnT As Boolean, ByRef dtMon As Date, ByRef F2 As Short)
 		
 		Dim blnSuppress9000 As Boolean
-		Dim dtRec As Date
+		Dim dtNow As Date
 		Dim i, J As Short
 		Dim strText As String
 		Dim str2 As String
 		Dim Str3, Str4 As String
-		Dim Extra As String = ""
-		Dim Yes_No As Boolean
+		Dim strBadChar As String = ""
+		Dim blnDblBlanks As Boolean
 		Dim datR As Date
-		Dim strImage As String = ""
+		Dim strSetDate As String = ""
 		Dim CalStat As String = ""
-		Dim PNum As String = ""
+		Dim FPRCode As String = ""
 		Dim Pid As String = ""
 		Dim FPRunit As String
 		
@@ -33,11 +33,11 @@ Partial Module modChkDFile
 		blnSuppress9000 = CBool(GetSetting(My.Application.Info.Title, "Settings", "Suppress9000Check", CStr(False)))
 		' Taken once so the setting date and the recovery date are both compared with the same
 		' moment.
-		dtRec = Now
+		dtNow = Now
 		CCode = Mid(DRec, 12, 1)
 		MCode = Trim(Mid(DRec, 237, 2))
 		Scode = Trim(Mid(DRec, 239, 2))
-		PNum = Trim(Mid(DRec, 275, 1))
+		FPRCode = Trim(Mid(DRec, 275, 1))
 		Pid = Trim(Mid(DRec, 6, 6))
 		CalStat = Trim(Mid(DRec, 206, 2))
 
@@ -215,9 +215,9 @@ Partial Module modChkDFile
 				'11/04/2011  Replace "E"stablishing point code
 				'with "Z" in check
 				Case "A" To "Z", "DA", "DB", "DD", "DE", "DG", "DH", "DJ", "DK", "DM", "DO", "DP", "DQ", "DR", "DS", "DT", "DU", "DV", "DW", "DZ"
-					' strImage starts empty, and later checks read it as a four-digit year. It
+					' strSetDate starts empty, and later checks read it as a four-digit year. It
 					' stays empty unless this call fills it.
-					FindBadCharStamp(strText, strImage, F2)
+					FindBadCharStamp(strText, strSetDate, F2)
 				Case Else
 					PrintLine(F2, "--(ERROR) Stamping [" + Trim(strText) + "] must be blank for")
 					PrintLine(F2, TAB(11), "monument code [" + MCode + "].")
@@ -303,7 +303,7 @@ Partial Module modChkDFile
 
 				'07/09/2012  Added IW 06/2012  Some IW entries are rod marks
 				If (MCode = "I" And Scode <> "02" And Scode <> "50") Then
-					If Val(Mid(DRec, 468, 4)) > 1980 Or Val(strImage) > 1980 Then
+					If Val(Mid(DRec, 468, 4)) > 1980 Or Val(strSetDate) > 1980 Then
 						PrintLine(F2, "--(WARNING) Most rod marks are now encased by a flange (logo cap).")
 						PrintLine(F2, TAB(11), "If so, use type 'F' (Flange-encased rod).")
 						PrntSSNWarn(F2)
@@ -349,8 +349,8 @@ Partial Module modChkDFile
 		strText = Trim(Mid(DRec, 241, 32))
 		' Reset here because FindBadCharText runs only in some branches, while the two checks
 		' after the Select always run.
-		Yes_No = False
-		Extra = ""
+		blnDblBlanks = False
+		strBadChar = ""
 		If (IsNumeric(MCode)) Then
 			If (VB.Trim(strText) <> vbNullString) Then
 				PrintLine(F2, "--(ERROR) Specific setting text must be blank for landmarks.")
@@ -361,7 +361,7 @@ Partial Module modChkDFile
 				'08/08/2012 (Change 3) 04/2007 - removed setting "04", Combined setting "35" with "36"
 				Case "00", "02", "04", "45", "55", "65"
 					If strText <> vbNullString Then
-						FindBadCharText(strText, Extra, Yes_No)
+						FindBadCharText(strText, strBadChar, blnDblBlanks)
 					End If
 
 				Case "07", "09", "15" To "17", "21", "46" To "50", "56" To "60", "66", "80"
@@ -379,17 +379,17 @@ Partial Module modChkDFile
 						PrintLine(F2, TAB(11), "monument code [" + MCode + "], and setting code [" + Scode + "].")
 						PrntSSNErr(F2)
 					Else
-						FindBadCharText(strText, Extra, Yes_No)
+						FindBadCharText(strText, strBadChar, blnDblBlanks)
 					End If
 
 			End Select
 		End If
-		If Yes_No Then
+		If blnDblBlanks Then
 			PrintLine(F2, "--(ERROR) Specific setting [" + strText + "] contains double embedded spaces.")
 			PrntSSNErr(F2)
 		End If
-		If Extra <> vbNullString Then
-			PrintLine(F2, "--(ERROR) Specific setting text contains invalid character(s) [" + Extra + "].")
+		If strBadChar <> vbNullString Then
+			PrintLine(F2, "--(ERROR) Specific setting text contains invalid character(s) [" + strBadChar + "].")
 			PrntSSNErr(F2)
 		End If
 
@@ -501,7 +501,7 @@ Partial Module modChkDFile
 		str2 = Trim(Mid(DRec, 276, 4))
 		FPRunit = Trim(Mid(DRec, 280, 2))
 
-		Select Case PNum
+		Select Case FPRCode
 			Case ""
 				If str2 <> vbNullString Then
 					PrintLine(F2, "--(ERROR) FPR distance [" + str2 + "] must be blank when FPR code is blank.")
@@ -530,7 +530,7 @@ Partial Module modChkDFile
 				Select Case CCode
 						'changed 11/03/2011 removed condition codes H, P or R
 					Case "N", "X", "Y"
-						PrintLine(F2, "--(ERROR) FPR code [" & PNum & "] must be blank for condition code [" & CCode & "]")
+						PrintLine(F2, "--(ERROR) FPR code [" & FPRCode & "] must be blank for condition code [" & CCode & "]")
 						PrntSSNErr(F2)
 						If str2 <> vbNullString Then
 							PrintLine(F2, "--(ERROR) FPR distance [" & str2 & "] must be blank for condition code [" & CCode & "].")
@@ -544,7 +544,7 @@ Partial Module modChkDFile
 					Case "G", "O", "P", "S"
 						Select Case MCode
 							Case "E", "G", "J", "K", "Y"
-								PrintLine(F2, "--(ERROR) FPR code [" & PNum & "] must be blank for condition code [" & CCode & "],")
+								PrintLine(F2, "--(ERROR) FPR code [" & FPRCode & "] must be blank for condition code [" & CCode & "],")
 								PrintLine(F2, TAB(11), "and monument code [" & MCode & "].")
 								PrntSSNErr(F2)
 								If str2 <> vbNullString Then
@@ -564,17 +564,17 @@ Partial Module modChkDFile
 										' For these setting codes, F must have no distance or
 										' units, and P and R need both. Any other code is
 										' rejected.
-										If PNum <> "F" Then
-											If PNum = "P" OrElse PNum = "R" Then
+										If FPRCode <> "F" Then
+											If FPRCode = "P" OrElse FPRCode = "R" Then
 
 												If str2 = vbNullString Then
-													PrintLine(F2, "--(ERROR) PR distance cannot be blank when FPR code is [" + PNum + "].")
+													PrintLine(F2, "--(ERROR) PR distance cannot be blank when FPR code is [" + FPRCode + "].")
 													PrintLine(F2, TAB(11), "If distance is unknown, put in 1 CM.")
 													PrntSSNErr(F2)
 												End If
 
 												If FPRunit = "" Then
-													PrintLine(F2, "--(ERROR) PR distance units cannot be blank when FPR code is [" + PNum + "].")
+													PrintLine(F2, "--(ERROR) PR distance units cannot be blank when FPR code is [" + FPRCode + "].")
 													PrntSSNErr(F2)
 
 												ElseIf FPRunit = "CM" Then 
@@ -601,7 +601,7 @@ Partial Module modChkDFile
 												End If
 
 											Else
-												PrintLine(F2, "--(ERROR) FPR code [" + PNum + "] is invalid.")
+												PrintLine(F2, "--(ERROR) FPR code [" + FPRCode + "] is invalid.")
 												PrntSSNErr(F2)
 											End If
 										Else
@@ -616,7 +616,7 @@ Partial Module modChkDFile
 
 										End If
 									Case Else
-										PrintLine(F2, "--(ERROR) FPR code [" & PNum & "] must be blank for condition code [" & CCode & "],")
+										PrintLine(F2, "--(ERROR) FPR code [" & FPRCode & "] must be blank for condition code [" & CCode & "],")
 										PrintLine(F2, TAB(11), "monument code [" & MCode & "], and setting code [" & Scode & "].")
 										PrntSSNErr(F2)
 										If str2 <> vbNullString Then
@@ -686,9 +686,9 @@ Partial Module modChkDFile
 										PrntSSNErr(F2)
 									Else
 										'08/20/98
-										If PNum = vbNullString Then
+										If FPRCode = vbNullString Then
 											PrintLine(F2, "--(ERROR) Rod/pipe depth [" + strText + "] must be blank for condition code [" + CCode + "],")
-											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + PNum + "]")
+											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + FPRCode + "]")
 											PrintLine(F2, TAB(11), "--OR-- FPR code, rod/pipe depth, and rod/pipe depth units must be filled-in.")
 											PrntSSNErr(F2)
 										End If
@@ -723,9 +723,9 @@ Partial Module modChkDFile
 										PrntSSNErr(F2)
 									Else
 										'08/20/98
-										If PNum = vbNullString Then
+										If FPRCode = vbNullString Then
 											PrintLine(F2, "--(ERROR) Rod/pipe depth [" + strText + "] must be blank for condition code [" + CCode + "],")
-											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + PNum + "]")
+											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + FPRCode + "]")
 											PrintLine(F2, TAB(11), "--OR-- FPR code, rod/pipe depth, and rod/pipe depth units must be filled-in.")
 											PrntSSNErr(F2)
 										End If
@@ -763,9 +763,9 @@ Partial Module modChkDFile
 										PrntSSNErr(F2)
 									Else
 										'08/20/98
-										If PNum = vbNullString Then
+										If FPRCode = vbNullString Then
 											PrintLine(F2, "--(ERROR) Rod/pipe depth [" + strText + "] must be blank for condition code [" + CCode + "],")
-											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + PNum + "]")
+											PrintLine(F2, TAB(11), "monument code [" + MCode + "], setting code [" + Scode + "], and FPR code [" + FPRCode + "]")
 											PrintLine(F2, TAB(11), "--OR-- FPR code, rod/pipe depth, and rod/pipe depth units must be filled-in.")
 											PrntSSNErr(F2)
 										End If
@@ -833,7 +833,7 @@ Partial Module modChkDFile
 									PrntSSNErr(F2)
 								Else
 									'07/06/2009
-									If PNum = vbNullString Then
+									If FPRCode = vbNullString Then
 										PrintLine(F2, "--(ERROR) FPR code cannot be blank for condition code [S], monument")
 										PrintLine(F2, TAB(11), "code [" & MCode & "], and setting code [" & Scode & "].")
 										PrntSSNErr(F2)
@@ -863,7 +863,7 @@ Partial Module modChkDFile
 									PrintLine(F2, TAB(11), "code [" & MCode & "], and setting code [" & Scode & "].")
 									PrntSSNErr(F2)
 								Else
-									If PNum = vbNullString Then
+									If FPRCode = vbNullString Then
 										PrintLine(F2, "--(ERROR) FPR code cannot be blank for condition code [S], monument")
 										PrintLine(F2, TAB(11), "code [" & MCode & "], and setting code [" & Scode & "].")
 										PrntSSNErr(F2)
@@ -893,7 +893,7 @@ Partial Module modChkDFile
 									PrintLine(F2, TAB(11), "code [" & MCode & "], and setting code [" & Scode & "].")
 									PrntSSNErr(F2)
 								Else
-									If PNum = vbNullString Then
+									If FPRCode = vbNullString Then
 										PrintLine(F2, "--(ERROR) FPR code cannot be blank for condition code [S], monument")
 										PrintLine(F2, TAB(11), "code [" & MCode & "], and setting code [" & Scode & "].")
 										PrntSSNErr(F2)
@@ -1013,9 +1013,9 @@ Partial Module modChkDFile
 								PrintLine(F2, "--(ERROR) The first character of agency full name/definition cannot be" + " a blank.")
 								PrntSSNErr(F2)
 							End If
-							FindBadCharOrganName(Str3, Extra)
-							If Extra <> vbNullString Then
-								PrintLine(F2, "--(ERROR) Invalid character(s) [" & Extra & "] found in agency full name/definition.")
+							FindBadCharOrganName(Str3, strBadChar)
+							If strBadChar <> vbNullString Then
+								PrintLine(F2, "--(ERROR) Invalid character(s) [" & strBadChar & "] found in agency full name/definition.")
 								PrntSSNErr(F2)
 							End If
 						End If
@@ -1100,9 +1100,9 @@ Partial Module modChkDFile
 						PrintLine(F2, "--(ERROR) The first character of setting/establishing agency" + " full name/definition cannot be a blank.")
 						PrntSSNErr(F2)
 					End If
-					FindBadCharOrganName(Str3, Extra)
-					If Extra <> vbNullString Then
-						PrintLine(F2, "--(ERROR) Invalid character(s) [" + Extra + "] found" + " in setting/establishing agency full name/definition.")
+					FindBadCharOrganName(Str3, strBadChar)
+					If strBadChar <> vbNullString Then
+						PrintLine(F2, "--(ERROR) Invalid character(s) [" + strBadChar + "] found" + " in setting/establishing agency full name/definition.")
 						PrntSSNErr(F2)
 					End If
 				End If
@@ -1132,16 +1132,16 @@ Partial Module modChkDFile
 		Else
 			If isValidDate(strText) Then
 				dtMon = CnvDt2(strText)
-				If dtMon > dtRec Then
+				If dtMon > dtNow Then
 					PrintLine(F2, "--(ERROR) Setting date [" & strText & "] is invalid.")
 					PrntSSNErr(F2)
 				End If
 				' The tidal-designation and first-observation warnings sit inside this test, so
 				' they are raised only when a stamping year was found.
-				If strImage <> vbNullString Then
-					If VB.Left(strText, 4) <> strImage Then
+				If strSetDate <> vbNullString Then
+					If VB.Left(strText, 4) <> strSetDate Then
 						Print(F2, "--(WARNING) Setting date [" + strText + "] is different ")
-						PrintLine(F2, "from possible stamping date [" + strImage + "]")
+						PrintLine(F2, "from possible stamping date [" + strSetDate + "]")
 						PrntSSNWarn(F2)
 					End If
 					If Val(VB.Left(strText, 4)) > 1976 Then
@@ -1217,9 +1217,9 @@ Partial Module modChkDFile
 						PrintLine(F2, "--(ERROR) The first character of recovering/reporting agency" + " full name/definition cannot be a blank.")
 						PrntSSNErr(F2)
 					End If
-					FindBadCharOrganName(Str3, Extra)
-					If Extra <> vbNullString Then
-						PrintLine(F2, "--(ERROR) Invalid character(s) [" + Extra + "] found" + " in recovering/reporting agency full name/definition.")
+					FindBadCharOrganName(Str3, strBadChar)
+					If strBadChar <> vbNullString Then
+						PrintLine(F2, "--(ERROR) Invalid character(s) [" + strBadChar + "] found" + " in recovering/reporting agency full name/definition.")
 						PrntSSNErr(F2)
 					End If
 				End If
@@ -1266,7 +1266,7 @@ Partial Module modChkDFile
 					PrntSSNErr(F2)
 				Else
 					datR = CnvDt2(strText)
-					If datR > dtRec Then
+					If datR > dtNow Then
 						PrintLine(F2, "--(ERROR) Invalid recovery/report date [" + strText + "].")
 						PrntSSNErr(F2)
 					ElseIf datR < dtMon Then 
