@@ -15,11 +15,11 @@ Partial Module modChkDFile
         Dim I As Short
 
         Dim Lat, Lon As Double
-        Dim Err, OrderCh, LatD, LonD, PID_Name, PID_Descr, TechCh, strHCh, strOCh, strTCh As String
+        Dim strFileType, OrderCh, LatD, LonD, PID_Name, PID_Descr, TechCh, strHCh, strOCh, strTCh As String
         Dim strYear, AdjDate As String
         Static blnLoadHD As Boolean
 
-        Err = ""
+        strFileType = ""
         LatD = ""
         LonD = ""
         OrderCh = ""
@@ -35,7 +35,7 @@ Partial Module modChkDFile
         '137
         If blnLoadHD = False Then
 
-            modFU.FTA(SupportFilePath & "Horizontal_Datum.dat", aHD, Err, Temp, False)
+            modFU.FTA(SupportFilePath & "Horizontal_Datum.dat", aHD, strFileType, Temp, False)
             blnLoadHD = True
         End If
 
@@ -431,18 +431,18 @@ Partial Module modChkDFile
     Private Function IsAlphaNum(ByRef strAN As String) As Boolean
 
         Dim I As Short
-        Dim chr As Integer
+        Dim intAsc As Integer
 
         IsAlphaNum = True
 
         For I = 1 To Len(strAN)
 
-            chr = Asc(Mid(strAN, I, 1))
+            intAsc = Asc(Mid(strAN, I, 1))
 
             '48 - 57  - 0 1 2 3 4 5 6 7 8 9
             '65 - 90  - A B C D E F G H I J K L M N O P Q R S T U V W X Y Z
 
-            Select Case chr
+            Select Case intAsc
                 Case 48 To 57
                 Case 65 To 90
                 Case Else
@@ -457,17 +457,17 @@ Partial Module modChkDFile
     ''' Allowed characters are space, plus, comma, hyphen, digits and uppercase letters. Every other
     ''' character is appended in order, repeats included. An empty strBadChar means the name passed.
     ''' </summary>
-    Private Sub FindBadCharANSMPC(ByRef strTemp As String, ByRef strBadChar As String)
+    Private Sub FindBadCharANSMPC(ByRef strName As String, ByRef strBadChar As String)
 
         Dim iChar As Short
-        Dim strChar As Integer
+        Dim intAsc As Integer
         strBadChar = ""
 
         'Check for each character in the name.
 
-        For iChar = 1 To Len(strTemp)
+        For iChar = 1 To Len(strName)
 
-            strChar = Asc(Mid(strTemp, iChar, 1))
+            intAsc = Asc(Mid(strName, iChar, 1))
 
             '32 - Space
             '43 - +
@@ -476,14 +476,14 @@ Partial Module modChkDFile
             '48 - 57  - 0 1 2 3 4 5 6 7 8 9
             '65 - 90  - A B C D E F G H I J K L M N O P Q R S T U V W X Y Z
 
-            Select Case strChar
+            Select Case intAsc
                 Case 32
                 Case 43 To 45
                 Case 48 To 57
                 Case 65 To 90
                 Case Else
                     'Add the invalid character to the string.
-                    strBadChar = strBadChar & Mid(strTemp, iChar, 1)
+                    strBadChar = strBadChar & Mid(strName, iChar, 1)
             End Select
         Next
 
