@@ -1,5 +1,4 @@
 Partial Module modChkDFile
-    Private d As Boolean
 
     ''' <summary>
     ''' All outputs are cleared first, so earlier values never carry over. Repeated bad characters
@@ -11,12 +10,12 @@ Partial Module modChkDFile
         Dim i As Short
         Dim iAsc As Integer
         Dim BlnPrevPeriod As Boolean
-        Dim strPrevChr, strPrevChr3 As String
+        Dim strPrevChr, strShape As String
 
         strPrevChr = ""
-        ' strPrevChr3 holds the title's shape: each digit becomes "d", and only space ) - . / are
+        ' strShape holds the title's shape: each digit becomes "d", and only space ) - . / are
         ' copied. Letters add nothing.
-        strPrevChr3 = ""
+        strShape = ""
         blnGeoPos = False
         blnPhone = False
         blnXCRLF = False
@@ -31,28 +30,28 @@ Partial Module modChkDFile
                 Case 13  ' Carriage Return
                     If Not BlnPrevPeriod Then blnXCRLF = True
                 Case 32  '  Space
-                    strPrevChr3 = strPrevChr3 & " "
+                    strShape = strShape & " "
                 Case 39  ' Aposyphe
                     BlnPrevPeriod = False
                 Case 40  ' Left Parenthicies
                     BlnPrevPeriod = False
                 Case 41  ' Right Parenthicies
                     BlnPrevPeriod = False
-                    strPrevChr3 = strPrevChr3 & ")"
+                    strShape = strShape & ")"
                 Case 42 To 44  ' *+,
                     BlnPrevPeriod = False
                 Case 45  ' Dash
-                    strPrevChr3 = strPrevChr3 & "-"
+                    strShape = strShape & "-"
                     BlnPrevPeriod = False
                 Case 46  ' Period
-                    strPrevChr3 = strPrevChr3 & "."
+                    strShape = strShape & "."
                     BlnPrevPeriod = True
                 Case 47  '  Slash
-                    strPrevChr3 = strPrevChr3 & "/"
+                    strShape = strShape & "/"
                     BlnPrevPeriod = False
                 Case 48 To 57  ' 0-9
                     BlnPrevPeriod = False
-                    strPrevChr3 = strPrevChr3 & "d"
+                    strShape = strShape & "d"
                 Case 61  ' Equal Sign
                     BlnPrevPeriod = False
                 Case 65 To 90  ' A-Z
@@ -62,13 +61,13 @@ Partial Module modChkDFile
             End Select
             strPrevChr = Mid(strTitle, i, 1)
         Next i
-        If InStr(1, strPrevChr3, "ddd-ddd-dddd") > 0 Then blnPhone = True
-        If InStr(1, strPrevChr3, ")ddd-dddd") > 0 Then blnPhone = True
+        If InStr(1, strShape, "ddd-ddd-dddd") > 0 Then blnPhone = True
+        If InStr(1, strShape, ")ddd-dddd") > 0 Then blnPhone = True
         ' "(800) 123-4567" gives "ddd) ddd-dddd" here.
-        If InStr(1, strPrevChr3, ") ddd-dddd") > 0 Then blnPhone = True
+        If InStr(1, strShape, ") ddd-dddd") > 0 Then blnPhone = True
 
-        If InStr(1, strPrevChr3, "dd-dd-dd.d") > 0 Then blnGeoPos = True
-        If InStr(1, strPrevChr3, " dd dd dd.d") > 0 Then blnGeoPos = True
+        If InStr(1, strShape, "dd-dd-dd.d") > 0 Then blnGeoPos = True
+        If InStr(1, strShape, " dd dd dd.d") > 0 Then blnGeoPos = True
 
     End Sub
 
