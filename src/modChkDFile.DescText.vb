@@ -46,36 +46,36 @@ Partial Module modChkDFile
         If blnPhoneNoFound = True Then
             PrintLine(F2, "--(WARNING) " & "Possible phone number(s) found in descriptive text.")
             PrintLine(F2, TAB(11), "Remove any personal or private phone numbers.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If blnGeoPosFound = True Then
             PrintLine(F2, "--(WARNING) " & "Possible geographic position found in descriptive text.")
             PrintLine(F2, TAB(11), "Use position form for geographic position of mark.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
 		If InStr(1, strText, " .") > 0 Then
 			PrintLine(F2, "--(WARNING) " & "No spaces should precede a period in descriptive text.")
-			PrntSSNWarn((F2))
+			PrntSSNWarn(F2)
 		End If
 		If InStr(1, strText, ",  ") > 0 Then
 			PrintLine(F2, "--(WARNING) " & "One space should follow a comma in descriptive text.")
-			PrntSSNWarn((F2))
+			PrntSSNWarn(F2)
 		End If
 		' Three CR/LF pairs in a row mean two blank lines between paragraphs.
 		If InStr(1, strText, vbCrLf & vbCrLf & vbCrLf) > 0 Then
 			PrintLine(F2, "--(WARNING) " & "Only one blank line allowed between paragraphs in descriptive text.")
-			PrntSSNWarn((F2))
+			PrntSSNWarn(F2)
         End If
 		If blnMultSpcsFnd Then
 			PrintLine(F2, "--(WARNING) " & "Extra carriage return(s) found in descriptive text.")
-			PrntSSNWarn((F2))
+			PrntSSNWarn(F2)
 		End If
 		' Any " DEGREES ABOVE " anywhere in the text suppresses this warning, even if another "
 		' DEGREES " is present.
 		If InStr(1, strText, " DEGREES ") > 0 And InStr(1, strText, " DEGREES ABOVE ") = 0 Then
 			PrintLine(F2, "--(WARNING) " & "Do not use bearings in descriptive text.")
 			PrintLine(F2, TAB(11), "Use general compass headings instead, such as 'NORTH-NORTHEAST'.")
-			PrntSSNWarn((F2))
+			PrntSSNWarn(F2)
 		End If
 		
 		' Each later pattern is counted only while the count is under 2, and its count replaces
@@ -116,18 +116,18 @@ Partial Module modChkDFile
 			Case "C"
 				If Len(Trim(strText)) = 0 Then
 					PrintLine(F2, "--(WARNING) " & "No descriptive text found for text status [C]omplete.")
-					PrntSSNWarn((F2))
+					PrntSSNWarn(F2)
 				Else
 					' A numeric MCode exempts the text from the reference-distance warning.
 					If intNumDistText < 2 And Not IsNumeric(MCode) Then
 						PrintLine(F2, "--(WARNING) " & "Two or more reference distances not found in descriptive text")
 						PrintLine(F2, TAB(11), "for text status [C]omplete.  Five reference distances are recommended.")
-						PrntSSNWarn((F2))
+						PrntSSNWarn(F2)
 					End If
 					If blnLocCommentFound = False Then
 						PrintLine(F2, "--(WARNING) " & "No general location found in descriptive text")
 						PrintLine(F2, TAB(11), "for text status [C]omplete.")
-						PrntSSNWarn((F2))
+						PrntSSNWarn(F2)
 					Else
 						' Fewer than two carriage returns means fewer than three paragraphs. This
 						' is checked only when a location phrase was found, and blnSupThreeChk
@@ -135,13 +135,13 @@ Partial Module modChkDFile
 						intNumCharsInText = modCalcs.CharacterCount(strText, vbCr)
 						If intNumCharsInText < 2 And blnSupThreeChk = False Then
 							PrintLine(F2, "--(WARNING) " & "Three-paragraph format expected for text status [C]omplete.")
-							PrntSSNWarn((F2))
+							PrntSSNWarn(F2)
 						End If
 					End If
 					If InStr(1, strText, "RECOVERED AS DESCRIBED") > 0 Then
 						PrintLine(F2, "--(WARNING) " & "Recovery note(s) found in descriptive text for text status")
 						PrintLine(F2, TAB(11), "[C]omplete.  Use Rec code 'M'odify instead.")
-						PrntSSNWarn((F2))
+						PrntSSNWarn(F2)
 					End If
 				End If
 			Case "I"
@@ -152,17 +152,17 @@ Partial Module modChkDFile
 					Case "N"
 						If Len(Trim(strText)) = 0 Then
 							PrintLine(F2, "--(WARNING) " & "No descriptive text found for a non-recovered mark.")
-							PrntSSNWarn((F2))
+							PrntSSNWarn(F2)
 						End If
 					Case "X"
 						If Len(Trim(strText)) = 0 Then
 							PrintLine(F2, "--(WARNING) " & "No descriptive text found for a destroyed mark.")
-							PrntSSNWarn((F2))
+							PrntSSNWarn(F2)
 						End If
 					Case Else
 						If Len(Trim(strText)) = 0 Then
 							PrintLine(F2, "--(WARNING) " & "No descriptive text found for text status [I]ncomplete.")
-							PrntSSNWarn((F2))
+							PrntSSNWarn(F2)
 						End If
 				End Select
             ' Text under status N is expected to be empty. Empty text still warns when the
@@ -170,17 +170,17 @@ Partial Module modChkDFile
             Case "N"
 				If Trim(strText) <> "" Then
 					PrintLine(F2, "--(WARNING) " & "Descriptive text found for text status [N].")
-					PrntSSNWarn((F2))
+					PrntSSNWarn(F2)
                 ElseIf Trim(strText) = "" Then
                     If CCode = "N" Then
                         If Len(Trim(strText)) = 0 Then
                             PrintLine(F2, "--(WARNING) " & "No descriptive text found for a non-recovered mark.")
-                            PrntSSNWarn((F2))
+                            PrntSSNWarn(F2)
                         End If
                     ElseIf CCode = "X" Then
                         If Len(Trim(strText)) = 0 Then
                             PrintLine(F2, "--(WARNING) " & "No descriptive text found for a destroyed mark.")
-                            PrntSSNWarn((F2))
+                            PrntSSNWarn(F2)
                         End If
                     End If
                 End If
@@ -211,54 +211,54 @@ Partial Module modChkDFile
         If blnMarkNFSSFound = True Then
             PrintLine(F2, "--(WARNING) " & "Text may contain historical text.")
             PrintLine(F2, TAB(11), "Please remove any historical text from description.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "GENERAL STATION LOCATION-") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Superfluous text found [GENERAL STATION LOCATION-].")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "TO REACH NARRATIVE-") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Superfluous text found [TO REACH NARRATIVE-].")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "MONUMENT DESCRIPTION AND MEASUREMENTS-") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Superfluous text found [MONUMENT DESCRIPTION AND MEASUREMENTS-].")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "DISK STAMPED") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Disk stamping not needed in descriptive text.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "AND LEVELED TO") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Do not put observation information in descriptive text.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         If InStr(1, strText, "A STANDARD DISK") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Superfluous text found [A STANDARD DISK].")
             PrintLine(F2, TAB(11), "Disk attributes are generally covered in the description header.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         ' "NOT FOUND" counts only at the very start. The two longer phrases count anywhere in the
         ' text.
         If VB.Left(strText, 9) = "NOT FOUND" Or InStr(1, strText, "MARK NOT FOUND") > 0 Or InStr(1, strText, "STATION NOT FOUND") > 0 Then
             If CCode <> "N" Then
                 PrintLine(F2, "--(WARNING) " & "Text indicates mark not found with condition code [" & CCode & "].")
-                PrntSSNWarn((F2))
+                PrntSSNWarn(F2)
             End If
         End If
         If InStr(1, strText, "SUITABLE FOR GPS") > 0 Then
             PrintLine(F2, "--(WARNING) " & "Do not put GPS suitability in descriptive text.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         ' The warning fires only when the count exceeds one, so a single use is allowed.
         If modCalcs.CharacterCount(strText, " IT IS ") > 1 Then
             PrintLine(F2, "--(WARNING) " & "Descriptive text may contain unnecessary 'IT IS' phrases.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
         ' Trailing blanks are trimmed first, so "TEXT.  " still passes. Empty text is not checked.
         If Trim(strText) <> "" And VB.Right(Trim(strText), 1) <> "." Then
             PrintLine(F2, "--(WARNING) " & "Ending period expected.")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
     End Sub
 End Module

@@ -5,11 +5,11 @@ Partial Module modChkDFile
         ' Check for invalid character placement and missing spaces between organization codes.
         Dim limit As Short
         Dim I As Short, strChar As String
-        Dim strNextChar As String, strStuff As String, strOrgCode() As String
+        Dim strNextChar As String, strBadChar As String, strOrgCode() As String
         Dim strPreviousChar As String, strLastFive As String
         strPreviousChar = ""
         strNextChar = ""
-        strStuff = ""
+        strBadChar = ""
         strLastFive = ""
 
         ' The following logic will become obsolete upon completion of the Stamping project,
@@ -37,7 +37,7 @@ Partial Module modChkDFile
                 If Left(strInput, 6) = "TIDAL " Or InStr(1, strInput, " TIDAL ") > 0 Or _
                     Right(strInput, 6) = " TIDAL" Then
                     PrintLine(F2, "--(WARNING) The word 'TIDAL' should not appear in the designation for marks without PIDs.")
-                    PrntSSNWarn((F2))
+                    PrntSSNWarn(F2)
                 End If
             End If
 
@@ -45,13 +45,13 @@ Partial Module modChkDFile
             ' word. "BMX" or "ABM" is not flagged.
             If Left(strInput, 3) = "BM " Or InStr(1, strInput, " BM ") > 0 Or Right(strInput, 3) = " BM" Then
                 PrintLine(F2, "--(WARNING) The letters 'BM' should not appear in designation.")
-                PrntSSNWarn((F2))
+                PrntSSNWarn(F2)
             End If
 
             If Left(strInput, 10) = "BENCHMARK " Or InStr(1, strInput, " BENCH MARK ") > 0 Or _
                 Right(strInput, 11) = " BENCH MARK" Then
                 PrintLine(F2, "--(WARNING) The words 'BENCH MARK' should not appear in designation.")
-                PrntSSNWarn((F2))
+                PrntSSNWarn(F2)
             End If
 
             ' If parsing of more than 1 parameter, a common blunder is to forget to insert 
@@ -93,7 +93,7 @@ Partial Module modChkDFile
                         Case Else
                             Print(F2, "--(WARNING) Possible organization code [" & Trim(strOrgCode(I)))
                             PrintLine(F2, "] found within designation.")
-                            PrntSSNWarn((F2))
+                            PrntSSNWarn(F2)
                     End Select
                 End If
             Next I
@@ -103,14 +103,14 @@ Partial Module modChkDFile
             If Left(strLastFive, 1) = " " And isValidDate(Mid(strLastFive, 2)) Then
                 PrintLine(F2, "--(WARNING) Possible setting year [" & Mid(strLastFive, 2) & "] " _
                           & "found within designation.")
-                PrntSSNWarn((F2))
+                PrntSSNWarn(F2)
 
             End If
 
         End If
 
 
-        strStuff = ""
+        strBadChar = ""
         limit = Len(strInput)
         For I = 1 To limit
             ' At the last character the next character is taken as a blank, so a trailing plus,
@@ -184,14 +184,14 @@ Partial Module modChkDFile
                 Case Else
                     ' Invalid characters are gathered in order of appearance, repeats included,
                     ' and reported once after the loop. For example, "A#B?#" reports "#?#".
-                    strStuff = strStuff & Mid(strInput, I, 1)
+                    strBadChar = strBadChar & Mid(strInput, I, 1)
             End Select
             ' The previous character is updated for every character, blanks included, so a decimal
             ' point after a blank passes its "preceded by" test.
             strPreviousChar = Mid(strInput, I, 1)
         Next I
-        If strStuff <> "" Then
-            PrintLine(F2, "--(ERROR) Invalid character(s) [" & strStuff & "] found in " & strType & ".")
+        If strBadChar <> "" Then
+            PrintLine(F2, "--(ERROR) Invalid character(s) [" & strBadChar & "] found in " & strType & ".")
             PrntSSNErr(F2)
         End If
 
@@ -204,7 +204,7 @@ Partial Module modChkDFile
 
         If InStr(1, strInput, "CORS ARP") > 0 Then
             PrintLine(F2, "--(WARNING) [" & strInput & "] must be no-load if not physically recovered")
-            PrntSSNWarn((F2))
+            PrntSSNWarn(F2)
         End If
 
     End Sub

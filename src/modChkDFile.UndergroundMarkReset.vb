@@ -121,7 +121,7 @@ Partial Module modChkDFile
                             VB.PrintLine(F2, VB.TAB(11), "underground monumentation code [" & McCd & "] is non-blank.")
                             ' The extra parentheses pass a copy of F2, so a ByRef parameter in the
                             ' callee cannot change the caller's file number.
-                            Call PrntSSNWarn((F2))
+                            Call PrntSSNWarn(F2)
                         Else
                             'Underground setting/remonumentation date must be an actual date.
                             If isValidDate(SetDat) = False Then
