@@ -9,27 +9,27 @@ Partial Module modChkDFile
         Dim blnStateIsFound As Boolean
         Dim blnFIPSIsFound As Boolean
         Dim blnCountyIsFound As Boolean
-        Dim strTemp As String = ""
+        Dim strLine As String = ""
         Dim i As Short
         Static blnLoadedFromDisk As Boolean
-        Dim linein As String = ""
+        Dim strErr As String = ""
         Dim strDummy As String = ""
 
         ' The list is read from disk only on the first call and kept for the life of the process,
         ' so edits to Country.dat are not seen until restart.
-        If Not blnLoadedFromDisk Then FTA(SupportFilePath & "Country.dat", Locale, strDummy, linein, False): blnLoadedFromDisk = True
+        If Not blnLoadedFromDisk Then FTA(SupportFilePath & "Country.dat", Locale, strDummy, strErr, False): blnLoadedFromDisk = True
         County = Trim(County)
 
         'Get the state locale list
         For i = LBound(Locale) To UBound(Locale)
-            strTemp = Locale(i)
+            strLine = Locale(i)
             'Check the country
-            If Left(strTemp, 2) = "RA" Then
+            If Left(strLine, 2) = "RA" Then
                 ' A second RA record means the matched country's block has ended, so the search
                 ' stops there.
                 If blnCountryIsFound Then Exit For
 
-                If Mid(strTemp, 5, 2) = Country Then
+                If Mid(strLine, 5, 2) = Country Then
                     blnCountryIsFound = True
                 End If
             End If
@@ -37,17 +37,17 @@ Partial Module modChkDFile
                 'Check the state
                 ' The next RB record ends the matched state's block, so later states' counties are not
                 ' taken for it.
-                If Left(strTemp, 2) = "RB" And blnStateIsFound Then Exit For
-                If Left(strTemp, 2) = "RB" And Mid(strTemp, 5, 2) = State Then blnStateIsFound = True
+                If Left(strLine, 2) = "RB" And blnStateIsFound Then Exit For
+                If Left(strLine, 2) = "RB" And Mid(strLine, 5, 2) = State Then blnStateIsFound = True
                 'Check the FIPS code
                 If blnStateIsFound Then
                     ' RC records hold the FIPS code in columns 5-7 and the county name from column
                     ' 9 onward.
-                    If Left(strTemp, 2) = "RC" Then
-                        If Mid(strTemp, 5, 3) = FIPS Then
+                    If Left(strLine, 2) = "RC" Then
+                        If Mid(strLine, 5, 3) = FIPS Then
                             blnFIPSIsFound = True
                             'Check the county
-                            If Trim(Mid(strTemp, 9)) = County Then
+                            If Trim(Mid(strLine, 9)) = County Then
                                 blnCountyIsFound = True
                             Else
                                 PrintLine(F2, "--(ERROR) County FIPS code [" & FIPS & "] does not match ")
@@ -57,7 +57,7 @@ Partial Module modChkDFile
                             ' The first FIPS match ends the search whether or not the name agrees,
                             ' so at most one mismatch error is written.
                             Exit For
-                        ElseIf FIPS = "" And Trim(Mid(strTemp, 9)) = County Then
+                        ElseIf FIPS = "" And Trim(Mid(strLine, 9)) = County Then
                             blnCountyIsFound = True
                             Exit For
                         End If
@@ -101,7 +101,7 @@ Partial Module modChkDFile
         ' Purpose   : This function loads the valid mon codes from a disk file if that hasn't already been done and finds out
         '             whether MoCode is a valid monument code in the mon code category list
         '
-        Dim TmpAry() As String
+        Dim arrMonCodes() As String
         ' An empty list triggers a reload on every call, so an empty or missing file is read again
         ' each time.
         Static strMonCodeList As String = ""
@@ -116,14 +116,14 @@ Partial Module modChkDFile
         IsValidMonCode = False
 
         'Get the inventory code list
-        TmpAry = Split(strMonCodeList, vbNewLine)
+        arrMonCodes = Split(strMonCodeList, vbNewLine)
 
         'See if the inventory code that was taken from the file is valid
-        For i = LBound(TmpAry) To UBound(TmpAry)
+        For i = LBound(arrMonCodes) To UBound(arrMonCodes)
             ' Column 1 holds the category and the code starts at column 3; for example, the line
             ' "B 12" matches category "B" with code "12".
-            If Left(TmpAry(i), 1) = strMonCat And _
-               Trim(Mid(TmpAry(i), 3)) = Trim(MCode) Then
+            If Left(arrMonCodes(i), 1) = strMonCat And _
+               Trim(Mid(arrMonCodes(i), 3)) = Trim(MCode) Then
                 IsValidMonCode = True
                 Exit For
             End If
