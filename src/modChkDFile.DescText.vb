@@ -18,7 +18,7 @@ Partial Module modChkDFile
 		Dim blnGeoPosFound As Boolean
 		Dim intNumDistText As Integer
 		Dim blnLocCommentFound As Boolean
-		Dim blnMultSpcsFnd As Boolean
+		Dim blnXCRLFFound As Boolean
         Dim strNewText As String
 		
 		Dim blnMarkNFSSFound As Boolean
@@ -34,7 +34,7 @@ Partial Module modChkDFile
 				PrintLine(F2, "--(ERROR) " & "The first character in the text cannot be blank.")
 				PrntSSNErr(F2)
 			End If
-            Call FindBadCharTitle(strText, strBadChars, blnPhoneNoFound, blnMultSpcsFnd, blnGeoPosFound)
+            Call FindBadCharTitle(strText, strBadChars, blnPhoneNoFound, blnXCRLFFound, blnGeoPosFound)
         Else
 			PrintLine(F2, "--(ERROR) Descriptive text record exceeds allowable length.")
 			PrntSSNErr(F2)
@@ -66,7 +66,7 @@ Partial Module modChkDFile
 			PrintLine(F2, "--(WARNING) " & "Only one blank line allowed between paragraphs in descriptive text.")
 			PrntSSNWarn(F2)
         End If
-		If blnMultSpcsFnd Then
+		If blnXCRLFFound Then
 			PrintLine(F2, "--(WARNING) " & "Extra carriage return(s) found in descriptive text.")
 			PrntSSNWarn(F2)
 		End If
