@@ -11,7 +11,7 @@ Partial Public Class frmMain
         Dim i As Short, EWFlag As String, GEKMLFileName As String, TraverseLine As String, LineVals() As String
         Dim NMFrom() As String
         Dim TravConBegDes() As String
-        Dim FrComb() As String, MaxComb As Integer, TrNum As String, TravName As String, TotalTravs As Double
+        Dim FrComb() As String, MaxComb As Integer, TrNum As String, TravName As String, TotalStns As Double
         Dim Des() As String, StartPt As Double, EndPt As Double, RecLen As Integer, TrFromDes() As String
         Dim TrFrom() As Integer, TrTo() As Integer
         Dim LatArr(9999) As Double, LonArr(9999) As Double
@@ -28,7 +28,7 @@ Partial Public Class frmMain
         ' "C:\Job\Site.kml".
         GEKMLFileName = Strings.Left(DesFile, Len(DesFile) - 4) + ".kml"
         NMProj = Path.GetDirectoryName(DesFile) + "\"
-        Call GetLatLonLimits(DesFile, RsLatDeg, RsLonDeg, EndPt, TotalTravs, StartPt, NSFlag, EWFlag, LatArr, LonArr)
+        Call GetLatLonLimits(DesFile, RsLatDeg, RsLonDeg, EndPt, TotalStns, StartPt, NSFlag, EWFlag, LatArr, LonArr)
         ' A longitude over 180 is folded and marked east, e.g. 200 becomes 160 E.
         If LonArr(0) > 180 Then
             LonArr(0) = 360 - LonArr(0)

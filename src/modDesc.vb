@@ -170,10 +170,10 @@ errorHandler:
     ''' LonArr(ssn) west positive. The first station with a position is the look-at point: lat0,
     ''' lon0 and index 0 hold its distance from the equator and from Greenwich, NSFlag and EWFlag
     ''' its hemispheres. StartPt is its latitude and EndPt the station latitude farthest from it (both
-    ''' from the equator, as lat0); TotalTravs counts the stations with a position.
+    ''' from the equator, as lat0); TotalStns counts the stations with a position.
     ''' </summary>
     Public Sub GetLatLonLimits(ByVal strFile As String, ByRef lat0 As Double, ByRef lon0 As Double, ByRef EndPt As Double,
-                               ByRef TotalTravs As Double, ByRef StartPt As Double, ByRef NSFlag As String, ByRef EWFlag As String,
+                               ByRef TotalStns As Double, ByRef StartPt As Double, ByRef NSFlag As String, ByRef EWFlag As String,
                                ByRef LatArr() As Double, ByRef LonArr() As Double)
         Dim F1 As Integer
         Dim lngRec As Integer
@@ -181,7 +181,7 @@ errorHandler:
         Dim Rec As New DescRecord
         Dim dblLat, dblLon As Double
         On Error GoTo errorHandler
-        TotalTravs = 0
+        TotalStns = 0
         F1 = FreeFile()
         FileOpen(F1, strFile, OpenMode.Random, OpenAccess.Read, OpenShare.Shared, Len(Desc))
         For lngRec = 1 To LOF(F1) \ Len(Desc)
@@ -192,7 +192,7 @@ errorHandler:
                 dblLon = DMSToRad(Rec.Longitude) * 180 / Math.PI
                 LatArr(intSSN) = If(Rec.Hemi1 = "S", -dblLat, dblLat)
                 LonArr(intSSN) = If(Rec.Hemi2 = "E", -dblLon, dblLon)
-                If TotalTravs = 0 Then
+                If TotalStns = 0 Then
                     lat0 = dblLat
                     lon0 = dblLon
                     NSFlag = If(Rec.Hemi1 = "S", "S", "N")
@@ -204,7 +204,7 @@ errorHandler:
                 ElseIf Math.Abs(dblLat - StartPt) > Math.Abs(EndPt - StartPt) Then
                     EndPt = dblLat
                 End If
-                TotalTravs = TotalTravs + 1
+                TotalStns = TotalStns + 1
             End If
         Next
         FileClose(F1)
