@@ -20,11 +20,11 @@ Partial Public Class frmMain
         ' "tra".
         strFileExt = LCase(Strings.Right(frmEdit.EditFileName, 3))
 
-        Dim IR As Integer
+        Dim intAnswer As Integer
         ' Yes inserts the clipboard text as it is. Otherwise a record is built in the editor
         ' dialog, and only for .tra and .par files.
-        IR = MsgBox("Insert from the clipboard?", MsgBoxStyle.YesNo, "Insert")
-        Select Case IR
+        intAnswer = MsgBox("Insert from the clipboard?", MsgBoxStyle.YesNo, "Insert")
+        Select Case intAnswer
             Case MsgBoxResult.Yes
                 strRet = Clipboard.GetText
 
@@ -37,7 +37,7 @@ Partial Public Class frmMain
                             Case "C", "D", "H", "I", "J", "P", "T", "U"
                                 strRet = strRecType & " "
                                 frmTraEditor.SetUpForm(strRet, intLnPos)
-                                frmTraEditor.ShowDialog((Me))
+                                frmTraEditor.ShowDialog(Me)
                                 ' An empty Tag from the editor means nothing was entered, and
                                 ' nothing is inserted.
                                 If frmTraEditor.Tag <> "" Then
@@ -50,7 +50,7 @@ Partial Public Class frmMain
                     Case "par"
                         strRet = strRecType & " "
                         frmInstParEditor.SetUpForm(strRet, intLnPos)
-                        frmInstParEditor.ShowDialog((Me))
+                        frmInstParEditor.ShowDialog(Me)
                         If frmInstParEditor.Tag <> "" Then
                             strRet = frmInstParEditor.Tag & vbCrLf
                         Else
@@ -137,7 +137,7 @@ sysErr:
             PrintDocument1.Print()
             ' Print runs the page events before returning, so intPgNum now holds the number of
             ' pages produced.
-            MsgBox((intPgNum) & " Pages sent to printer")
+            MsgBox(intPgNum & " Pages sent to printer")
         Catch ex As Exception
             FileClose()
             strErrMsg = Err.Description
@@ -165,7 +165,7 @@ sysErr:
         Dim intY As Integer
 
         On Error GoTo sysErr
-        Dim shtlp As Short
+        Dim shtRow As Short
         Dim intStartLine As Integer
 
         ' Left and top margins are fixed at 50 hundredths of an inch. Right and bottom come from
@@ -227,15 +227,15 @@ sysErr:
         ' 0). Locals reset on every page, so each later page measures it again.
         If stHdrHgt = 0 Then stHdrHgt = e.Graphics.MeasureString("X", PF).Height
 
-        For shtlp = intStartLine To intMaxLines
+        For shtRow = intStartLine To intMaxLines
             ' Rows are placed by position, not by flow: row 3 with a 16-unit line height lands at
             ' MarginTop + 48.
-            intY = MarginTop + shtlp * stHdrHgt
+            intY = MarginTop + shtRow * stHdrHgt
             ' A line starting with a form feed, Chr(12), ends the page early. That line is skipped
             ' rather than printed, and the page counts as full: the next one starts after it.
             If Strings.Left(arrPrint(intArrayIndex), 1) = Chr(12) Then
                 intArrayIndex += 1
-                shtlp = intMaxLines + 1
+                shtRow = intMaxLines + 1
                 Exit For
             Else
                 e.Graphics.DrawString(arrPrint(intArrayIndex), PF, Brushes.Black, intX, intY)
@@ -253,7 +253,7 @@ sysErr:
         ' HasMorePages must be set on every page. Each extra page adds one to intPgNum, which
         ' PrintDoc reports as the page count. A form feed on the last line leaves the index past
         ' UBound: nothing is left to print.
-        If intArrayIndex > UBound(arrPrint) OrElse (intArrayIndex = UBound(arrPrint) And (shtlp <= intMaxLines Or arrPrint(intArrayIndex) = "")) Then
+        If intArrayIndex > UBound(arrPrint) OrElse (intArrayIndex = UBound(arrPrint) And (shtRow <= intMaxLines Or arrPrint(intArrayIndex) = "")) Then
             e.HasMorePages = False
         Else
             e.HasMorePages = True
@@ -415,7 +415,7 @@ sysErr:
 
     Public Sub SetupEditor(ByRef strFileExt As String)
         Dim strTraFName As String = ""
-        Dim strCheckExt As String = ""
+        Dim strRecord As String = ""
         Dim intLnPos As Short
 
         On Error GoTo sysErr
@@ -425,12 +425,12 @@ sysErr:
                     intLnPos = frmEdit.GetCurrentLine()
                     ' Line breaks are removed so the editor receives one record; the result gets
                     ' its CRLF back and replaces the selection.
-                    strCheckExt = Replace(frmEdit.txtEdit.SelectedText, vbCrLf, "")
-                    frmTraEditor.SetUpForm(strCheckExt, intLnPos)
+                    strRecord = Replace(frmEdit.txtEdit.SelectedText, vbCrLf, "")
+                    frmTraEditor.SetUpForm(strRecord, intLnPos)
                     frmTraEditor.ShowDialog()
                     If frmTraEditor.Tag <> "" Then
-                        strCheckExt = frmTraEditor.Tag & vbCrLf
-                        frmEdit.txtEdit.SelectedText = strCheckExt
+                        strRecord = frmTraEditor.Tag & vbCrLf
+                        frmEdit.txtEdit.SelectedText = strRecord
                         frmEdit.ChangesNotSaved = True
                     End If
                 End If
@@ -438,12 +438,12 @@ sysErr:
             Case ".par"
                 If frmEdit.txtEdit.SelectedText <> "" Then
                     intLnPos = frmEdit.GetCurrentLine()
-                    strCheckExt = Replace(frmEdit.txtEdit.SelectedText, vbCrLf, "")
-                    frmInstParEditor.SetUpForm(strCheckExt, intLnPos)
+                    strRecord = Replace(frmEdit.txtEdit.SelectedText, vbCrLf, "")
+                    frmInstParEditor.SetUpForm(strRecord, intLnPos)
                     frmInstParEditor.ShowDialog()
                     If frmInstParEditor.Tag <> "" Then
-                        strCheckExt = frmInstParEditor.Tag & vbCrLf
-                        frmEdit.txtEdit.SelectedText = strCheckExt
+                        strRecord = frmInstParEditor.Tag & vbCrLf
+                        frmEdit.txtEdit.SelectedText = strRecord
                         frmEdit.ChangesNotSaved = True
                     End If
                 End If
