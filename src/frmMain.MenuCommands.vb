@@ -10,12 +10,12 @@ Partial Public Class frmMain
 
     Private Sub mnuGetBatLvl_Click(ByVal sender As System.Object,
                                    ByVal e As System.EventArgs) Handles mnuGetBatLvl.Click
-        Dim EquipData(3), StrFromTS(3), ErrMsg As String
-        Dim Command, TSVersion, BatLevel As Short, InputString As String = ""
+        Dim StrToTS(3), StrFromTS(3), ErrMsg As String
+        Dim InstJSI, BatLevel As Short, PortSettings As String = ""
         Dim TSType As String = ""
         Dim TSList() As String
-        Dim strFld1 As String = ""
-        Dim strFld2 As String = ""
+        Dim strMake As String = ""
+        Dim strModel As String = ""
 
         On Error GoTo Err_Handler
         'Check if gblIJSI has been set.
@@ -23,52 +23,52 @@ Partial Public Class frmMain
         If gblIJSI = 0 Then
             ' Val turns blank or non-numeric input into 0. A number too large for a Short raises
             ' an overflow, which goes to the handler.
-            Command = Val(InputBox("Enter Instrument JSI:"))    'can't be blank!
-            GetEquipData(Command, TSType, ErrMsg)
+            InstJSI = Val(InputBox("Enter Instrument JSI:"))    'can't be blank!
+            GetEquipData(InstJSI, TSType, ErrMsg)
             If ErrMsg <> "" Then
                 GoTo Err_Handler
             Else
                 ' The JSI is kept only after the lookup returns no error, so a bad JSI is asked
                 ' for again next time.
-                gblIJSI = Command   'set value
+                gblIJSI = InstJSI   'set value
             End If
         Else
             GetEquipData(gblIJSI, TSType, ErrMsg)
         End If
 
         ' The make is read from fixed positions in the equipment record: characters 4 to 11,
-        ' trimmed. strFld2 is taken the same way from characters 22 to 29.
-        strFld1 = Trim(Mid(TSType, 4, 8))
-        strFld2 = Trim(Mid(TSType, 22, 8))
-        If strFld1 = "LEICA" Then           'Leica  TCRP 103
+        ' trimmed. strModel is taken the same way from characters 22 to 29.
+        strMake = Trim(Mid(TSType, 4, 8))
+        strModel = Trim(Mid(TSType, 22, 8))
+        If strMake = "LEICA" Then           'Leica  TCRP 103
             ' These serial settings go to WildTS: 9600 baud, even parity, 7 data bits, 1 stop bit.
-            InputString = "9600,E,7,1"
-            EquipData(0) = "GET/I/WI12" & vbCrLf
-            EquipData(1) = "GET/I/WI13" & vbCrLf
-            EquipData(2) = "GET/I/WI58" & vbCrLf
-            EquipData(3) = "GET/I/WI59" & vbCrLf
+            PortSettings = "9600,E,7,1"
+            StrToTS(0) = "GET/I/WI12" & vbCrLf
+            StrToTS(1) = "GET/I/WI13" & vbCrLf
+            StrToTS(2) = "GET/I/WI58" & vbCrLf
+            StrToTS(3) = "GET/I/WI59" & vbCrLf
         Else                'No configuration command set. Exit.
             MsgBox("No configuration command built for this make!")
             Exit Sub
         End If
 
         'Get config info and save responses 
-        EquipData(0) = "CONF/90" & vbCrLf
+        StrToTS(0) = "CONF/90" & vbCrLf
         ' The wait cursor is reset both on the normal exit and in the handler.
         Cursor.Current = Cursors.WaitCursor
-        WildTS(gblComPort, InputString, gblTSTimeOut, EquipData, StrFromTS, TSType)
+        WildTS(gblComPort, PortSettings, gblTSTimeOut, StrToTS, StrFromTS, TSType)
 
         'Parse results
-        TSVersion = Val(Mid(StrFromTS(0), 9, 1))
+        BatLevel = Val(Mid(StrFromTS(0), 9, 1))
 
         ' The value is one character, position 9 of the first reply, read as a digit. Below 3
         ' counts as low. Otherwise it is shown times ten as a percent, so 7 gives "70%". A blank
         ' or non-digit reply reads as 0 and reports low battery.
-        Select Case TSVersion
+        Select Case BatLevel
             Case Is < 3
                 MsgBox("Total Station Battery Low!")
             Case Else
-                Me.Text = "Traverse Observations - Total Station Battery level: " & Format(TSVersion * 10, "##0") + "%"
+                Me.Text = "Traverse Observations - Total Station Battery level: " & Format(BatLevel * 10, "##0") + "%"
         End Select
 
         Cursor.Current = Cursors.Default
@@ -81,7 +81,7 @@ Err_Handler:
     End Sub
 
     Private Sub mnuPrintReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintReport.Click
-        Dim ErrMsg, ErrLoc, Filename As String, strFromFile(0) As String
+        Dim ErrMsg, Header2, Filename As String, strFromFile(0) As String
         ' The last four characters, taken as the extension with its dot, are dropped before adding
         ' "_rpt.txt". For example, "C:\job\line1.tra" becomes "C:\job\line1_rpt.txt". With no
         ' file open the name is too short for that, and the handler reports it.
@@ -94,7 +94,7 @@ Err_Handler:
             Case Else
                 Exit Sub
         End Select
-        PrintDoc(Filename, ErrLoc, strFromFile, ErrMsg)
+        PrintDoc(Filename, Header2, strFromFile, ErrMsg)
         If ErrMsg <> "" Then GoTo Err_Handler
         Exit Sub
 Err_Handler:
@@ -104,10 +104,10 @@ Err_Handler:
     End Sub
 
     Private Sub mnuPrintTraOrg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPrintTraOrg.Click
-        Dim ErrMsg, ErrLoc As String, strFromFile(0) As String
+        Dim ErrMsg, Header2 As String, strFromFile(0) As String
         On Error GoTo Err_Handler
         FTA(TraFileName, strFromFile, "", ErrMsg, False) 'FTA copes better with unfound file
-        PrintDoc(TraFileName, ErrLoc, strFromFile, ErrMsg)
+        PrintDoc(TraFileName, Header2, strFromFile, ErrMsg)
         Exit Sub
 Err_Handler:
         FileClose()
@@ -212,7 +212,7 @@ Err_Handler:
     End Sub
 
     Public Sub mnuCompMeas_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuCompMeas.Click
-        Dim ErrMsg As String = "", FileType As String = "DOS", ErrLoc As String = ""
+        Dim ErrMsg As String = "", FileType As String = "DOS", RptFile As String = ""
         Dim CompareCol() As String
         ReDim CompareCol(0)
         On Error GoTo Err_Handler
@@ -226,12 +226,12 @@ Err_Handler:
         CompareMeasurements(CompareCol, ErrMsg, False)
         If ErrMsg <> "" Then GoTo Err_Handler
 
-        ' ErrLoc holds the report path here. Only the extension changes, whatever its case, so
+        ' The report has the .tra name. Only the extension changes, whatever its case, so
         ' "C:\job\a.tra" becomes "C:\job\a.rpt" and "C:\job\A.TRA" becomes "C:\job\A.rpt".
-        ErrLoc = System.IO.Path.ChangeExtension(TraFileName, ".rpt")
+        RptFile = System.IO.Path.ChangeExtension(TraFileName, ".rpt")
 
-        ATF(ErrLoc, CompareCol, FileType, ErrMsg, 0) 'Append to .rpt file
-        ViewFile(ErrLoc, True, 0, "Distance Comparison", "N", False)
+        ATF(RptFile, CompareCol, FileType, ErrMsg, 0) 'Append to .rpt file
+        ViewFile(RptFile, True, 0, "Distance Comparison", "N", False)
         Exit Sub
 
 Err_Handler:
@@ -341,20 +341,20 @@ Err_Handler:
         Dim InstPar As String = ""
         Dim strFromFile As String = ""
         Dim ChanNo As Short
-        Dim File As String = ""
+        Dim InstParFile As String = ""
         On Error GoTo Err_Handler
-        File = SupportFilePath & "Inst.par"
-        If My.Computer.FileSystem.FileExists(File) Then
+        InstParFile = SupportFilePath & "Inst.par"
+        If My.Computer.FileSystem.FileExists(InstParFile) Then
             ' FreeFile gives an unused channel. The whole file is read in one piece using LOF, and
             ' the channel is closed before the editor opens. On error, the handler's FileClose
             ' closes all channels.
             ChanNo = FreeFile()
-            FileOpen(ChanNo, File, OpenMode.Input)
+            FileOpen(ChanNo, InstParFile, OpenMode.Input)
             frmEdit.txtEdit.Text = InputString(ChanNo, CInt(LOF(ChanNo)))
             FileClose(ChanNo)
             frmEdit.ChangesNotSaved = False
             frmEdit.EditFileMode = "Linebyline"
-            frmEdit.EditFileName = File
+            frmEdit.EditFileName = InstParFile
             ' Size is set only in the Normal state. Width is capped at 960 px, so a 1920 px screen
             ' gives 960 and an 800 px screen gives 800.
             If frmEdit.WindowState = FormWindowState.Normal Then
