@@ -16,7 +16,7 @@ Partial Class frmEdit
     Public ToolTip1 As System.Windows.Forms.ToolTip
     Public SFD1 As System.Windows.Forms.SaveFileDialog
     Public cdl1Font As FontDialog
-    Public WithEvents CancelButton_Renamed As System.Windows.Forms.Button
+    Public WithEvents cmdCancel As System.Windows.Forms.Button
     Public WithEvents txtFind As System.Windows.Forms.TextBox
     Public WithEvents txtReplace As System.Windows.Forms.TextBox
     Public WithEvents cmdFindNext As System.Windows.Forms.Button
@@ -72,7 +72,7 @@ Partial Class frmEdit
         Me.cdl1Font = New System.Windows.Forms.FontDialog()
         Me.fraSearchNReplace = New System.Windows.Forms.GroupBox()
         Me.btnGotoLine = New System.Windows.Forms.Button()
-        Me.CancelButton_Renamed = New System.Windows.Forms.Button()
+        Me.cmdCancel = New System.Windows.Forms.Button()
         Me.txtFind = New System.Windows.Forms.TextBox()
         Me.txtReplace = New System.Windows.Forms.TextBox()
         Me.cmdFindNext = New System.Windows.Forms.Button()
@@ -150,7 +150,7 @@ Partial Class frmEdit
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.fraSearchNReplace.BackColor = System.Drawing.SystemColors.Control
         Me.fraSearchNReplace.Controls.Add(Me.btnGotoLine)
-        Me.fraSearchNReplace.Controls.Add(Me.CancelButton_Renamed)
+        Me.fraSearchNReplace.Controls.Add(Me.cmdCancel)
         Me.fraSearchNReplace.Controls.Add(Me.txtFind)
         Me.fraSearchNReplace.Controls.Add(Me.txtReplace)
         Me.fraSearchNReplace.Controls.Add(Me.cmdFindNext)
@@ -180,19 +180,19 @@ Partial Class frmEdit
         Me.btnGotoLine.Text = "Goto"
         Me.btnGotoLine.UseVisualStyleBackColor = False
         '
-        'CancelButton_Renamed
+        'cmdCancel
         '
-        Me.CancelButton_Renamed.BackColor = System.Drawing.SystemColors.Control
-        Me.CancelButton_Renamed.Cursor = System.Windows.Forms.Cursors.Default
-        Me.CancelButton_Renamed.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.CancelButton_Renamed.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.CancelButton_Renamed.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.CancelButton_Renamed.Location = New System.Drawing.Point(216, 72)
-        Me.CancelButton_Renamed.Name = "CancelButton_Renamed"
-        Me.CancelButton_Renamed.Size = New System.Drawing.Size(81, 25)
-        Me.CancelButton_Renamed.TabIndex = 4
-        Me.CancelButton_Renamed.Text = "Cancel"
-        Me.CancelButton_Renamed.UseVisualStyleBackColor = False
+        Me.cmdCancel.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdCancel.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdCancel.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdCancel.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdCancel.Location = New System.Drawing.Point(216, 72)
+        Me.cmdCancel.Name = "cmdCancel"
+        Me.cmdCancel.Size = New System.Drawing.Size(81, 25)
+        Me.cmdCancel.TabIndex = 4
+        Me.cmdCancel.Text = "Cancel"
+        Me.cmdCancel.UseVisualStyleBackColor = False
         '
         'txtFind
         '
@@ -682,7 +682,7 @@ Partial Class frmEdit
         'frmEdit
         '
         Me.BackColor = System.Drawing.SystemColors.Control
-        Me.CancelButton = Me.CancelButton_Renamed
+        Me.CancelButton = Me.cmdCancel
         Me.ClientSize = New System.Drawing.Size(624, 380)
         Me.Controls.Add(Me.sb)
         Me.Controls.Add(Me.fraSearchNReplace)

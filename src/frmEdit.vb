@@ -47,7 +47,7 @@ Partial Friend Class frmEdit
     End Function
 
 
-    Private Sub CancelButton_Renamed_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton_Renamed.Click
+    Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
         fraSearchNReplace.Visible = False
         txtEdit.Height = Me.ClientRectangle.Height - sb.Height
     End Sub
@@ -85,11 +85,11 @@ Partial Friend Class frmEdit
     End Sub
 
     Private Sub cmdReplaceAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdReplaceAll.Click
-        Dim intX As Integer
-        intX = MsgBox("This will replace all occurrences!" & Chr(13) & Chr(10) & "Continue?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2)
+        Dim intAns As Integer
+        intAns = MsgBox("This will replace all occurrences!" & vbCrLf & "Continue?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2)
 
-        ' 7 is the No result, and No is also the default button.
-        If intX = 7 Then Exit Sub
+        ' No is also the default button.
+        If intAns = MsgBoxResult.No Then Exit Sub
 
         strLastDTxt = txtEdit.Text ' Save backup text
         ' Replace here compares case-sensitively while Find Next ignores case, so the two can
@@ -131,7 +131,7 @@ Partial Friend Class frmEdit
             OrgTextLen = Len(txtEdit.Text)
             Me.MaximizeBox = True
         ElseIf EditFileMode = "Edit" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = True
             mnuSearch.Visible = True
@@ -149,9 +149,9 @@ Partial Friend Class frmEdit
             Me.MaximizeBox = True
 
         ElseIf EditFileMode = "AllChar" Then
-            blnCapsOn = (False)
+            blnCapsOn = False
             mnuFile.Visible = True
-            mnuEdit.Visible = (True)
+            mnuEdit.Visible = True
             mnuSearch.Visible = True
             pmnuCut.Visible = True
             pmnuCopy.Visible = True
@@ -167,7 +167,7 @@ Partial Friend Class frmEdit
             Me.MaximizeBox = True
 
         ElseIf EditFileMode = "Linebyline" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = False
             txtEdit.ReadOnly = False
@@ -187,7 +187,7 @@ Partial Friend Class frmEdit
             If LCase(Strings.Right(EditFileName, 3)) = "lvl" Or LCase(Strings.Right(EditFileName, 3)) = "bok" Then mnuRecomp.Visible = True
             Me.MaximizeBox = True
         ElseIf EditFileMode = "PIDList" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = False
             mnuEdit.Visible = False
             mnuSearch.Visible = False
@@ -204,7 +204,7 @@ Partial Friend Class frmEdit
             OrgTextLen = Len(txtEdit.Text)
             Me.MaximizeBox = False
         ElseIf EditFileMode = "PID" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = False
             mnuSearch.Visible = False
@@ -355,15 +355,12 @@ L0:
     Private Sub frmEdit_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
 
-        Dim frm As Form
-
         On Error Resume Next
         OldCaption = Me.Text
 
         mnuPaste.Enabled = False
 
-        frm = Me
-        LoadFormLocationSize(frm)
+        LoadFormLocationSize(Me)
 
         sb.Items(4).Text = "Insert"
         blnInsert = True
@@ -378,7 +375,6 @@ L0:
     Private Sub frmEdit_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
         Dim intAns As Integer
         Dim blnCancel As Boolean = False
-        Dim m As CloseReason = e.CloseReason
 
         ' PIDList windows do not save their position or size.
         If EditFileMode <> "PIDList" Then
@@ -488,7 +484,7 @@ L0:
 
     End Sub
     Public Sub mnuDelLine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDelLine.Click
-        Dim sngSelStart As Integer
+        Dim intSelStart As Integer
         Dim strTemp As String = ""
         strLastDTxt = txtEdit.Text ' Save backup text
         strTemp = txtEdit.SelectedText
@@ -503,7 +499,7 @@ L0:
         strTemp = Replace(strTemp, vbCrLf, "")   'Unselect cr-lf
 
         My.Computer.Clipboard.SetText(strTemp)  ' Put on clipboard
-        sngSelStart = txtEdit.SelectionStart
+        intSelStart = txtEdit.SelectionStart
         txtEdit.SelectedText = ""
         ChangesNotSaved = True
 
@@ -511,34 +507,34 @@ L0:
             frmMain.Renumlines()
         End If
         ' The old caret position is restored only if it still lies inside the shortened text.
-        If sngSelStart < Len(txtEdit.Text) Then     ' Set position in text
-            txtEdit.SelectionStart = sngSelStart
+        If intSelStart < Len(txtEdit.Text) Then     ' Set position in text
+            txtEdit.SelectionStart = intSelStart
         End If
 
     End Sub
     Public Sub mnuEditLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditLine.Click
-        Dim strTempPath As String = ""
+        Dim strFileExt As String = ""
         On Error Resume Next
-        strTempPath = System.IO.Path.GetExtension(EditFileName)
+        strFileExt = System.IO.Path.GetExtension(EditFileName)
         sb.Items(0).Text = "Line  " & GetCurrentLine().ToString
 
         ' Decide whether to add "extensions" to the edit file:   advanced .BFL extensions
         If Strings.Left(LCase(EditFileName), 5) = "bfile" Then
-            strTempPath = ".bfl"
+            strFileExt = ".bfl"
         Else
-            If LCase(strTempPath) = ".final" Then
-                strTempPath = ".bfl"
+            If LCase(strFileExt) = ".final" Then
+                strFileExt = ".bfl"
             Else
-                If LCase(strTempPath) = ".86" Then
-                    strTempPath = ".bfl"
+                If LCase(strFileExt) = ".86" Then
+                    strFileExt = ".bfl"
                 End If
             End If
         End If
-        frmMain.SetupEditor(strTempPath)
+        frmMain.SetupEditor(strFileExt)
 
     End Sub
     Public Sub mnuFilePrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFilePrint.Click
-        Dim intLoop As Integer
+        Dim intFileNo As Integer
         Dim strData As String = ""
 
         On Error GoTo errHandler
@@ -550,13 +546,13 @@ L0:
         End If
         ' LF is expanded to CR LF only when the text has no CR at all.
         If InStr(strData, Chr(10)) > 0 And InStr(strData, Chr(13)) = 0 Then
-            strData = Replace(strData, Chr(10), Chr(13) & Chr(10))
+            strData = Replace(strData, Chr(10), vbCrLf)
         End If
 
-        intLoop = FreeFile()
-        FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
-        Print(intLoop, strData)
-        FileClose(intLoop)
+        intFileNo = FreeFile()
+        FileOpen(intFileNo, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
+        Print(intFileNo, strData)
+        FileClose(intFileNo)
         ' Windows file names ignore case, so "Pfile.tmp" is the file just written as "PFile.tmp".
         ' Each print overwrites it.
         PrintFile(gblAppDataFolder & "PFile.tmp", "")
@@ -594,7 +590,7 @@ errHandler:
         mnuPaste.Enabled = False
     End Sub
     Public Sub mnuPrintSelText_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPrintSelText.Click
-        Dim intLoop As Integer
+        Dim intFileNo As Integer
         Dim strData As String = ""
 
         On Error GoTo errHandler
@@ -607,10 +603,10 @@ errHandler:
             Exit Sub
         End If
 
-        intLoop = FreeFile()
-        FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
-        Print(intLoop, strData)
-        FileClose(intLoop)
+        intFileNo = FreeFile()
+        FileOpen(intFileNo, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
+        Print(intFileNo, strData)
+        FileClose(intFileNo)
         PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
@@ -807,8 +803,8 @@ errHandler:
     End Sub
 
     Public Sub mnuSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSaveAs.Click
-        Dim myFile As String = ""
-        Dim strFilen As String = ""
+        Dim strText As String = ""
+        Dim strErrMsg As String = ""
         Dim DR As DialogResult
         Dim strLastDir As String = ""
 
@@ -838,25 +834,25 @@ errHandler:
             End If
         End With
 
-        myFile = txtEdit.Text
+        strText = txtEdit.Text
         If blnUnix Then
-            myFile = Replace(myFile, Chr(13), "")
+            strText = Replace(strText, Chr(13), "")
         Else
             ' Unlike mnuSaveFile, text that already holds any CR is written unchanged, so mixed
             ' line endings stay mixed.
-            If Not InStr(myFile, Chr(13)) > 0 Then
-                myFile = Replace(myFile, Chr(10), Chr(13) & Chr(10))
+            If Not InStr(strText, Chr(13)) > 0 Then
+                strText = Replace(strText, Chr(10), vbCrLf)
             End If
         End If
 
         Dim strSaveFile As String = SFD1.FileName
-        STF(strSaveFile, myFile, strFilen)
-        ' STF reports failure by returning a nonempty strFilen. The last folder is remembered only
+        STF(strSaveFile, strText, strErrMsg)
+        ' STF reports failure by returning a nonempty strErrMsg. The last folder is remembered only
         ' on success.
-        If strFilen <> "" Then
+        If strErrMsg <> "" Then
             FileClose()
-            MsgBox(Err.Description & Chr(13) & Chr(10) & strFilen, 48, "File Save As")
-            SaveErrorInfo(Err.Description, strFilen, Me.Name, "mnuSaveAs.Click")
+            MsgBox(Err.Description & vbCrLf & strErrMsg, MsgBoxStyle.Exclamation, "File Save As")
+            SaveErrorInfo(Err.Description, strErrMsg, Me.Name, "mnuSaveAs.Click")
 
         Else
             strLastDir = System.IO.Path.GetDirectoryName(SFD1.FileName) & "\"
@@ -867,8 +863,8 @@ errHandler:
 
 errHandler:
         FileClose()
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strFilen, 48, "File Save As")
-        SaveErrorInfo(Err.Description, strFilen, Me.Name, "mnuSaveAs.Click")
+        MsgBox(Err.Description & vbCrLf & strErrMsg, MsgBoxStyle.Exclamation, "File Save As")
+        SaveErrorInfo(Err.Description, strErrMsg, Me.Name, "mnuSaveAs.Click")
     End Sub
 
 
@@ -914,13 +910,13 @@ errHandler:
             FileOpen(FileNo, EditFileName, OpenMode.Output)
             If blnUnix Then
                 ' UNIX output only collapses CR LF pairs, so lone CRs stay.
-                Print(FileNo, Replace(txtEdit.Text, Chr(13) & Chr(10), Chr(10)))
+                Print(FileNo, Replace(txtEdit.Text, vbCrLf, Chr(10)))
             Else
                 strTempOut = txtEdit.Text
                 ' Stripping every CR before expanding LF keeps mixed input from gaining doubled
                 ' CRs. "a" CR LF "b" LF becomes "a" CR LF "b" CR LF.
                 strTempOut = Replace(strTempOut, Chr(13), "")
-                strTempOut = Replace(strTempOut, Chr(10), Chr(13) & Chr(10))
+                strTempOut = Replace(strTempOut, Chr(10), vbCrLf)
                 Print(FileNo, strTempOut)
             End If
             FileClose(FileNo)
@@ -939,7 +935,7 @@ errHandler:
         Exit Sub
 
 errHandler:
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strFile, MsgBoxStyle.OkOnly, "Save File")
+        MsgBox(Err.Description & vbCrLf & strFile, MsgBoxStyle.OkOnly, "Save File")
 
     End Sub
 
@@ -978,7 +974,7 @@ errHandler:
 
 errHandler:
         FileClose()
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strTempOut)
+        MsgBox(Err.Description & vbCrLf & strTempOut)
         SaveErrorInfo(Err.Description, strTempOut, Me.Name, "mnuToolsSort.Click")
     End Sub
     Public Sub mnuUndo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuUndo.Click
@@ -1145,13 +1141,13 @@ errHandler:
     End Sub
 
     Private Sub txtEdit_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtEdit.MouseUp
-        Dim tagLoc As Integer
+        Dim intButton As Integer
 
         ' MouseButtons.Left is 1048576 and Right is 2097152, so the quotient is 1 for left and 2
         ' for right. The menu opens only for the right button.
-        tagLoc = e.Button \ 1048576
+        intButton = e.Button \ 1048576
 
-        If tagLoc = 2 Then
+        If intButton = 2 Then
             Me.ContextMenuStrip1.Show(txtEdit, e.X, e.Y)
         End If
     End Sub
@@ -1258,7 +1254,7 @@ errHandler:
 
     End Sub
 
-    Private Sub WrapTextToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWrapText.Click
+    Private Sub mnuWrapText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWrapText.Click
         ' The menu text names the action the next click performs.
         If txtEdit.WordWrap = True Then
             txtEdit.WordWrap = False
