@@ -626,27 +626,27 @@ errHandler:
         Dim strLines() As String
         Dim lngLine As Integer
         Dim intCount As Integer
-        Dim dblTemp As Double
+        Dim dblFrontRdg2 As Double
         Dim TempLT1 As Double
         Dim TempLT2 As Double
         Dim dblBz As Double
-        Dim dblTD As Double
-        Dim dblLevPtYr As Double
-        Dim dblSysErrBfb As Double
-        Dim sngdSdSum As Double
+        Dim dblBackDzSum As Double
+        Dim dblDzTotal As Double
+        Dim dblDzDiff As Double
+        Dim dblPZSum As Double
         Dim strSaveLine As String = ""
 
-        Dim dblRunDist As Double
-        Dim dblTemp2 As Double
-        Dim dblRunErr As Double
+        Dim dblFrontRdg As Double
+        Dim dblBackRdg2 As Double
+        Dim dblFrontDzSum As Double
         Dim dblPZ As Double
         Dim dblmB As Double
-        Dim dblPeriod As Double
+        Dim dblBackRdg As Double
 
-        Dim sngBfFSum As Double
-        Dim sngFbSum As Double
-        Dim sngFPt As Double
-        Dim sngBPt As Double
+        Dim dblBfFSum As Double
+        Dim dblFbSum As Double
+        Dim dblPZAvg As Double
+        Dim dblmBAvg As Double
 
         On Error GoTo errHandler
 
@@ -673,17 +673,17 @@ errHandler:
                 ' from zero. dblPZ and dblmB are not reset here.
                 Case "B"
                     intCount = 0
-                    dblSysErrBfb = 0
-                    dblRunErr = 0
-                    dblTD = 0
-                    sngdSdSum = 0
+                    dblDzDiff = 0
+                    dblFrontDzSum = 0
+                    dblBackDzSum = 0
+                    dblPZSum = 0
                     dblBz = 0
                     TempLT1 = 0
-                    sngFbSum = 0
-                    sngBfFSum = 0
+                    dblFbSum = 0
+                    dblBfFSum = 0
                     TempLT2 = 0
-                    dblPeriod = 0
-                    dblTemp2 = 0
+                    dblBackRdg = 0
+                    dblBackRdg2 = 0
 
                 Case "O"
                     ' Observation header record
@@ -707,12 +707,12 @@ errHandler:
                     ' intCount numbers the S lines within the current section and drives the
                     ' odd/even split below.
                     intCount = intCount + 1
-                    dblRunDist = Val(Mid(strLines(lngLine), 5, 8)) ' front rod reading
-                    dblRunErr = dblRunErr + Val(Mid(strLines(lngLine), 22, 5))   'front dz
-                    dblPeriod = Val(Mid(strLines(lngLine), 27, 8)) ' Back Rod rdg
-                    dblTD = dblTD + Val(Mid(strLines(lngLine), 44, 5))
+                    dblFrontRdg = Val(Mid(strLines(lngLine), 5, 8)) ' front rod reading
+                    dblFrontDzSum = dblFrontDzSum + Val(Mid(strLines(lngLine), 22, 5))   'front dz
+                    dblBackRdg = Val(Mid(strLines(lngLine), 27, 8)) ' Back Rod rdg
+                    dblBackDzSum = dblBackDzSum + Val(Mid(strLines(lngLine), 44, 5))
                     dblPZ = Val(Mid(strLines(lngLine), 50, 5))
-                    sngdSdSum = sngdSdSum + dblPZ
+                    dblPZSum = dblPZSum + dblPZ
                     dblmB = Val(Mid(strLines(lngLine), 56, 5))
                     dblBz = dblBz + dblmB
 
@@ -727,49 +727,49 @@ errHandler:
                     If Mid(strLines(lngLine), 79, 1) = "." And Mid(strLines(lngLine), 87, 1) = "." Then
                         ' A line without the second pair sets both to 0, so the sums below add
                         ' nothing for it.
-                        dblTemp = Val(Mid(strLines(lngLine), 78, 7))
-                        dblTemp2 = Val(Mid(strLines(lngLine), 86, 7))
+                        dblFrontRdg2 = Val(Mid(strLines(lngLine), 78, 7))
+                        dblBackRdg2 = Val(Mid(strLines(lngLine), 86, 7))
 
-                        TempLT1 = TempLT1 + (dblRunDist - dblPeriod + dblTemp - dblTemp2) / 2
+                        TempLT1 = TempLT1 + (dblFrontRdg - dblBackRdg + dblFrontRdg2 - dblBackRdg2) / 2
                     Else
-                        TempLT1 = TempLT1 + dblRunDist - dblPeriod
-                        dblTemp = 0 : dblTemp2 = 0
+                        TempLT1 = TempLT1 + dblFrontRdg - dblBackRdg
+                        dblFrontRdg2 = 0 : dblBackRdg2 = 0
                     End If
 
                     ' The pair order alternates by line. On odd counts the first pair goes to
-                    ' sngFbSum and the second to sngBfFSum; on even counts it is the other way
+                    ' dblFbSum and the second to dblBfFSum; on even counts it is the other way
                     ' round.
                     If intCount Mod 2 = 1 Then
-                        sngFbSum = sngFbSum + dblRunDist - dblPeriod
-                        sngBfFSum = sngBfFSum + dblTemp - dblTemp2
+                        dblFbSum = dblFbSum + dblFrontRdg - dblBackRdg
+                        dblBfFSum = dblBfFSum + dblFrontRdg2 - dblBackRdg2
                     Else
-                        sngFbSum = sngFbSum + dblTemp - dblTemp2
-                        sngBfFSum = sngBfFSum + dblRunDist - dblPeriod
+                        dblFbSum = dblFbSum + dblFrontRdg2 - dblBackRdg2
+                        dblBfFSum = dblBfFSum + dblFrontRdg - dblBackRdg
                     End If
 
                     ' TempLT2 sums only the first-pair difference, with no averaging or
                     ' alternation.
-                    TempLT2 = TempLT2 + dblRunDist - dblPeriod
+                    TempLT2 = TempLT2 + dblFrontRdg - dblBackRdg
 
                 Case "E"
                     'Station Record 
-                    dblSysErrBfb = dblRunErr - dblTD
-                    dblLevPtYr = dblRunErr + dblTD
+                    dblDzDiff = dblFrontDzSum - dblBackDzSum
+                    dblDzTotal = dblFrontDzSum + dblBackDzSum
                     ' With no S line since the last B, intCount is 0 and these Double divisions
                     ' give NaN or infinity instead of raising.
-                    sngFPt = sngdSdSum / intCount
-                    sngBPt = dblBz / intCount
+                    dblPZAvg = dblPZSum / intCount
+                    dblmBAvg = dblBz / intCount
                     strSaveLine = strLines(lngLine)
 
                     ' Columns 1-48 of the E line are kept and everything after them is rebuilt
                     ' from the section totals.
-                    strLines(lngLine) = Strings.Left(strSaveLine, 48) & modCalcs.Fmt(intCount, "##0") & " " & modCalcs.Fmt(dblSysErrBfb, "##0.0") & " " & modCalcs.Fmt(dblLevPtYr, "###0.0") & " " & modCalcs.Fmt(TempLT1, "###0.00000") & " "
+                    strLines(lngLine) = Strings.Left(strSaveLine, 48) & modCalcs.Fmt(intCount, "##0") & " " & modCalcs.Fmt(dblDzDiff, "##0.0") & " " & modCalcs.Fmt(dblDzTotal, "###0.0") & " " & modCalcs.Fmt(TempLT1, "###0.00000") & " "
 
                     ' Averages are written only when the last S line had a nonzero value at column
                     ' 50 or 56. The old text then resumes from column 89, otherwise from column
                     ' 77.
                     If dblPZ <> 0 Or dblmB <> 0 Then
-                        strLines(lngLine) = strLines(lngLine) & modCalcs.Fmt(sngFPt, "##0.0") & " " & modCalcs.Fmt(sngBPt, "##0.0") & " " & Mid(strSaveLine, 89)
+                        strLines(lngLine) = strLines(lngLine) & modCalcs.Fmt(dblPZAvg, "##0.0") & " " & modCalcs.Fmt(dblmBAvg, "##0.0") & " " & Mid(strSaveLine, 89)
                     Else
                         strLines(lngLine) = strLines(lngLine) & Mid(strSaveLine, 77)
                     End If
@@ -777,9 +777,9 @@ errHandler:
                     ' The N summary is appended to this same element after an LF, so Join turns it
                     ' into its own line. It is not reprocessed in this pass. On a later run an "N"
                     ' line matches no case and is only padded.
-                    If LCase(Strings.Right(EditFileName, 3)) = "bok" And dblTemp2 > 0 Then
-                        strLines(lngLine) = strLines(lngLine) & Chr(10) & "N BF = " & sngFbSum.ToString("###0.00000")
-                        strLines(lngLine) = strLines(lngLine) & "  FB = " & sngBfFSum.ToString("###0.00000")
+                    If LCase(Strings.Right(EditFileName, 3)) = "bok" And dblBackRdg2 > 0 Then
+                        strLines(lngLine) = strLines(lngLine) & Chr(10) & "N BF = " & dblFbSum.ToString("###0.00000")
+                        strLines(lngLine) = strLines(lngLine) & "  FB = " & dblBfFSum.ToString("###0.00000")
                         strLines(lngLine) = strLines(lngLine) & "  aFB = " & TempLT2.ToString("###0.00000")
                     End If
 
