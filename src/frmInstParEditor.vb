@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Windows.Forms.DataGridView
 Friend Class frmInstParEditor
 
-	Dim blnFlag As Boolean
+	Dim blnDropKey As Boolean
 	Dim NumItems As Short
 
 	Public strFileName As String
@@ -95,15 +95,15 @@ ErrHand: 'UPGRADE_NOTE: Close was upgraded to FileSystem.FileClose.
     Private Sub cmdSave_Click(ByVal Sender As Object, ByVal e As EventArgs) Handles cmdSave.Click
         ' trim all entries, then format each one to its fixed width in the record
         Dim retStr As String
-        Dim Cell As Short
+        Dim i As Short
         retStr = ""
         On Error GoTo ErrHandler
 
         ' Only rows 1 to 18 are trimmed. Row 0 holds the record number and is not part of the
         ' output.
-        For Cell = 1 To 18
-            DGV1.Rows.Item(Cell).Cells.Item(1).Value = Trim(DGV1.Rows.Item(Cell).Cells.Item(1).Value)
-        Next Cell
+        For i = 1 To 18
+            DGV1.Rows.Item(i).Cells.Item(1).Value = Trim(DGV1.Rows.Item(i).Cells.Item(1).Value)
+        Next i
 
 
         ' The append order sets each field's column in the record, so moving one line shifts every
@@ -152,7 +152,6 @@ ErrHandler:
 
     Private Sub frmInstParEditor_KeyDown(ByVal Sender As Object, ByVal eventArgs As KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Short = CShort(eventArgs.KeyCode)
-        Dim Shift As Short = CShort(eventArgs.KeyData \ &H10000)
 
         Select Case KeyCode
             Case System.Windows.Forms.Keys.Escape ' ESC key
@@ -237,7 +236,7 @@ ErrHandler:
         If Control.IsKeyLocked(Keys.NumLock) Then SB.Items(0).Text = "Num Lock" Else SB.Items(0).Text = ""
     End Sub
 
-    Private Sub DataGridView1_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV1.EditingControlShowing
+    Private Sub DGV1_EditingControlShowing(ByVal sender As Object, ByVal e As DataGridViewEditingControlShowingEventArgs) Handles DGV1.EditingControlShowing
         ' Is this the cell you want to Monitor keystrokes.
         If DGV1.CurrentCell.ColumnIndex = 1 And e.Control IsNot Nothing Then
             ' Column 1 is a text box column, so its editing control is a TextBox subclass and the
@@ -255,17 +254,17 @@ ErrHandler:
         Dim rowNum As Integer = Me.DGV1.CurrentRow.Index
 
         ' From the same row, find the key type
-        Dim Increment As Integer = CInt(Val(Mid(strKeySet, rowNum, 1))) ' from the strKeySet string
+        Dim intKeyType As Integer = CInt(Val(Mid(strKeySet, rowNum, 1))) ' from the strKeySet string
 
         ' Grid row N takes character N of strKeySet, so row 2 (Make) gets key type 4. Row 0 is
         ' read-only and never reaches here.
-        CheckKeyPress(e, CShort(Increment))
+        CheckKeyPress(e, CShort(intKeyType))
 
-        ' True drops the typed character. blnFlag is then cleared so one rejected key never
+        ' True drops the typed character. blnDropKey is then cleared so one rejected key never
         ' carries over to the next press.
-        e.Handled = blnFlag
+        e.Handled = blnDropKey
 
-        blnFlag = False
+        blnDropKey = False
     End Sub
 
     ' this form will use a the KEYB Form with slightly different defaults (the calibration defaults do not apply)

@@ -15,7 +15,7 @@ Friend Class frmTraEditor
     ' RecNum : Record number
     'Tag:  Record
 	
-    Dim blnFlag As Boolean
+    Dim blnDropKey As Boolean
 	''' <summary>
 	''' Number of data rows below row 0, used to size the form.
 	''' </summary>
@@ -37,16 +37,16 @@ Friend Class frmTraEditor
     ''' raising an error.
     ''' </summary>
     Public Sub SetUpForm(ByRef Record As String, ByRef RecNum As Integer)
-        Dim strLableChar As String
+        Dim strRecType As String
         On Error GoTo ErrHandler
         '********************************************************************************
         'SETS UP TEXT FOR LABELS AND SIZES OBJECTS TO THE LENGTH OF THE DATA BEING DISPLAYED
-        strLableChar = UCase(Microsoft.VisualBasic.Left(Record, 1))
+        strRecType = UCase(Microsoft.VisualBasic.Left(Record, 1))
         ' A blank type asks the user for one. An empty answer, which is also what InputBox returns
         ' on Cancel, exits before the grid is cleared, so the previous rows stay.
-        If strLableChar = " " Then
-            strLableChar = UCase(InputBox("Record type blank." & vbCrLf & "Enter record type:", My.Application.Info.Title))
-            If Trim(strLableChar) = "" Then
+        If strRecType = " " Then
+            strRecType = UCase(InputBox("Record type blank." & vbCrLf & "Enter record type:", My.Application.Info.Title))
+            If Trim(strRecType) = "" Then
                 Exit Sub
             End If
         End If
@@ -54,9 +54,9 @@ Friend Class frmTraEditor
         ' Row 0 must keep the record type as the last character of its value cell, because
         ' cmdSave_Click reads the type back with Right(..., 1).
         DGV1.Rows.Add("Record Number = " & RecNum.ToString,
-                      "Record Type = " & strLableChar)
+                      "Record Type = " & strRecType)
 
-        Select Case strLableChar
+        Select Case strRecType
             Case "1", "2"
                 Text = "Instrument"
                 NumItems = 18
@@ -442,7 +442,6 @@ ErrHandler:
     End Sub
     Private Sub frmTraEditor_KeyDown(ByVal Sender As Object, ByVal eventArgs As KeyEventArgs) Handles MyBase.KeyDown
         Dim KeyCode As Short = eventArgs.KeyCode
-        Dim Shift As Short = eventArgs.KeyData \ &H10000
 
         ' KeyPreview is on, so Escape reaches the form even while a grid cell is being edited, and
         ' it cancels the same way cmdExit does.
@@ -505,7 +504,7 @@ ErrHandler:
         End If
     End Sub
 
-    Private Sub DataGridView1_EditingControlShowing(sender As Object,
+    Private Sub DGV1_EditingControlShowing(sender As Object,
         e As DataGridViewEditingControlShowingEventArgs) Handles DGV1.EditingControlShowing
 
         ' Only the value column gets the keystroke check. The label column is read-only.
@@ -515,7 +514,7 @@ ErrHandler:
         End If
     End Sub
     Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs)
-        Dim do_check As Integer
+        Dim intKeyType As Integer
         Dim i As Integer
 
 
@@ -523,14 +522,14 @@ ErrHandler:
         ' Character k of strKeySet is the check code for grid row k, because row 0 holds the
         ' record number and type. For a Coordinate record ("199932"), row 2 (Northing) gets code
         ' 9. Val of the empty string past the end gives 0.
-        do_check = Val(Mid(strKeySet, i, 1))
+        intKeyType = Val(Mid(strKeySet, i, 1))
 
-        CheckKeyPress(e, do_check)
+        CheckKeyPress(e, intKeyType)
 
-        ' The keystroke is dropped when blnFlag is True after the check. Clearing it afterwards
+        ' The keystroke is dropped when blnDropKey is True after the check. Clearing it afterwards
         ' stops one rejected key from blocking the next.
-        e.Handled = blnFlag
-        blnFlag = False
+        e.Handled = blnDropKey
+        blnDropKey = False
 
     End Sub
     Private Sub btnKeyBd_Click(sender As Object, e As EventArgs) Handles btnKeyBd.Click
