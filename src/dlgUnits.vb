@@ -1,24 +1,23 @@
 Public Class dlgUnits
     Private Sub btnOkay_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOkay.Click
-        Dim TraFile As Integer
-        Dim temp1 As String, temp2 As String
+        Dim intFileNo As Integer
+        Dim strErrMsg As String
         'store the data in the UnitsRec 
-        temp1 = ""
-        temp2 = ""
+        strErrMsg = ""
         On Error GoTo err1
-        TraFile = FreeFile()
+        intFileNo = FreeFile()
 
         ' Append mode adds a new units record after any earlier ones each time Okay is pressed.
-        FileOpen(TraFile, TraFileName, OpenMode.Append, OpenAccess.Write)
-        PrintURec(TraFile, cboDistHtUnits.Text, cboSPCZone.Text, cboHorzDatum.Text, cboVDatum.Text, cboTempUnits.Text, cboPressUnits.Text, cboWindSpUnits.Text, temp1)
-        FileClose(TraFile)
+        FileOpen(intFileNo, TraFileName, OpenMode.Append, OpenAccess.Write)
+        PrintURec(intFileNo, cboDistHtUnits.Text, cboSPCZone.Text, cboHorzDatum.Text, cboVDatum.Text, cboTempUnits.Text, cboPressUnits.Text, cboWindSpUnits.Text, strErrMsg)
+        FileClose(intFileNo)
 
         Me.Close()
         Me.Hide()
 
         Exit Sub
 err1:
-        ' FileClose with no number closes every file opened with FileOpen, not only TraFile.
+        ' FileClose with no number closes every file opened with FileOpen, not only intFileNo.
         FileClose()
         ' The dialog stays open after the message, so the user can try again.
         MsgBox(Err.Description)

@@ -14,12 +14,12 @@ Module modPrintUtil
         Dim i As Integer
         Dim k As Integer
         Dim ErrMsg As String
-        Dim Notes As String
+        Dim strFileType As String
         Dim strTextToPrint As String
         Dim strToAdd As String
 
         ErrMsg = ""
-        Notes = ""
+        strFileType = ""
         strTextToPrint = ""
         strToAdd = ""
         ReDim strBuf(0)
@@ -31,7 +31,7 @@ Module modPrintUtil
             ' An empty file prints nothing and shows no message.
             If FileLen(strFileName) > 0 Then
 
-                FTA(strFileName, strBuf, Notes, ErrMsg, False)
+                FTA(strFileName, strBuf, strFileType, ErrMsg, False)
 
                 For i = LBound(strBuf) To UBound(strBuf)
                     ' Wrap longer lines at 132 characters
@@ -75,16 +75,13 @@ Module modPrintUtil
 
 
     ''' <summary>
-    ''' Print text file documents including text files
+    ''' Prints a string, one printed line for each of its lines
     ''' </summary>
     ''' <param name="strTextToPrint"></param>
     ''' <remarks></remarks>
     Public Sub PrintString(strTextToPrint As String, strHeader As String, ByRef ErrMsg As String)
 
         Dim strBuf() As String
-        Dim Notes As String
-
-        Notes = ""
 
         ' CR is stripped so CRLF and LF text both split into the same lines.
         strTextToPrint = Replace(strTextToPrint, vbCr, "")
