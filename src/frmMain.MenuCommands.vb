@@ -243,14 +243,14 @@ Err_Handler:
     Private Sub mnuMeas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMeas.Click
         'This runs the Check EDM operation,
         'Shows only three buttons SHOOT Raw SlopeDist, OK, and CANCEL
-        Dim Comp As String = ""
-        Dim Measurement As String = ""
+        Dim ErrMsg As String = ""
+        Dim Completed As String = ""
         ' blnManager picks the layout. Managers get the full initial-measurement form, with
         ' atmospherics and heights. Others get the shorter horizontal-distance check.
         If blnManager = True Then
             'get last calibration path length
 
-            GetCompleted(Measurement, Comp)
+            GetCompleted(Completed, ErrMsg)
             'show check balance distance dialog form
             With frmShootDist
                 ' The boxes are cleared first so values from an earlier run do not carry over.
@@ -284,8 +284,8 @@ Err_Handler:
                 .lblDistance.Visible = False
                 .txtReplications.Text = 0
                 .btnShoot.Text = "SHOOT RAW SLOPE DIST"
-                ' The value from GetCompleted is used only when it returned no compensation value.
-                If Comp = "" Then .txtComp.Text = Measurement 'Use last ruggedness as default
+                ' The value from GetCompleted is used only when it returned no error.
+                If ErrMsg = "" Then .txtComp.Text = Completed 'Use last ruggedness as default
                 .btnOK.Visible = False
                 If gblPressUnits <> "" Then .lblPress.Text = "PRESS(" + gblPressUnits + ")"
                 If gblTempUnits <> "" Then .lblTemp.Text = "TEMP(" + gblTempUnits + ")"

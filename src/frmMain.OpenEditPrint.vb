@@ -307,8 +307,8 @@ sysErr:
     End Sub
 
     Private Sub OpenFile(ByVal strFileName As String, ByRef Errmsg As String)
-        Dim strAppPath As String = ""
-        Dim strTmpAppPath As String = ""
+        Dim strDesDir As String = ""
+        Dim strJobRec As String = ""
         Dim intHdr As Integer
 
         On Error GoTo sysErr
@@ -333,8 +333,8 @@ sysErr:
             ' The records' time zone (GetTZ) needs the location of the .des header, as File New sets it.
             ReadRecord(DesFile, intHdr, 0)
             If intHdr = 0 Then gblState = Desc.State : gblCounty = Trim(Desc.County) : gblCountry = Desc.Country
-            strAppPath = System.IO.Path.GetDirectoryName(DesFile) & "\"
-            SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", strAppPath)
+            strDesDir = System.IO.Path.GetDirectoryName(DesFile) & "\"
+            SaveSetting(My.Application.Info.Title, "Settings", "LastDesDirectory", strDesDir)
             ' Companion names replace the last four characters of the DES name: "site.des" gives
             ' "site.hdr", "site.inx", "site_des.err", "site_poi.csv" and "site_cbl.bbk".
             HdrFile = Strings.Left(DesFile, Len(DesFile) - 4) & ".hdr"
@@ -363,7 +363,7 @@ sysErr:
         frmSelectPoints.lstPoints.Items.Clear()
         ClearDescVariable()
         blnUnits = False
-        ReadTravFile(Errmsg, strTmpAppPath)
+        ReadTravFile(Errmsg, strJobRec)
 
         If blnUnits = False Then
             dlgUnits.ShowDialog()
@@ -381,12 +381,12 @@ sysErr:
 
     Private Sub mnuEditTra_Click(sender As System.Object, e As System.EventArgs) Handles mnuEditTra.Click
         Dim strTBuf As String = ""
-        Dim strPath As String = ""
+        Dim strErrMsg As String = ""
 
         On Error GoTo sysErr
 
         If File.Exists(TraFileName) Then
-            FTS(TraFileName, strTBuf, strPath)
+            FTS(TraFileName, strTBuf, strErrMsg)
             With frmEdit
                 .txtEdit.Text = strTBuf
                 ' The editor starts marked as unchanged because its text was just loaded from the
@@ -410,7 +410,7 @@ sysErr:
 sysErr:
         FileClose()
         MsgBox(Err.Description)
-        SaveErrorInfo(Err.Description, strPath, Name, "mnuEditTra.Click")
+        SaveErrorInfo(Err.Description, strErrMsg, Name, "mnuEditTra.Click")
     End Sub
 
     Public Sub SetupEditor(ByRef strFileExt As String)
