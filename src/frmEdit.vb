@@ -1011,8 +1011,8 @@ errHandler:
         Call mnuPaste_Click(mnuPaste, New System.EventArgs())
     End Sub
     Private Sub txtEdit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles txtEdit.Click
-        Dim intPos As Integer
         Dim intCol As Integer
+        Dim intSelStart As Integer
         Dim intLin As Integer
         Dim intNLPos As Integer
         Dim intNLPos1 As Integer
@@ -1024,16 +1024,16 @@ errHandler:
 
         If EditFileMode = "Linebyline" Then
 
-            intCol = txtEdit.SelectionStart
+            intSelStart = txtEdit.SelectionStart
             ' A caret at position 0 selects nothing.
-            If intCol > 0 Then
+            If intSelStart > 0 Then
 
                 ' SelectionStart is 0-based but InStr is 1-based, so both searches begin one
                 ' character before the caret. Example: "AB" LF "CD" LF "EF" with the caret at 4
                 ' gives 6 and 3. The selection then starts at index 3 ("C") with length 3,
                 ' covering "CD" and its LF.
-                intNLPos = InStr(intCol, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
-                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intCol) 'Don't use any end, or problem on first line
+                intNLPos = InStr(intSelStart, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
+                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intSelStart) 'Don't use any end, or problem on first line
 
                 If intNLPos = 0 And intNLPos1 > 0 Then  ' Special case for end of file
                     intNLPos = Len(txtEdit.Text)
@@ -1060,11 +1060,11 @@ errHandler:
             End If
         ElseIf EditFileMode = "PID" Then
 
-            intCol = txtEdit.SelectionStart
-            If intCol > 0 Then
+            intSelStart = txtEdit.SelectionStart
+            If intSelStart > 0 Then
 
-                intNLPos = InStr(intCol, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
-                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intCol)
+                intNLPos = InStr(intSelStart, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
+                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intSelStart)
                 txtEdit.SelectionStart = intNLPos1
                 ' PID mode takes the first 6 characters of the clicked line and passes them back
                 ' through Me.Tag. The form is hidden, not closed, so the caller can still read
@@ -1082,10 +1082,10 @@ errHandler:
         Else
 
             intLin = GetCurrentLine()
-            intPos = GetCurrentCol()
+            intCol = GetCurrentCol()
 
             sb.Items(0).Text = "Line  " & Str(intLin)
-            sb.Items(1).Text = "Col  " & Str(intPos)
+            sb.Items(1).Text = "Col  " & Str(intCol)
             ' Find Next resumes from this point.
             lngStart = txtEdit.SelectionStart + 1
         End If
@@ -1108,7 +1108,7 @@ errHandler:
 
     Private Sub txtEdit_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtEdit.KeyUp
         Dim lin As Integer
-        Dim pos As Integer
+        Dim col As Integer
 
         If e.KeyCode = Keys.Escape Then
 
@@ -1133,9 +1133,9 @@ errHandler:
                 ChangesNotSaved = True
             End If
             lin = GetCurrentLine()
-            pos = GetCurrentCol()
+            col = GetCurrentCol()
             sb.Items(0).Text = "Line  " & Str(lin)
-            sb.Items(1).Text = "Col  " & Str(pos)
+            sb.Items(1).Text = "Col  " & Str(col)
         End If
 
     End Sub
