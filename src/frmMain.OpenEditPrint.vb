@@ -144,13 +144,13 @@ sysErr:
         End Try
     End Sub
 
-    Private Sub PD_BeginPrint(sender As System.Object, e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
+    Private Sub PrintDocument1_BeginPrint(sender As System.Object, e As System.Drawing.Printing.PrintEventArgs) Handles PrintDocument1.BeginPrint
         intArrayIndex = 0
         intPgNum = 1
 
     End Sub
 
-    Private Sub PD_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles PrintDocument1.PrintPage
+    Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim MaxWidth As Integer
         Dim MaxHeight As Integer
         Dim MarginLeft As Integer
