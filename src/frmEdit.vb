@@ -47,7 +47,7 @@ Partial Friend Class frmEdit
     End Function
 
 
-    Private Sub CancelButton_Renamed_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CancelButton_Renamed.Click
+    Private Sub cmdCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdCancel.Click
         fraSearchNReplace.Visible = False
         txtEdit.Height = Me.ClientRectangle.Height - sb.Height
     End Sub
@@ -85,11 +85,11 @@ Partial Friend Class frmEdit
     End Sub
 
     Private Sub cmdReplaceAll_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdReplaceAll.Click
-        Dim intX As Integer
-        intX = MsgBox("This will replace all occurrences!" & Chr(13) & Chr(10) & "Continue?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2)
+        Dim intAns As Integer
+        intAns = MsgBox("This will replace all occurrences!" & vbCrLf & "Continue?", MsgBoxStyle.Exclamation + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2)
 
-        ' 7 is the No result, and No is also the default button.
-        If intX = 7 Then Exit Sub
+        ' No is also the default button.
+        If intAns = MsgBoxResult.No Then Exit Sub
 
         strLastDTxt = txtEdit.Text ' Save backup text
         ' Replace here compares case-sensitively while Find Next ignores case, so the two can
@@ -131,7 +131,7 @@ Partial Friend Class frmEdit
             OrgTextLen = Len(txtEdit.Text)
             Me.MaximizeBox = True
         ElseIf EditFileMode = "Edit" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = True
             mnuSearch.Visible = True
@@ -149,9 +149,9 @@ Partial Friend Class frmEdit
             Me.MaximizeBox = True
 
         ElseIf EditFileMode = "AllChar" Then
-            blnCapsOn = (False)
+            blnCapsOn = False
             mnuFile.Visible = True
-            mnuEdit.Visible = (True)
+            mnuEdit.Visible = True
             mnuSearch.Visible = True
             pmnuCut.Visible = True
             pmnuCopy.Visible = True
@@ -167,7 +167,7 @@ Partial Friend Class frmEdit
             Me.MaximizeBox = True
 
         ElseIf EditFileMode = "Linebyline" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = False
             txtEdit.ReadOnly = False
@@ -187,7 +187,7 @@ Partial Friend Class frmEdit
             If LCase(Strings.Right(EditFileName, 3)) = "lvl" Or LCase(Strings.Right(EditFileName, 3)) = "bok" Then mnuRecomp.Visible = True
             Me.MaximizeBox = True
         ElseIf EditFileMode = "PIDList" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = False
             mnuEdit.Visible = False
             mnuSearch.Visible = False
@@ -204,7 +204,7 @@ Partial Friend Class frmEdit
             OrgTextLen = Len(txtEdit.Text)
             Me.MaximizeBox = False
         ElseIf EditFileMode = "PID" Then
-            blnCapsOn = (True)
+            blnCapsOn = True
             mnuFile.Visible = True
             mnuEdit.Visible = False
             mnuSearch.Visible = False
@@ -355,15 +355,12 @@ L0:
     Private Sub frmEdit_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 
 
-        Dim frm As Form
-
         On Error Resume Next
         OldCaption = Me.Text
 
         mnuPaste.Enabled = False
 
-        frm = Me
-        LoadFormLocationSize(frm)
+        LoadFormLocationSize(Me)
 
         sb.Items(4).Text = "Insert"
         blnInsert = True
@@ -378,7 +375,6 @@ L0:
     Private Sub frmEdit_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
         Dim intAns As Integer
         Dim blnCancel As Boolean = False
-        Dim m As CloseReason = e.CloseReason
 
         ' PIDList windows do not save their position or size.
         If EditFileMode <> "PIDList" Then
@@ -488,7 +484,7 @@ L0:
 
     End Sub
     Public Sub mnuDelLine_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuDelLine.Click
-        Dim sngSelStart As Integer
+        Dim intSelStart As Integer
         Dim strTemp As String = ""
         strLastDTxt = txtEdit.Text ' Save backup text
         strTemp = txtEdit.SelectedText
@@ -503,7 +499,7 @@ L0:
         strTemp = Replace(strTemp, vbCrLf, "")   'Unselect cr-lf
 
         My.Computer.Clipboard.SetText(strTemp)  ' Put on clipboard
-        sngSelStart = txtEdit.SelectionStart
+        intSelStart = txtEdit.SelectionStart
         txtEdit.SelectedText = ""
         ChangesNotSaved = True
 
@@ -511,34 +507,34 @@ L0:
             frmMain.Renumlines()
         End If
         ' The old caret position is restored only if it still lies inside the shortened text.
-        If sngSelStart < Len(txtEdit.Text) Then     ' Set position in text
-            txtEdit.SelectionStart = sngSelStart
+        If intSelStart < Len(txtEdit.Text) Then     ' Set position in text
+            txtEdit.SelectionStart = intSelStart
         End If
 
     End Sub
     Public Sub mnuEditLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEditLine.Click
-        Dim strTempPath As String = ""
+        Dim strFileExt As String = ""
         On Error Resume Next
-        strTempPath = System.IO.Path.GetExtension(EditFileName)
+        strFileExt = System.IO.Path.GetExtension(EditFileName)
         sb.Items(0).Text = "Line  " & GetCurrentLine().ToString
 
         ' Decide whether to add "extensions" to the edit file:   advanced .BFL extensions
         If Strings.Left(LCase(EditFileName), 5) = "bfile" Then
-            strTempPath = ".bfl"
+            strFileExt = ".bfl"
         Else
-            If LCase(strTempPath) = ".final" Then
-                strTempPath = ".bfl"
+            If LCase(strFileExt) = ".final" Then
+                strFileExt = ".bfl"
             Else
-                If LCase(strTempPath) = ".86" Then
-                    strTempPath = ".bfl"
+                If LCase(strFileExt) = ".86" Then
+                    strFileExt = ".bfl"
                 End If
             End If
         End If
-        frmMain.SetupEditor(strTempPath)
+        frmMain.SetupEditor(strFileExt)
 
     End Sub
     Public Sub mnuFilePrint_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuFilePrint.Click
-        Dim intLoop As Integer
+        Dim intFileNo As Integer
         Dim strData As String = ""
 
         On Error GoTo errHandler
@@ -550,13 +546,13 @@ L0:
         End If
         ' LF is expanded to CR LF only when the text has no CR at all.
         If InStr(strData, Chr(10)) > 0 And InStr(strData, Chr(13)) = 0 Then
-            strData = Replace(strData, Chr(10), Chr(13) & Chr(10))
+            strData = Replace(strData, Chr(10), vbCrLf)
         End If
 
-        intLoop = FreeFile()
-        FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
-        Print(intLoop, strData)
-        FileClose(intLoop)
+        intFileNo = FreeFile()
+        FileOpen(intFileNo, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
+        Print(intFileNo, strData)
+        FileClose(intFileNo)
         ' Windows file names ignore case, so "Pfile.tmp" is the file just written as "PFile.tmp".
         ' Each print overwrites it.
         PrintFile(gblAppDataFolder & "PFile.tmp", "")
@@ -594,7 +590,7 @@ errHandler:
         mnuPaste.Enabled = False
     End Sub
     Public Sub mnuPrintSelText_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuPrintSelText.Click
-        Dim intLoop As Integer
+        Dim intFileNo As Integer
         Dim strData As String = ""
 
         On Error GoTo errHandler
@@ -607,10 +603,10 @@ errHandler:
             Exit Sub
         End If
 
-        intLoop = FreeFile()
-        FileOpen(intLoop, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
-        Print(intLoop, strData)
-        FileClose(intLoop)
+        intFileNo = FreeFile()
+        FileOpen(intFileNo, gblAppDataFolder & "PFile.tmp", OpenMode.Output)
+        Print(intFileNo, strData)
+        FileClose(intFileNo)
         PrintFile(gblAppDataFolder & "PFile.tmp", "")
 
         Exit Sub
@@ -630,27 +626,27 @@ errHandler:
         Dim strLines() As String
         Dim lngLine As Integer
         Dim intCount As Integer
-        Dim dblTemp As Double
+        Dim dblFrontRdg2 As Double
         Dim TempLT1 As Double
         Dim TempLT2 As Double
         Dim dblBz As Double
-        Dim dblTD As Double
-        Dim dblLevPtYr As Double
-        Dim dblSysErrBfb As Double
-        Dim sngdSdSum As Double
+        Dim dblBackDzSum As Double
+        Dim dblDzTotal As Double
+        Dim dblDzDiff As Double
+        Dim dblPZSum As Double
         Dim strSaveLine As String = ""
 
-        Dim dblRunDist As Double
-        Dim dblTemp2 As Double
-        Dim dblRunErr As Double
+        Dim dblFrontRdg As Double
+        Dim dblBackRdg2 As Double
+        Dim dblFrontDzSum As Double
         Dim dblPZ As Double
         Dim dblmB As Double
-        Dim dblPeriod As Double
+        Dim dblBackRdg As Double
 
-        Dim sngBfFSum As Double
-        Dim sngFbSum As Double
-        Dim sngFPt As Double
-        Dim sngBPt As Double
+        Dim dblBfFSum As Double
+        Dim dblFbSum As Double
+        Dim dblPZAvg As Double
+        Dim dblmBAvg As Double
 
         On Error GoTo errHandler
 
@@ -677,17 +673,17 @@ errHandler:
                 ' from zero. dblPZ and dblmB are not reset here.
                 Case "B"
                     intCount = 0
-                    dblSysErrBfb = 0
-                    dblRunErr = 0
-                    dblTD = 0
-                    sngdSdSum = 0
+                    dblDzDiff = 0
+                    dblFrontDzSum = 0
+                    dblBackDzSum = 0
+                    dblPZSum = 0
                     dblBz = 0
                     TempLT1 = 0
-                    sngFbSum = 0
-                    sngBfFSum = 0
+                    dblFbSum = 0
+                    dblBfFSum = 0
                     TempLT2 = 0
-                    dblPeriod = 0
-                    dblTemp2 = 0
+                    dblBackRdg = 0
+                    dblBackRdg2 = 0
 
                 Case "O"
                     ' Observation header record
@@ -711,12 +707,12 @@ errHandler:
                     ' intCount numbers the S lines within the current section and drives the
                     ' odd/even split below.
                     intCount = intCount + 1
-                    dblRunDist = Val(Mid(strLines(lngLine), 5, 8)) ' front rod reading
-                    dblRunErr = dblRunErr + Val(Mid(strLines(lngLine), 22, 5))   'front dz
-                    dblPeriod = Val(Mid(strLines(lngLine), 27, 8)) ' Back Rod rdg
-                    dblTD = dblTD + Val(Mid(strLines(lngLine), 44, 5))
+                    dblFrontRdg = Val(Mid(strLines(lngLine), 5, 8)) ' front rod reading
+                    dblFrontDzSum = dblFrontDzSum + Val(Mid(strLines(lngLine), 22, 5))   'front dz
+                    dblBackRdg = Val(Mid(strLines(lngLine), 27, 8)) ' Back Rod rdg
+                    dblBackDzSum = dblBackDzSum + Val(Mid(strLines(lngLine), 44, 5))
                     dblPZ = Val(Mid(strLines(lngLine), 50, 5))
-                    sngdSdSum = sngdSdSum + dblPZ
+                    dblPZSum = dblPZSum + dblPZ
                     dblmB = Val(Mid(strLines(lngLine), 56, 5))
                     dblBz = dblBz + dblmB
 
@@ -731,49 +727,49 @@ errHandler:
                     If Mid(strLines(lngLine), 79, 1) = "." And Mid(strLines(lngLine), 87, 1) = "." Then
                         ' A line without the second pair sets both to 0, so the sums below add
                         ' nothing for it.
-                        dblTemp = Val(Mid(strLines(lngLine), 78, 7))
-                        dblTemp2 = Val(Mid(strLines(lngLine), 86, 7))
+                        dblFrontRdg2 = Val(Mid(strLines(lngLine), 78, 7))
+                        dblBackRdg2 = Val(Mid(strLines(lngLine), 86, 7))
 
-                        TempLT1 = TempLT1 + (dblRunDist - dblPeriod + dblTemp - dblTemp2) / 2
+                        TempLT1 = TempLT1 + (dblFrontRdg - dblBackRdg + dblFrontRdg2 - dblBackRdg2) / 2
                     Else
-                        TempLT1 = TempLT1 + dblRunDist - dblPeriod
-                        dblTemp = 0 : dblTemp2 = 0
+                        TempLT1 = TempLT1 + dblFrontRdg - dblBackRdg
+                        dblFrontRdg2 = 0 : dblBackRdg2 = 0
                     End If
 
                     ' The pair order alternates by line. On odd counts the first pair goes to
-                    ' sngFbSum and the second to sngBfFSum; on even counts it is the other way
+                    ' dblFbSum and the second to dblBfFSum; on even counts it is the other way
                     ' round.
                     If intCount Mod 2 = 1 Then
-                        sngFbSum = sngFbSum + dblRunDist - dblPeriod
-                        sngBfFSum = sngBfFSum + dblTemp - dblTemp2
+                        dblFbSum = dblFbSum + dblFrontRdg - dblBackRdg
+                        dblBfFSum = dblBfFSum + dblFrontRdg2 - dblBackRdg2
                     Else
-                        sngFbSum = sngFbSum + dblTemp - dblTemp2
-                        sngBfFSum = sngBfFSum + dblRunDist - dblPeriod
+                        dblFbSum = dblFbSum + dblFrontRdg2 - dblBackRdg2
+                        dblBfFSum = dblBfFSum + dblFrontRdg - dblBackRdg
                     End If
 
                     ' TempLT2 sums only the first-pair difference, with no averaging or
                     ' alternation.
-                    TempLT2 = TempLT2 + dblRunDist - dblPeriod
+                    TempLT2 = TempLT2 + dblFrontRdg - dblBackRdg
 
                 Case "E"
                     'Station Record 
-                    dblSysErrBfb = dblRunErr - dblTD
-                    dblLevPtYr = dblRunErr + dblTD
+                    dblDzDiff = dblFrontDzSum - dblBackDzSum
+                    dblDzTotal = dblFrontDzSum + dblBackDzSum
                     ' With no S line since the last B, intCount is 0 and these Double divisions
                     ' give NaN or infinity instead of raising.
-                    sngFPt = sngdSdSum / intCount
-                    sngBPt = dblBz / intCount
+                    dblPZAvg = dblPZSum / intCount
+                    dblmBAvg = dblBz / intCount
                     strSaveLine = strLines(lngLine)
 
                     ' Columns 1-48 of the E line are kept and everything after them is rebuilt
                     ' from the section totals.
-                    strLines(lngLine) = Strings.Left(strSaveLine, 48) & modCalcs.Fmt(intCount, "##0") & " " & modCalcs.Fmt(dblSysErrBfb, "##0.0") & " " & modCalcs.Fmt(dblLevPtYr, "###0.0") & " " & modCalcs.Fmt(TempLT1, "###0.00000") & " "
+                    strLines(lngLine) = Strings.Left(strSaveLine, 48) & modCalcs.Fmt(intCount, "##0") & " " & modCalcs.Fmt(dblDzDiff, "##0.0") & " " & modCalcs.Fmt(dblDzTotal, "###0.0") & " " & modCalcs.Fmt(TempLT1, "###0.00000") & " "
 
                     ' Averages are written only when the last S line had a nonzero value at column
                     ' 50 or 56. The old text then resumes from column 89, otherwise from column
                     ' 77.
                     If dblPZ <> 0 Or dblmB <> 0 Then
-                        strLines(lngLine) = strLines(lngLine) & modCalcs.Fmt(sngFPt, "##0.0") & " " & modCalcs.Fmt(sngBPt, "##0.0") & " " & Mid(strSaveLine, 89)
+                        strLines(lngLine) = strLines(lngLine) & modCalcs.Fmt(dblPZAvg, "##0.0") & " " & modCalcs.Fmt(dblmBAvg, "##0.0") & " " & Mid(strSaveLine, 89)
                     Else
                         strLines(lngLine) = strLines(lngLine) & Mid(strSaveLine, 77)
                     End If
@@ -781,9 +777,9 @@ errHandler:
                     ' The N summary is appended to this same element after an LF, so Join turns it
                     ' into its own line. It is not reprocessed in this pass. On a later run an "N"
                     ' line matches no case and is only padded.
-                    If LCase(Strings.Right(EditFileName, 3)) = "bok" And dblTemp2 > 0 Then
-                        strLines(lngLine) = strLines(lngLine) & Chr(10) & "N BF = " & sngFbSum.ToString("###0.00000")
-                        strLines(lngLine) = strLines(lngLine) & "  FB = " & sngBfFSum.ToString("###0.00000")
+                    If LCase(Strings.Right(EditFileName, 3)) = "bok" And dblBackRdg2 > 0 Then
+                        strLines(lngLine) = strLines(lngLine) & Chr(10) & "N BF = " & dblFbSum.ToString("###0.00000")
+                        strLines(lngLine) = strLines(lngLine) & "  FB = " & dblBfFSum.ToString("###0.00000")
                         strLines(lngLine) = strLines(lngLine) & "  aFB = " & TempLT2.ToString("###0.00000")
                     End If
 
@@ -807,8 +803,8 @@ errHandler:
     End Sub
 
     Public Sub mnuSaveAs_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuSaveAs.Click
-        Dim myFile As String = ""
-        Dim strFilen As String = ""
+        Dim strText As String = ""
+        Dim strErrMsg As String = ""
         Dim DR As DialogResult
         Dim strLastDir As String = ""
 
@@ -838,25 +834,25 @@ errHandler:
             End If
         End With
 
-        myFile = txtEdit.Text
+        strText = txtEdit.Text
         If blnUnix Then
-            myFile = Replace(myFile, Chr(13), "")
+            strText = Replace(strText, Chr(13), "")
         Else
             ' Unlike mnuSaveFile, text that already holds any CR is written unchanged, so mixed
             ' line endings stay mixed.
-            If Not InStr(myFile, Chr(13)) > 0 Then
-                myFile = Replace(myFile, Chr(10), Chr(13) & Chr(10))
+            If Not InStr(strText, Chr(13)) > 0 Then
+                strText = Replace(strText, Chr(10), vbCrLf)
             End If
         End If
 
         Dim strSaveFile As String = SFD1.FileName
-        STF(strSaveFile, myFile, strFilen)
-        ' STF reports failure by returning a nonempty strFilen. The last folder is remembered only
+        STF(strSaveFile, strText, strErrMsg)
+        ' STF reports failure by returning a nonempty strErrMsg. The last folder is remembered only
         ' on success.
-        If strFilen <> "" Then
+        If strErrMsg <> "" Then
             FileClose()
-            MsgBox(Err.Description & Chr(13) & Chr(10) & strFilen, 48, "File Save As")
-            SaveErrorInfo(Err.Description, strFilen, Me.Name, "mnuSaveAs.Click")
+            MsgBox(Err.Description & vbCrLf & strErrMsg, MsgBoxStyle.Exclamation, "File Save As")
+            SaveErrorInfo(Err.Description, strErrMsg, Me.Name, "mnuSaveAs.Click")
 
         Else
             strLastDir = System.IO.Path.GetDirectoryName(SFD1.FileName) & "\"
@@ -867,8 +863,8 @@ errHandler:
 
 errHandler:
         FileClose()
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strFilen, 48, "File Save As")
-        SaveErrorInfo(Err.Description, strFilen, Me.Name, "mnuSaveAs.Click")
+        MsgBox(Err.Description & vbCrLf & strErrMsg, MsgBoxStyle.Exclamation, "File Save As")
+        SaveErrorInfo(Err.Description, strErrMsg, Me.Name, "mnuSaveAs.Click")
     End Sub
 
 
@@ -914,13 +910,13 @@ errHandler:
             FileOpen(FileNo, EditFileName, OpenMode.Output)
             If blnUnix Then
                 ' UNIX output only collapses CR LF pairs, so lone CRs stay.
-                Print(FileNo, Replace(txtEdit.Text, Chr(13) & Chr(10), Chr(10)))
+                Print(FileNo, Replace(txtEdit.Text, vbCrLf, Chr(10)))
             Else
                 strTempOut = txtEdit.Text
                 ' Stripping every CR before expanding LF keeps mixed input from gaining doubled
                 ' CRs. "a" CR LF "b" LF becomes "a" CR LF "b" CR LF.
                 strTempOut = Replace(strTempOut, Chr(13), "")
-                strTempOut = Replace(strTempOut, Chr(10), Chr(13) & Chr(10))
+                strTempOut = Replace(strTempOut, Chr(10), vbCrLf)
                 Print(FileNo, strTempOut)
             End If
             FileClose(FileNo)
@@ -939,7 +935,7 @@ errHandler:
         Exit Sub
 
 errHandler:
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strFile, MsgBoxStyle.OkOnly, "Save File")
+        MsgBox(Err.Description & vbCrLf & strFile, MsgBoxStyle.OkOnly, "Save File")
 
     End Sub
 
@@ -978,7 +974,7 @@ errHandler:
 
 errHandler:
         FileClose()
-        MsgBox(Err.Description & Chr(13) & Chr(10) & strTempOut)
+        MsgBox(Err.Description & vbCrLf & strTempOut)
         SaveErrorInfo(Err.Description, strTempOut, Me.Name, "mnuToolsSort.Click")
     End Sub
     Public Sub mnuUndo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuUndo.Click
@@ -1015,8 +1011,8 @@ errHandler:
         Call mnuPaste_Click(mnuPaste, New System.EventArgs())
     End Sub
     Private Sub txtEdit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles txtEdit.Click
-        Dim intPos As Integer
         Dim intCol As Integer
+        Dim intSelStart As Integer
         Dim intLin As Integer
         Dim intNLPos As Integer
         Dim intNLPos1 As Integer
@@ -1028,16 +1024,16 @@ errHandler:
 
         If EditFileMode = "Linebyline" Then
 
-            intCol = txtEdit.SelectionStart
+            intSelStart = txtEdit.SelectionStart
             ' A caret at position 0 selects nothing.
-            If intCol > 0 Then
+            If intSelStart > 0 Then
 
                 ' SelectionStart is 0-based but InStr is 1-based, so both searches begin one
                 ' character before the caret. Example: "AB" LF "CD" LF "EF" with the caret at 4
                 ' gives 6 and 3. The selection then starts at index 3 ("C") with length 3,
                 ' covering "CD" and its LF.
-                intNLPos = InStr(intCol, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
-                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intCol) 'Don't use any end, or problem on first line
+                intNLPos = InStr(intSelStart, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
+                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intSelStart) 'Don't use any end, or problem on first line
 
                 If intNLPos = 0 And intNLPos1 > 0 Then  ' Special case for end of file
                     intNLPos = Len(txtEdit.Text)
@@ -1064,11 +1060,11 @@ errHandler:
             End If
         ElseIf EditFileMode = "PID" Then
 
-            intCol = txtEdit.SelectionStart
-            If intCol > 0 Then
+            intSelStart = txtEdit.SelectionStart
+            If intSelStart > 0 Then
 
-                intNLPos = InStr(intCol, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
-                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intCol)
+                intNLPos = InStr(intSelStart, txtEdit.Text, Chr(10)) ' Find previous/Next Carriage Return or Linefeed
+                intNLPos1 = InStrRev(txtEdit.Text, Chr(10), intSelStart)
                 txtEdit.SelectionStart = intNLPos1
                 ' PID mode takes the first 6 characters of the clicked line and passes them back
                 ' through Me.Tag. The form is hidden, not closed, so the caller can still read
@@ -1086,10 +1082,10 @@ errHandler:
         Else
 
             intLin = GetCurrentLine()
-            intPos = GetCurrentCol()
+            intCol = GetCurrentCol()
 
             sb.Items(0).Text = "Line  " & Str(intLin)
-            sb.Items(1).Text = "Col  " & Str(intPos)
+            sb.Items(1).Text = "Col  " & Str(intCol)
             ' Find Next resumes from this point.
             lngStart = txtEdit.SelectionStart + 1
         End If
@@ -1112,7 +1108,7 @@ errHandler:
 
     Private Sub txtEdit_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtEdit.KeyUp
         Dim lin As Integer
-        Dim pos As Integer
+        Dim col As Integer
 
         If e.KeyCode = Keys.Escape Then
 
@@ -1137,21 +1133,21 @@ errHandler:
                 ChangesNotSaved = True
             End If
             lin = GetCurrentLine()
-            pos = GetCurrentCol()
+            col = GetCurrentCol()
             sb.Items(0).Text = "Line  " & Str(lin)
-            sb.Items(1).Text = "Col  " & Str(pos)
+            sb.Items(1).Text = "Col  " & Str(col)
         End If
 
     End Sub
 
     Private Sub txtEdit_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles txtEdit.MouseUp
-        Dim tagLoc As Integer
+        Dim intButton As Integer
 
         ' MouseButtons.Left is 1048576 and Right is 2097152, so the quotient is 1 for left and 2
         ' for right. The menu opens only for the right button.
-        tagLoc = e.Button \ 1048576
+        intButton = e.Button \ 1048576
 
-        If tagLoc = 2 Then
+        If intButton = 2 Then
             Me.ContextMenuStrip1.Show(txtEdit, e.X, e.Y)
         End If
     End Sub
@@ -1258,7 +1254,7 @@ errHandler:
 
     End Sub
 
-    Private Sub WrapTextToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWrapText.Click
+    Private Sub mnuWrapText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuWrapText.Click
         ' The menu text names the action the next click performs.
         If txtEdit.WordWrap = True Then
             txtEdit.WordWrap = False
