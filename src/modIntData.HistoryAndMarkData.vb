@@ -53,8 +53,8 @@ Partial Module modIntData
     Sub GetIntHistTextForAll(ByRef arrPIDs() As String, ByRef arrHistText() As String, intTimeOut As Integer, ByRef ErrMsg As String, Optional blnChgPB As Boolean = False)
         Dim strOrigText As String
         Dim strPageText As String
-        Dim strHTML As String
-        Dim strCountryName As String = "", strSetCode As String = "", strSetDate As String = ""
+        Dim strBaseURL As String
+        Dim strRecPid As String = "", strSetCode As String = "", strSetDate As String = ""
         Dim strSetAgency As String = "", strCondition As String = "", strCOP As String, strRptText As String = ""
         Dim intCtr As Integer, intIndex As Integer, intLenOne As Integer, intHTMLIndex As Integer
         Dim arrStrings() As String
@@ -64,12 +64,12 @@ Partial Module modIntData
         Dim strHTMLOne As String
 
         Dim strTestPid As String
-        Dim strTempPid As String
+        Dim strURL As String
         Dim intPidCol As Integer
 
         Dim intOuterIndex As Integer
 
-        strHTML = BaseUrl & "/piddesc/getdesc?PID="
+        strBaseURL = BaseUrl & "/piddesc/getdesc?PID="
         strOrigText = ""
         ErrMsg = ""
 
@@ -112,14 +112,14 @@ Partial Module modIntData
 
         frmMain.sbStatusBar.Items(0).Text = "Downloading Historical Text..."
 
-        strTempPid = strHTML
+        strURL = strBaseURL
 
         ' Batches hold up to 100 entries, so at most 100 batches, or 10,000 PIDs, are fetched.
         ' Blank entries are skipped but still count toward the 100.
         For intOuterIndex = 1 To 100
             For intIndex = 0 To 99
                 If Trim(arrPIDs(intIndex + intStart)) <> "" Then
-                    strTempPid = strTempPid & "" & Mid(arrPIDs(intIndex + intStart), intPidCol, 6) & "+"
+                    strURL = strURL & "" & Mid(arrPIDs(intIndex + intStart), intPidCol, 6) & "+"
                 End If
                 ' Stops at the last element so intIndex + intStart never passes UBound.
                 If intIndex + intStart = UBound(arrPIDs) Then
@@ -128,9 +128,9 @@ Partial Module modIntData
             Next intIndex
 
             ' Drops the trailing "+" left by the last PID.
-            strTempPid = Left(strTempPid, Len(strTempPid) - 1)
+            strURL = Left(strURL, Len(strURL) - 1)
             ' This gets the contents of the NGS URL into a string 
-            Call GetIntData(strTempPid, strHTMLOne, intTimeOut, 3, ErrMsg)
+            Call GetIntData(strURL, strHTMLOne, intTimeOut, 3, ErrMsg)
             If blnChgPB Then
                 If intIndex + intStart <= frmMain.PB.Maximum Then frmMain.PB.Value = intIndex + intStart
             End If
@@ -160,7 +160,7 @@ Partial Module modIntData
             frmMain.sbStatusBar.Items(0).Text = Str(intStart) & " downloaded so far..."
             frmMain.Refresh()
 
-            strTempPid = strHTML
+            strURL = strBaseURL
             ' On a download error no further batches are requested, but the text already joined is
             ' still parsed.
             If ErrMsg <> "" Then Exit For
@@ -181,7 +181,7 @@ Partial Module modIntData
                 Case "<TR>"
                     intCtr = intCtr + 1
                     arrStrings(intCtr) = LTrim(arrStrings(intCtr))
-                    strCountryName = Mid(arrStrings(intCtr), 6, 6)
+                    strRecPid = Mid(arrStrings(intCtr), 6, 6)
                     intCtr = intCtr + 1
                     arrStrings(intCtr) = LTrim(arrStrings(intCtr))
                     strSetCode = Mid(arrStrings(intCtr), 5)
@@ -228,9 +228,9 @@ Partial Module modIntData
                         ' Record layout is PID|code|agency|date|cond|text. Widths 8, 6 and 3 are
                         ' passed to Fmt3. GetIntHistTextForOne and CheckIfAlreadyDestroyed read
                         ' fields by these positions.
-                        arrHistText(intIndex) = strCountryName & "|" & Fmt3(strSetCode, 8) & "|" & strSetAgency
+                        arrHistText(intIndex) = strRecPid & "|" & Fmt3(strSetCode, 8) & "|" & strSetAgency
                         arrHistText(intIndex) = arrHistText(intIndex) & "|" & Fmt3(strSetDate, 6) & "|" & Fmt3(strCondition, 3) & "|" & strRptText
-                        strCountryName = ""
+                        strRecPid = ""
                         strSetCode = ""
                         strSetAgency = ""
                         strSetDate = ""
@@ -268,9 +268,9 @@ Partial Module modIntData
                         If strCondition = "*" Then strCondition = Space(3)
                         If strSetDate = "*" Then strSetDate = Space(6)
                         ReDim Preserve arrHistText(intIndex)
-                        arrHistText(intIndex) = strCountryName & "|" & Fmt3(strSetCode, 8) & "|" & strSetAgency
+                        arrHistText(intIndex) = strRecPid & "|" & Fmt3(strSetCode, 8) & "|" & strSetAgency
                         arrHistText(intIndex) = arrHistText(intIndex) & "|" & Fmt3(strSetDate, 6) & "|" & Fmt3(strCondition, 3) & "|" & strRptText
-                        strCountryName = ""
+                        strRecPid = ""
                         strSetCode = ""
                         strSetAgency = ""
                         strSetDate = ""
@@ -303,7 +303,6 @@ Partial Module modIntData
     ''' </summary>
     Sub CheckIfAlreadyDestroyed(ByRef arrHistText() As String, ByRef strRpt As String)
         Dim intRecIndex As Integer
-        Dim strRptDte As String
         Dim strDestroyed As String
         Dim strPrevDestroyed As String
         Dim strPrevPID As String
@@ -311,11 +310,11 @@ Partial Module modIntData
 
         For intRecIndex = LBound(arrHistText) To UBound(arrHistText)
             strPid = Left(arrHistText(intRecIndex), 6)
-            strRptDte = Mid(arrHistText(intRecIndex), 17, 1)
+            strDestroyed = Mid(arrHistText(intRecIndex), 17, 1)
             If (strPid = strPrevPID) And (strPrevDestroyed = "X") Then
                 strRpt = strRpt & strPid & " Previous destroyed report" & vbNewLine
             End If
-            strPrevDestroyed = strRptDte
+            strPrevDestroyed = strDestroyed
             strPrevPID = strPid
         Next intRecIndex
     End Sub
@@ -328,7 +327,7 @@ Partial Module modIntData
 
         Dim strPhi As String
         Dim strLam As String
-        Dim strHTML As String
+        Dim strURL As String
         Dim strHTMLOne As String
         Dim arrStrings() As String
         Dim intIndex As Integer
@@ -339,9 +338,9 @@ Partial Module modIntData
         RadToDMS(PhiRad, strPhi, 3, 5, False, False)
         RadToDMS(LamRad, strLam, 3, 5, False, True)
 
-        strHTML = BaseUrl & "/get_counties/getcounties?1=" & strPhi & "_" & strLam
+        strURL = BaseUrl & "/get_counties/getcounties?1=" & strPhi & "_" & strLam
 
-        Call GetIntData(strHTML, strHTMLOne, intTimeOut, 3, ErrMsg)
+        Call GetIntData(strURL, strHTMLOne, intTimeOut, 3, ErrMsg)
         If ErrMsg <> "" Then Exit Sub
 
         ' The state is 2 characters at +32 from "<p>", and the county is up to 25 characters from
@@ -364,7 +363,7 @@ Partial Module modIntData
         ' Retrieves the tidal station number for the passed pid and VM Number. It returns an error message if the
         ' tidal station number isn't found.
 
-        Dim strHTML As String
+        Dim strURL As String
         Dim strText As String
         Dim intPosition As Short
 
@@ -379,9 +378,9 @@ Partial Module modIntData
             Exit Sub
         End If
 
-        strHTML = BaseUrl & "/COOPS_Station/main.jsp?PID=" & strPID & "&VM=" & strVMNum
+        strURL = BaseUrl & "/COOPS_Station/main.jsp?PID=" & strPID & "&VM=" & strVMNum
 
-        Call GetIntData(strHTML, strText, intTimeOut, 3, ErrMsg)
+        Call GetIntData(strURL, strText, intTimeOut, 3, ErrMsg)
         If ErrMsg <> "" Then Exit Sub
 
         If InStr(1, strText, "belongs to tide station") > 0 Then
