@@ -244,7 +244,7 @@ Partial Module modIntData
                         Exit For
                     End If
                 Next j
-                ' Pids with no row get an empty placeholder, so the file keeps one row per input
+                ' Pids with no row get a row of blank fields, so the file keeps one row per input
                 ' pid in input order.
                 If Left$(arrIDBVData(i), 6) <> arrPids(i) Then arrIDBVData(i) = arrPids(i) & "|        |          | | |  | | | | | |     | | | "
             Next i
