@@ -121,10 +121,10 @@ Partial Module modIntData
         Dim strLonD As String = ""
         Dim strLonM As String = ""
         Dim strLonS As String = ""
-        Dim strHTPos As String = ""
-        Dim strLatLong As String = ""
-        Dim strPosClass As String = ""
-        Dim strClonPos As String = ""
+        Dim strPosLine As String = ""
+        Dim strBoxScore As String = ""
+        Dim strLatPosClass As String = ""
+        Dim strLonPosClass As String = ""
         Dim strContent As String = ""
         Dim dblLat As Double
         Dim dblLon As Double
@@ -146,8 +146,8 @@ Partial Module modIntData
             ' The box score is everything between the first and the last "|". Only arrBox(0) gets
             ' the PID prefix, and the loop below starts at index 3, so the first three rows are
             ' never parsed.
-            strLatLong = " " & strPID & Mid(strContent, intStart, intEnd - intStart + 1)
-            arrBox = Split(strLatLong, vbCrLf)
+            strBoxScore = " " & strPID & Mid(strContent, intStart, intEnd - intStart + 1)
+            arrBox = Split(strBoxScore, vbCrLf)
         Else
             ErrMsg = "No box score found for this Pid!"
             Exit Sub
@@ -159,14 +159,14 @@ Partial Module modIntData
         intEnd = InStr(intStart, strContent, vbLf)
 
         If intEnd > intStart Then
-            strHTPos = Mid(strContent, intStart, intEnd - intStart)
+            strPosLine = Mid(strContent, intStart, intEnd - intStart)
             ' These are fixed columns: latitude in 26-39, its class letter at 41, longitude in
             ' 44-58 and its class letter at 60.
-            strLatTemp = Mid(strHTPos, 26, 14)
-            strPosClass = Mid(strHTPos, 41, 1)
+            strLatTemp = Mid(strPosLine, 26, 14)
+            strLatPosClass = Mid(strPosLine, 41, 1)
             dblParentLat = DMSToRad(strLatTemp)
-            strLonTemp = Mid(strHTPos, 44, 15)
-            strClonPos = Mid(strHTPos, 60, 1)
+            strLonTemp = Mid(strPosLine, 44, 15)
+            strLonPosClass = Mid(strPosLine, 60, 1)
             dblParentLon = DMSToRad(strLonTemp)
         Else
             ErrMsg = "No position found for parent!"
@@ -201,7 +201,7 @@ Partial Module modIntData
                 RadToDMS(dblLon2, strLonTemp, 4, 2, False, True)
 
                 'NOTE: HHORDDESC uses the NAD83(xxxx) position rather than the NAD83 position. 
-                strHH = strHH & strPid1 & "|" & strDesc & "|" & strPosClass & strLatTemp & "|" & strClonPos & strLonTemp _
+                strHH = strHH & strPid1 & "|" & strDesc & "|" & strLatPosClass & strLatTemp & "|" & strLonPosClass & strLonTemp _
                 & "|HH1|" & "NGS" & vbCrLf
 
             End If
