@@ -102,8 +102,8 @@ Partial Module modIntData
         'Returns:
         '  arrCtySt - Coresponding array of state/county
         Dim arrTmp() As String
-        Dim intSegBegin As Short, intTmp2 As Short
-        Dim strHtml As String = "", strHidden As String = ""
+        Dim intSegBegin As Short, intBatchPos As Short
+        Dim strHtml As String = "", strParams As String = ""
         Dim strURL As String = ""
         Dim intRcd As Short
         ' Indexes of arrLatLon27 and arrCtySt start at 1. Element 0 is never sent.
@@ -112,36 +112,36 @@ Partial Module modIntData
         ' handled.
         For intRcd = 1 To 100
             strURL = BaseUrl & "/get_counties/getcounties?"
-            strHidden = ""
-            For intTmp2 = 1 To 10
+            strParams = ""
+            For intBatchPos = 1 To 10
                 ' Parameters are named 1 to 10 by their place in the batch, e.g. "1=...&2=...".
                 ' The "##" format writes them without padding.
-                strHidden = strHidden & intTmp2.ToString("##") & "=" & arrLatLon27(intTmp2 + intSegBegin) & "&"
-                If intTmp2 + intSegBegin = UBound(arrLatLon27) Then Exit For
+                strParams = strParams & intBatchPos.ToString("##") & "=" & arrLatLon27(intBatchPos + intSegBegin) & "&"
+                If intBatchPos + intSegBegin = UBound(arrLatLon27) Then Exit For
             Next
             ' Removes the final "&".
-            strURL = strURL & Left(strHidden, Len(strHidden) - 1)
+            strURL = strURL & Left(strParams, Len(strParams) - 1)
             GetIntData(strURL, strHtml, intTimeOut, 3, ErrMsg)
             If ErrMsg <> "" Then Exit Sub
             ' Text before the first "<p>" is element 0, so the answer for batch place n is element
             ' n.
             arrTmp = Split(strHtml, "<p>")
-            For intTmp2 = 1 To 10
-                If intTmp2 + intSegBegin <= UBound(arrCtySt) Then
+            For intBatchPos = 1 To 10
+                If intBatchPos + intSegBegin <= UBound(arrCtySt) Then
                     ' The state/county text is taken as 28 fixed-width characters starting at
                     ' column 30 of each answer.
-                    arrCtySt(intTmp2 + intSegBegin) = Mid(arrTmp(intTmp2), 30, 28)
+                    arrCtySt(intBatchPos + intSegBegin) = Mid(arrTmp(intBatchPos), 30, 28)
                 Else
                     Exit For
                 End If
             Next
-            ' The loop above leaves intTmp2 one past the last place it filled, e.g. 11 after a full
+            ' The loop above leaves intBatchPos one past the last place it filled, e.g. 11 after a full
             ' batch.
-            If intTmp2 + intSegBegin > UBound(arrLatLon27) Then Exit Sub
+            If intBatchPos + intSegBegin > UBound(arrLatLon27) Then Exit Sub
             intSegBegin += 10
 
-            If intTmp2 + intSegBegin < frmMain.PB.Maximum Then
-                frmMain.PB.Value = intTmp2 + intSegBegin
+            If intBatchPos + intSegBegin < frmMain.PB.Maximum Then
+                frmMain.PB.Value = intBatchPos + intSegBegin
             End If
             If intSegBegin + 1 > UBound(arrCtySt) Then Exit Sub
         Next
@@ -231,7 +231,7 @@ Partial Module modIntData
         intNo = 0
         ' Element 0 stays empty. Neighbors are stored from index 1.
         ReDim arrNbrs(0)
-        Dim x_dec As Double, y_dec As Double, dblAz As Double, dblBackAz As Double, dblDist As Double
+        Dim dblNbrLat As Double, dblNbrLon As Double, dblAz As Double, dblBackAz As Double, dblDist As Double
 
         For intCnt = LBound(arrHtml) To UBound(arrHtml)
             arrTmp = Split(arrHtml(intCnt), "<TD>")
@@ -258,8 +258,8 @@ Partial Module modIntData
                 lat_dec = RemoveHtmlCodes(Mid(arrTmp(15), 2))
                 strLonHem = RemoveHtmlCodes(Left(arrTmp(16), 1))
                 lon_dec = RemoveHtmlCodes(Mid(arrTmp(16), 2))
-                x_dec = DMSToRad(lat_dec)
-                y_dec = DMSToRad(lon_dec)
+                dblNbrLat = DMSToRad(lat_dec)
+                dblNbrLon = DMSToRad(lon_dec)
                 intNo += 1
                 ReDim Preserve arrNbrs(intNo)
                 If blnPidListFormat = True Then
@@ -270,7 +270,7 @@ Partial Module modIntData
                     arrNbrs(intNo) &= Fmt5(strFld8, 2) & "|" & Fmt3(strFld14, 50) & "|" & Space(10) & "|" & strDesc
                 Else
                     'NEIGHBOR LIST
-                    GeoInv2(rad_Lat, -rad_Lon, x_dec, -y_dec, dblAz, dblBackAz, dblDist, ErrMsg)
+                    GeoInv2(rad_Lat, -rad_Lon, dblNbrLat, -dblNbrLon, dblAz, dblBackAz, dblDist, ErrMsg)
                     RadToDMS(dblAz, strAzDms, 3, 0, False, True)
                     ' Below a distance of 1 the azimuth is not meaningful, so it is written as
                     ' zero.
@@ -306,12 +306,12 @@ Partial Module modIntData
     End Sub
     Public Sub GetNeighborsForAll(ByRef arrLat() As String, ByRef arrLon() As String,
       ByRef arrNbrs() As String, ByRef ErrMsg As String, Optional ByVal blnChangePB As Boolean = True)
-        Dim intTotNo As Integer, intCnt2 As Integer
+        Dim intTotNo As Integer, intWaitSecs As Integer
         Dim arrTmp() As String
         Dim intRCD As Integer, intCnt As Integer, intStop As Integer
         Dim strHtml As String = "", strLat As String = "", strLon As String = ""
-        Dim strURL As String = "", strHidden As String = ""
-        Dim dbl_timing As Double
+        Dim strURL As String = "", strReply As String = ""
+        Dim dblWaitEnd As Double
         For intRCD = 1 To 1000
             strLat = ""
             strLon = ""
@@ -331,28 +331,28 @@ Partial Module modIntData
             strLat = Left(strLat, Len(strLat) - 1)
             strLon = Left(strLon, Len(strLon) - 1)
             strURL &= strLat & "&Lon=" & strLon
-            GetIntData(strURL, strHidden, gblTimeOut, 3, ErrMsg)
+            GetIntData(strURL, strReply, gblTimeOut, 3, ErrMsg)
             If ErrMsg = "" Then
-                strHtml &= strHidden
+                strHtml &= strReply
             ElseIf InStr(1, ErrMsg, "null") > 0 Or InStr(ErrMsg, "Unable to connect") > 0 Then
                 ' Wait 10 secs more for each failed connection.  If fail 4 times, give up.
                 Do
-                    intCnt2 = intCnt2 + 10  ' 10, 20, 30, 40
-                    frmMain.sbStatusBar.Items(0).Text = "Unable to connect.  Retrying in " & intCnt2.ToString & " secs."
+                    intWaitSecs = intWaitSecs + 10  ' 10, 20, 30, 40
+                    frmMain.sbStatusBar.Items(0).Text = "Unable to connect.  Retrying in " & intWaitSecs.ToString & " secs."
                     ' The clock time is used rather than Timer, which goes back to zero at midnight.
-                    dbl_timing = Date.UtcNow.AddSeconds(intCnt2).ToOADate
+                    dblWaitEnd = Date.UtcNow.AddSeconds(intWaitSecs).ToOADate
                     ' This busy wait blocks the UI thread for the whole delay.
-                    Do While Date.UtcNow.ToOADate < dbl_timing
+                    Do While Date.UtcNow.ToOADate < dblWaitEnd
                     Loop
                     ' Each retry passes 0 to GetIntData where the first request passes 3.
-                    GetIntData(strURL, strHidden, gblTimeOut, 0, ErrMsg)
+                    GetIntData(strURL, strReply, gblTimeOut, 0, ErrMsg)
                     If ErrMsg = "" Then
-                        strHtml &= strHidden
+                        strHtml &= strReply
                         ' The wait is reset so a later batch starts again at 10 seconds.
-                        intCnt2 = 0
+                        intWaitSecs = 0
                         Exit Do
                     End If
-                    If intCnt2 = 40 Then
+                    If intWaitSecs = 40 Then
                         ' After the fourth failed retry the batch loop ends, with ErrMsg still
                         ' set.
                         Exit For
@@ -364,12 +364,12 @@ Partial Module modIntData
                 For intCnt = 0 To intStop
                     If Trim(arrLat(intCnt + intTotNo)) = "" Then Continue For
                     strURL = BaseUrl & "/neighbors41/multi_neighbors?Lat=" & arrLat(intCnt + intTotNo) & "&Lon=" & arrLon(intCnt + intTotNo)
-                    GetIntData(strURL, strHidden, gblTimeOut, 3, ErrMsg)
+                    GetIntData(strURL, strReply, gblTimeOut, 3, ErrMsg)
                     If ErrMsg <> "" Then
                         ErrMsg &= vbCrLf & "Lat: " & arrLat(intCnt + intTotNo) & " Lon: " & arrLon(intCnt + intTotNo)
                         Exit Sub
                     End If
-                    strHtml &= strHidden
+                    strHtml &= strReply
                 Next
             End If
             If ErrMsg <> "" Then Exit Sub
