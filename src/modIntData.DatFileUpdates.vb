@@ -2,18 +2,18 @@ Partial Module modIntData
 
     Public Function RemoveHyperlink(ByRef strInput As String) As String
         Dim strTemp As String = ""
-        Dim intB As Integer
-        Dim intE As Integer
+        Dim intTagEnd As Integer
+        Dim intTagStart As Integer
         Dim j As Integer
 
         strTemp = strInput
         ' Removes each "<a href" opening tag up to its next ">" (or to the end when it has none)
         ' and every "</a>", leaving the link text.
         Do While InStr(strTemp, "<a href") > 0
-            intE = InStr(1, strTemp, "<a href")
-            intB = InStr(intE, strTemp, ">")
-            If intB = 0 Then intB = Len(strTemp)
-            strTemp = Left(strTemp, intE - 1) & Mid(strTemp, intB + 1)
+            intTagStart = InStr(1, strTemp, "<a href")
+            intTagEnd = InStr(intTagStart, strTemp, ">")
+            If intTagEnd = 0 Then intTagEnd = Len(strTemp)
+            strTemp = Left(strTemp, intTagStart - 1) & Mid(strTemp, intTagEnd + 1)
             strTemp = Replace(strTemp, "</a>", "")
             j = j + 1
         Loop
@@ -25,8 +25,8 @@ Partial Module modIntData
     Public Sub GetPosEllipHts(ByRef arrPids() As String, ByRef strPosData As String, ByVal intTimeOut As Integer, ByRef ErrMsg As String)
 
         Dim intI As Short
-        Dim intS As Short
-        Dim intE As Short
+        Dim intBatchStart As Short
+        Dim intBatchPos As Short
         Dim strPidList As String = ""
         Dim strBaseURL As String = ""
         Dim strData As String = ""
@@ -39,16 +39,16 @@ Partial Module modIntData
         End If
 
         frmMain.sbStatusBar.Items(0).Text = "Getting pos, hts, acc"
-        ' Requests go out in batches of up to 100 PIDs starting at index intS, so 50 passes cover
+        ' Requests go out in batches of up to 100 PIDs starting at index intBatchStart, so 50 passes cover
         ' at most 5000 entries. With UBound 250 the batches are 0-99, 100-199 and 200-250.
         For intI = 1 To 50
 
             strBaseURL = BaseUrl & "/cgi-bin/ds_pid_bb_list.prl?PIDS="
 
             strPidList = ""
-            For intE = 0 To 99
-                If Trim(arrPids(intE + intS)) <> "" Then strPidList = strPidList & arrPids(intE + intS) & "+"
-                If (intE + intS = UBound(arrPids)) Then Exit For
+            For intBatchPos = 0 To 99
+                If Trim(arrPids(intBatchPos + intBatchStart)) <> "" Then strPidList = strPidList & arrPids(intBatchPos + intBatchStart) & "+"
+                If (intBatchPos + intBatchStart = UBound(arrPids)) Then Exit For
             Next
 
             ' Drops the trailing "+". A batch of blank entries has nothing to ask, and the empty
@@ -68,23 +68,23 @@ Partial Module modIntData
 
             '  final loop set pbar to same as max??
             ' Only a batch that stopped at the last element ends the requests.
-            If (intE + intS >= UBound(arrPids)) And intE < 100 Then Exit For
-            ' After a full batch the inner loop leaves intE at 100, so the bar moves forward by
+            If (intBatchPos + intBatchStart >= UBound(arrPids)) And intBatchPos < 100 Then Exit For
+            ' After a full batch the inner loop leaves intBatchPos at 100, so the bar moves forward by
             ' 100 per request.
-            If intE + intS < frmMain.PB.Maximum Then frmMain.PB.Value = CShort(intE + intS)
+            If intBatchPos + intBatchStart < frmMain.PB.Maximum Then frmMain.PB.Value = intBatchPos + intBatchStart
             frmMain.Refresh()
-            intS = intS + 100
+            intBatchStart = intBatchStart + 100
 
             'declare delay variable for pause
-            Dim Delay2 As Double
+            Dim dblDelayEnd As Double
 
             'plug in time for duration of pause
             ' The clock time is used rather than Timer, which goes back to zero at midnight.
-            Delay2 = Date.UtcNow.AddSeconds(2).ToOADate
+            dblDelayEnd = Date.UtcNow.AddSeconds(2).ToOADate
 
             ' Pauses two seconds between requests by busy-waiting, which holds the UI thread for
             ' that time.
-            Do While Date.UtcNow.ToOADate < Delay2
+            Do While Date.UtcNow.ToOADate < dblDelayEnd
             Loop
 
         Next
@@ -361,14 +361,14 @@ Partial Module modIntData
         Dim strData() As String
         Dim intFile As Integer
         Dim strLine() As String
-        Dim sglTemp As Double
+        Dim dblTemp As Double
         Dim dteCeremEndorse As Date
         Dim strBaseURL As String = ""
         Dim j As Integer
-        Dim intDateIncrement As Integer
+        Dim intRecNum As Integer
         Dim intChgLoc As Short
         Dim strTmp As String = ""
-        Dim sS As String = ""
+        Dim strValue As String = ""
 
         strResult = ""
         ErrMsg = ""
@@ -422,7 +422,7 @@ Partial Module modIntData
                     ' The date written at column 102 comes from the first entry in cell 7, taken
                     ' before the cells are cut down to their last entry below.
                     dteCeremEndorse = CDate(Left(strData(7), 10))
-                    intDateIncrement = intDateIncrement + 10
+                    intRecNum = intRecNum + 10
 
                     If InStr(strData(7), "<br>") > 0 Then
 
@@ -453,7 +453,7 @@ Partial Module modIntData
 
                     ' Record numbers advance by 10 only for rows that are written, so 10 gives
                     ' "000010*22*". Rows with a blank cell 7 use no number.
-                    Print(intFile, Format(intDateIncrement, "000000") & "*22*" & strData(1))
+                    Print(intFile, Format(intRecNum, "000000") & "*22*" & strData(1))
                     Print(intFile, Trim(strData(2)), TAB(22), Trim(strData(9)))
                     ' Cell 7 is read as yyyy-mm-dd. Characters 3-4 and 6-7 give yymm here, and
                     ' characters 9-10 give the day on the next line.
@@ -461,10 +461,10 @@ Partial Module modIntData
                     Print(intFile, Mid(strData(7), 9, 2) & Mid(strData(13), 5, 1))
                     Print(intFile, Left(strData(13), 4))
 
-                    sS = Trim(Left(strData(12), 8))    ' temp
+                    strValue = Trim(Left(strData(12), 8))    ' temp
                     ' Values from cell 12 with a magnitude of 1 or more are written as ".0000".
-                    If Math.Abs(Val(sS)) < 1 Then
-                        Print(intFile, TAB(39), Fmt(sS, ".0000"))
+                    If Math.Abs(Val(strValue)) < 1 Then
+                        Print(intFile, TAB(39), Fmt(strValue, ".0000"))
                     Else
                         Print(intFile, TAB(39), ".0000")
                     End If
@@ -474,17 +474,17 @@ Partial Module modIntData
                     'longitude???
                     If Trim(strData(11)) <> "" Then
 
-                        sglTemp = Val(Left(strData(11), 8))
+                        dblTemp = Val(Left(strData(11), 8))
                         ' Sign and magnitude go to separate columns, so -0.01234 is written as "-"
                         ' at column 46 and ".0123" after it. A blank cell writes nothing here.
-                        If sglTemp < 0 Then
+                        If dblTemp < 0 Then
                             Print(intFile, TAB(46), "-")
                         Else
                             Print(intFile, TAB(46), "+")
                         End If
 
-                        If Math.Abs(sglTemp) < 1 Then
-                            Print(intFile, Format(Math.Abs(sglTemp), ".0000"))
+                        If Math.Abs(dblTemp) < 1 Then
+                            Print(intFile, Format(Math.Abs(dblTemp), ".0000"))
                         Else
                             Print(intFile, ".0000")
                         End If
@@ -494,16 +494,16 @@ Partial Module modIntData
                     'Latitude
                     If Trim(strData(10)) <> "" Then
 
-                        sglTemp = Val(Left(strData(10), 8))
+                        dblTemp = Val(Left(strData(10), 8))
 
-                        If sglTemp < 0 Then
+                        If dblTemp < 0 Then
                             Print(intFile, TAB(53), "-")
                         Else
                             Print(intFile, TAB(53), "+")
                         End If
 
-                        If Math.Abs(sglTemp) < 1 Then
-                            Print(intFile, Format(Math.Abs(sglTemp), ".0000"))
+                        If Math.Abs(dblTemp) < 1 Then
+                            Print(intFile, Format(Math.Abs(dblTemp), ".0000"))
                         Else
                             Print(intFile, ".0000")
                         End If
