@@ -17,9 +17,8 @@ Partial Module modIntData
         Dim posStart As Integer
         Dim posEnd As Integer
         Dim posFound As Integer
-        Dim nppt As Integer
         Dim idx As Short
-        Dim pid As Short
+        Dim intRequest As Short
         Dim sPage As String
         Dim sPIDList As String
         Dim strURL As String
@@ -32,10 +31,10 @@ Partial Module modIntData
         frmMain.PB.Maximum = UBound(arrPidList)
         frmMain.PB.Value = 0
         frmMain.sbStatusBar.Items(0).Text = " Retrieving data..."
-        pid = 1
+        intRequest = 1
 
-        ' pid counts requests, not PIDs, so at most 100 requests of up to 100 PIDs each are made.
-        Do While pid <= 100
+        ' At most 100 requests of up to 100 PIDs each are made.
+        Do While intRequest <= 100
             strURL = BaseUrl & "/cgi-bin/ds_mark.prl?PidBox="
             sPIDList = ""
             ' Each pass covers entries idx to idx+99 and skips empty entries. Exit For leaves i on
@@ -92,7 +91,7 @@ Partial Module modIntData
             ' still below it.
             If i + idx < frmMain.PB.Maximum Then frmMain.PB.Value = i + idx
             frmMain.sbStatusBar.Items(0).Text = Str(idx) & " downloaded so far..."
-            pid = pid + 1
+            intRequest = intRequest + 1
         Loop
 
         ' ---- Take the database version line from the first datasheet and remove it from the data
@@ -103,8 +102,7 @@ Partial Module modIntData
         If posEnd > posStart Then
             ' The length counts both ends, e.g. start 1 and line feed at 30 give 30 characters,
             ' line feed included.
-            nppt = posEnd - posStart + 1
-            strDBVersion = Mid(DShtData, posStart, nppt)
+            strDBVersion = Mid(DShtData, posStart, posEnd - posStart + 1)
 
             ' Every block starts with a header line, and Replace removes each copy identical to
             ' the first.
