@@ -195,10 +195,10 @@ Partial Module modIntData
                 ElseIf InStr(1, UCase$(strRXD), "UNABLE TO CONNECT TO THE REMOTE SERVER") > 0 Then
                     ErrMsg = "Unable to connect to the remote server!"
 
-                ElseIf strRXD = Chr(0) Then
+                ElseIf strRXD = vbNullChar Then
                     GoTo Retry
 
-                ElseIf Right(strRXD, 1) = Chr(0) Then
+                ElseIf Right(strRXD, 1) = vbNullChar Then
                     GoTo Retry
 
                 ElseIf Right(strRXD, 4) = "null" Then
