@@ -22,16 +22,16 @@ Partial Class dlgHttp
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblStatus = New System.Windows.Forms.Label()
         Me.pbrPercent = New System.Windows.Forms.ProgressBar()
         Me.SuspendLayout()
         '
-        'Label1
+        'lblStatus
         '
-        Me.Label1.Location = New System.Drawing.Point(12, 12)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(336, 36)
-        Me.Label1.TabIndex = 0
+        Me.lblStatus.Location = New System.Drawing.Point(12, 12)
+        Me.lblStatus.Name = "lblStatus"
+        Me.lblStatus.Size = New System.Drawing.Size(336, 36)
+        Me.lblStatus.TabIndex = 0
         '
         'pbrPercent
         '
@@ -44,7 +44,7 @@ Partial Class dlgHttp
         '
         Me.ClientSize = New System.Drawing.Size(360, 86)
         Me.Controls.Add(Me.pbrPercent)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblStatus)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -55,6 +55,6 @@ Partial Class dlgHttp
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblStatus As System.Windows.Forms.Label
     Friend WithEvents pbrPercent As System.Windows.Forms.ProgressBar
 End Class

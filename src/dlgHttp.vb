@@ -8,7 +8,7 @@ Public Class dlgHttp
     ''' <summary>
     ''' Downloads strURL to strHttpFile before it returns, showing the kilobytes received in
     ''' pbrPercent (the caller sets its Maximum from the expected size). Returns False on any
-    ''' failure, with the reason in Label1, and then leaves no file behind.
+    ''' failure, with the reason in lblStatus, and then leaves no file behind.
     ''' </summary>
     Public Function StartHttpDownload() As Boolean
         Dim strFile As String = ""
@@ -52,7 +52,7 @@ Public Class dlgHttp
             If outStream IsNot Nothing Then outStream.Close()
             If WRes IsNot Nothing Then WRes.Close()
             If outStream IsNot Nothing AndAlso File.Exists(strFile) Then File.Delete(strFile)
-            Label1.Text = "Download failed: " & ex.Message
+            lblStatus.Text = "Download failed: " & ex.Message
             SaveErrorInfo(ex.Message, strURL, Me.Name, "StartHttpDownload")
             Return False
         End Try

@@ -430,7 +430,7 @@ Err_Sb:
             .Text = "Update Program"
             .strHttpFile = "update.txt"
             .strURL = BaseUrl & "/web/tools/updates/calibrate/update.txt"
-            .Label1.Text = "Downloading update.txt"
+            .lblStatus.Text = "Downloading update.txt"
 
             .StartHttpDownload()
 
@@ -493,7 +493,7 @@ Err_Sb:
                             End If
 
                             .strURL = BaseUrl & "/web/tools/updates/calibrate/" & FT(0)
-                            .Label1.Text = "Downloading " & FT(0)
+                            .lblStatus.Text = "Downloading " & FT(0)
 
                             If .StartHttpDownload() = False Then Exit Sub
 
