@@ -434,10 +434,10 @@ ReqDirlistErr:
                                      ByRef ErrMsg As String, _
                                      Optional ByRef blnChangPB As Boolean = True)
         'This sub getsonly photos for pids where pid values are in a array.
-        Dim intStartIdx2 As Integer = 0
+        Dim intBatchStart As Integer = 0
         Dim intIdx As Short
-        Dim intIdx2 As Short
-        Dim intIdx3 As Short
+        Dim intBatch As Short
+        Dim intBatchPos As Short
         Dim arrLines() As String
         Dim strPhotoData As String = ""
         Dim strRXD As String = ""
@@ -479,16 +479,16 @@ ReqDirlistErr:
 BegingOfStr:
         ' PIDs are sent 100 per request, space-separated, for at most 10 requests, so 1000 PIDs at
         ' most. With 250 PIDs the batches are 0–99, 100–199 and 200–249.
-        For intIdx2 = 1 To 10
+        For intBatch = 1 To 10
             strTXD = BaseUrl & "/get_image/get_imageWD?PID="
-            For intIdx3 = 0 To 99
+            For intBatchPos = 0 To 99
                 ' Blank entries are left out of the query but still count toward the 100 per
                 ' batch.
-                If Trim(arrPIDs(intIdx3 + intStartIdx2)) <> "" Then
-                    strTXD = strTXD & Mid$(arrPIDs(intIdx3 + intStartIdx2), intStrBeg, 6) & " "
+                If Trim(arrPIDs(intBatchPos + intBatchStart)) <> "" Then
+                    strTXD = strTXD & Mid$(arrPIDs(intBatchPos + intBatchStart), intStrBeg, 6) & " "
                 End If
-                If intIdx3 + intStartIdx2 = UBound(arrPIDs) Then Exit For
-            Next intIdx3
+                If intBatchPos + intBatchStart = UBound(arrPIDs) Then Exit For
+            Next intBatchPos
             strTXD = Left(strTXD, Len(strTXD) - 1)        'Strip off last space
             GetIntData(strTXD, strRXD, intTimeOut, 2, ErrMsg)
             If ErrMsg = "" Then
@@ -514,18 +514,18 @@ BegingOfStr:
             End If
 
             ' Stops after the batch that reached the last index (an inner loop that ran through
-            ' leaves intIdx3 at 100, one past its batch). Progress is only shown for the batches
+            ' leaves intBatchPos at 100, one past its batch). Progress is only shown for the batches
             ' before it.
-            If intIdx3 + intStartIdx2 = UBound(arrPIDs) And intIdx3 < 100 Then Exit For
+            If intBatchPos + intBatchStart = UBound(arrPIDs) And intBatchPos < 100 Then Exit For
             If blnChangPB Then
-                If intIdx3 + intStartIdx2 < frmMain.PB.Maximum Then
-                    frmMain.PB.Value = intIdx3 + intStartIdx2
+                If intBatchPos + intBatchStart < frmMain.PB.Maximum Then
+                    frmMain.PB.Value = intBatchPos + intBatchStart
                 End If
             End If
-            frmMain.sbStatusBar.Items(0).Text = Str(intIdx3 + intStartIdx2) & " downloaded so far..."
+            frmMain.sbStatusBar.Items(0).Text = Str(intBatchPos + intBatchStart) & " downloaded so far..."
             frmMain.Refresh()
-            intStartIdx2 = intStartIdx2 + 100
-        Next intIdx2
+            intBatchStart = intBatchStart + 100
+        Next intBatch
         SortStringList(arrPhotoData, 1)
 
     End Sub
