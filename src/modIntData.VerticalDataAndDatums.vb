@@ -327,7 +327,7 @@ Partial Module modIntData
         Dim str83Lond As String
         Dim strURL As String
         Dim strERParse As String
-        Dim strER As String
+        Dim strReply As String
         Dim strState2 As String
 
         Dim lngTmp As Integer, intDecimals As Short
@@ -359,15 +359,15 @@ Partial Module modIntData
 
         'Get Nad83
         strURL = BaseUrl & "/cgi-bin/nadcon.prl?LATITUDE=" & str27Latd & "&LONGITUDE=" & str27Lond & "&TYPE=SINGLE&DIRECTION=27to83"
-        GetIntData(strURL, strER, intTimeOut, modGlobals.EnumReturnDataTypes.ShortTextNoMarkup, ErrMsg)
+        GetIntData(strURL, strReply, intTimeOut, modGlobals.EnumReturnDataTypes.ShortTextNoMarkup, ErrMsg)
         'Check for error msg on out of area points
-        If InStr(1, strER, "It must be within one of the following grid areas") > 0 Then
+        If InStr(1, strReply, "It must be within one of the following grid areas") > 0 Then
             ErrMsg = "Lat/Lon not in a NAD83 grid area!"
         End If
         If ErrMsg <> "" Then Exit Sub
 
         'Convert lat to rads and then back to degrms with six decimals
-        str83Lat = Mid$(strER, InStr(1, strER, "NAD 83 datum values:") + 31, 14)
+        str83Lat = Mid$(strReply, InStr(1, strReply, "NAD 83 datum values:") + 31, 14)
         dblLat83 = DMSToDeg(str83Lat)
 
         str83Lat = Left$(str83Lat, 2) & "%20" & Mid$(str83Lat, 4, 2) & "%20" & Mid$(str83Lat, 7)
@@ -375,7 +375,7 @@ Partial Module modIntData
         ' goes into the next URL.
         str83Lat = Replace$(str83Lat, " ", "0")
 
-        str83Lon = Mid$(strER, InStr(1, strER, "NAD 83 datum values:") + 55, 15)
+        str83Lon = Mid$(strReply, InStr(1, strReply, "NAD 83 datum values:") + 55, 15)
         dblLon83 = DMSToDeg(str83Lon)
 
         str83Lon = Left$(str83Lon, 3) & "%20" & Mid$(str83Lon, 5, 2) & "%20" & Mid$(str83Lon, 8)
@@ -395,18 +395,18 @@ Partial Module modIntData
 
         'Get HPGN
         strURL = BaseUrl & "/cgi-bin/nadcon2.prl?LATITUDE=" & str83Lat & "&LONGITUDE=" & str83Lon & "&DIRECTION=83toHPGN&gridname=" & strState2 'Note gridname now required.
-        GetIntData(strURL, strER, intTimeOut, modGlobals.EnumReturnDataTypes.ShortTextNoMarkup, ErrMsg)
+        GetIntData(strURL, strReply, intTimeOut, modGlobals.EnumReturnDataTypes.ShortTextNoMarkup, ErrMsg)
 
         If ErrMsg <> "" Then Exit Sub
         'Convert lat to rads and then back to degrms with six decimals
-        str83Lat = LTrim$(Mid$(strER, InStr(1, strER, "HPGN datum values:") + 31, 14))
+        str83Lat = LTrim$(Mid$(strReply, InStr(1, strReply, "HPGN datum values:") + 31, 14))
         ' The radians round trip reformats the value with intDecimals decimals, returned through
         ' the ByRef str83Lat and str83Lon.
         dblLatHPGN = DMSToRad(str83Lat)
         RadToDMS(dblLatHPGN, str83Lat, 4, intDecimals, False, False)
 
         'Convert from 7 to 6 decimals
-        str83Lon = LTrim$(Mid$(strER, InStr(1, strER, "HPGN datum values:") + 55, 15))
+        str83Lon = LTrim$(Mid$(strReply, InStr(1, strReply, "HPGN datum values:") + 55, 15))
         dblLonHPGN = DMSToRad(str83Lon)
         RadToDMS(dblLonHPGN, str83Lon, 4, intDecimals, False, True)
     End Sub
