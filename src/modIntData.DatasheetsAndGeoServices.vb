@@ -163,13 +163,13 @@ Partial Module modIntData
         Dim strImageNum As String
         Dim strURL As String
         Dim strWebPage As String
-        Dim strPhotoData As String
+        Dim strCoordText As String
 
         ' ---- Read data from geocaching.com
         '
         strDesignation = ""
         dtStr = ""
-        strPhotoData = ""
+        strCoordText = ""
         strPhotoDesc = ""
         strImageNum = ""
         strURL = "https://www.geocaching.com/mark/details.aspx?PID=" & strPid
@@ -212,39 +212,39 @@ Partial Module modIntData
 
             ' ---- Get coordinates from geocaching.com
             '
-            If strPhotoData = "" Then
+            If strCoordText = "" Then
                 If Left(arrWebPage(i), 3) = "<p>" Or Left(arrWebPage(i), 2) = "N " Or Right(arrWebPage(i), 4) = "</p>" Then
                     If InStr(arrWebPage(i), ChrW(176)) > 0 Then
                         ' ---- Get lat/long from geocaching datasheet
                         '
-                        strPhotoData = Mid(arrWebPage(i), InStr(arrWebPage(i), ChrW(176)) - 4, 40)
-                        strPhotoData = Replace(strPhotoData, "<p>", "")
-                        strPhotoData = Replace(strPhotoData, "</p>", "")
+                        strCoordText = Mid(arrWebPage(i), InStr(arrWebPage(i), ChrW(176)) - 4, 40)
+                        strCoordText = Replace(strCoordText, "<p>", "")
+                        strCoordText = Replace(strCoordText, "</p>", "")
                         ' Degree, minute and quote marks become spaces so degrees, minutes and
                         ' seconds are space-separated.
-                        strPhotoData = Replace(strPhotoData, ChrW(176), " ")
-                        strPhotoData = Replace(strPhotoData, "'", " ")
-                        strPhotoData = Replace(strPhotoData, "&quot;", " ")
-                        strPhotoData = Trim(strPhotoData)
+                        strCoordText = Replace(strCoordText, ChrW(176), " ")
+                        strCoordText = Replace(strCoordText, "'", " ")
+                        strCoordText = Replace(strCoordText, "&quot;", " ")
+                        strCoordText = Trim(strCoordText)
 
                         ' A "<br" is cut off only when it lies past position 10, so short text is
                         ' left whole.
-                        If InStr(strPhotoData, "<br") > 10 Then
-                            strPhotoData = Left(strPhotoData, InStrRev(strPhotoData, "<br") - 1)
+                        If InStr(strCoordText, "<br") > 10 Then
+                            strCoordText = Left(strCoordText, InStrRev(strCoordText, "<br") - 1)
                         End If
 
-                        If Right(strPhotoData, 1) = "." Then
-                            strPhotoData = Left(strPhotoData, Len(strPhotoData) - 1)
+                        If Right(strCoordText, 1) = "." Then
+                            strCoordText = Left(strCoordText, Len(strCoordText) - 1)
                         End If
 
-                        GetLatLonFromText(strPhotoData, strLat, strLon, bFoundNE, ErrMsg)
+                        GetLatLonFromText(strCoordText, strLat, strLon, bFoundNE, ErrMsg)
                     Else
                         ' ---- If no degree symbols, see if the format is N 36.123, W 79.456
                         '
-                        strPhotoData = arrWebPage(i)
-                        GetLatLonFromText(strPhotoData, strLat, strLon, bFoundNE, ErrMsg)
+                        strCoordText = arrWebPage(i)
+                        GetLatLonFromText(strCoordText, strLat, strLon, bFoundNE, ErrMsg)
                     End If
-                    If strLat = "" Then strPhotoData = ""
+                    If strLat = "" Then strCoordText = ""
 
                     If ErrMsg <> "" Then
                         strLat = ""
