@@ -17,9 +17,8 @@ Partial Module modIntData
         Dim posStart As Integer
         Dim posEnd As Integer
         Dim posFound As Integer
-        Dim nppt As Integer
         Dim idx As Short
-        Dim pid As Short
+        Dim intRequest As Short
         Dim sPage As String
         Dim sPIDList As String
         Dim strURL As String
@@ -32,10 +31,10 @@ Partial Module modIntData
         frmMain.PB.Maximum = UBound(arrPidList)
         frmMain.PB.Value = 0
         frmMain.sbStatusBar.Items(0).Text = " Retrieving data..."
-        pid = 1
+        intRequest = 1
 
-        ' pid counts requests, not PIDs, so at most 100 requests of up to 100 PIDs each are made.
-        Do While pid <= 100
+        ' At most 100 requests of up to 100 PIDs each are made.
+        Do While intRequest <= 100
             strURL = BaseUrl & "/cgi-bin/ds_mark.prl?PidBox="
             sPIDList = ""
             ' Each pass covers entries idx to idx+99 and skips empty entries. Exit For leaves i on
@@ -92,7 +91,7 @@ Partial Module modIntData
             ' still below it.
             If i + idx < frmMain.PB.Maximum Then frmMain.PB.Value = i + idx
             frmMain.sbStatusBar.Items(0).Text = Str(idx) & " downloaded so far..."
-            pid = pid + 1
+            intRequest = intRequest + 1
         Loop
 
         ' ---- Take the database version line from the first datasheet and remove it from the data
@@ -103,8 +102,7 @@ Partial Module modIntData
         If posEnd > posStart Then
             ' The length counts both ends, e.g. start 1 and line feed at 30 give 30 characters,
             ' line feed included.
-            nppt = posEnd - posStart + 1
-            strDBVersion = Mid(DShtData, posStart, nppt)
+            strDBVersion = Mid(DShtData, posStart, posEnd - posStart + 1)
 
             ' Every block starts with a header line, and Replace removes each copy identical to
             ' the first.
@@ -165,13 +163,13 @@ Partial Module modIntData
         Dim strImageNum As String
         Dim strURL As String
         Dim strWebPage As String
-        Dim strPhotoData As String
+        Dim strCoordText As String
 
         ' ---- Read data from geocaching.com
         '
         strDesignation = ""
         dtStr = ""
-        strPhotoData = ""
+        strCoordText = ""
         strPhotoDesc = ""
         strImageNum = ""
         strURL = "https://www.geocaching.com/mark/details.aspx?PID=" & strPid
@@ -214,39 +212,39 @@ Partial Module modIntData
 
             ' ---- Get coordinates from geocaching.com
             '
-            If strPhotoData = "" Then
+            If strCoordText = "" Then
                 If Left(arrWebPage(i), 3) = "<p>" Or Left(arrWebPage(i), 2) = "N " Or Right(arrWebPage(i), 4) = "</p>" Then
                     If InStr(arrWebPage(i), ChrW(176)) > 0 Then
                         ' ---- Get lat/long from geocaching datasheet
                         '
-                        strPhotoData = Mid(arrWebPage(i), InStr(arrWebPage(i), ChrW(176)) - 4, 40)
-                        strPhotoData = Replace(strPhotoData, "<p>", "")
-                        strPhotoData = Replace(strPhotoData, "</p>", "")
+                        strCoordText = Mid(arrWebPage(i), InStr(arrWebPage(i), ChrW(176)) - 4, 40)
+                        strCoordText = Replace(strCoordText, "<p>", "")
+                        strCoordText = Replace(strCoordText, "</p>", "")
                         ' Degree, minute and quote marks become spaces so degrees, minutes and
                         ' seconds are space-separated.
-                        strPhotoData = Replace(strPhotoData, ChrW(176), " ")
-                        strPhotoData = Replace(strPhotoData, "'", " ")
-                        strPhotoData = Replace(strPhotoData, "&quot;", " ")
-                        strPhotoData = Trim(strPhotoData)
+                        strCoordText = Replace(strCoordText, ChrW(176), " ")
+                        strCoordText = Replace(strCoordText, "'", " ")
+                        strCoordText = Replace(strCoordText, "&quot;", " ")
+                        strCoordText = Trim(strCoordText)
 
                         ' A "<br" is cut off only when it lies past position 10, so short text is
                         ' left whole.
-                        If InStr(strPhotoData, "<br") > 10 Then
-                            strPhotoData = Left(strPhotoData, InStrRev(strPhotoData, "<br") - 1)
+                        If InStr(strCoordText, "<br") > 10 Then
+                            strCoordText = Left(strCoordText, InStrRev(strCoordText, "<br") - 1)
                         End If
 
-                        If Right(strPhotoData, 1) = "." Then
-                            strPhotoData = Left(strPhotoData, Len(strPhotoData) - 1)
+                        If Right(strCoordText, 1) = "." Then
+                            strCoordText = Left(strCoordText, Len(strCoordText) - 1)
                         End If
 
-                        GetLatLonFromText(strPhotoData, strLat, strLon, bFoundNE, ErrMsg)
+                        GetLatLonFromText(strCoordText, strLat, strLon, bFoundNE, ErrMsg)
                     Else
                         ' ---- If no degree symbols, see if the format is N 36.123, W 79.456
                         '
-                        strPhotoData = arrWebPage(i)
-                        GetLatLonFromText(strPhotoData, strLat, strLon, bFoundNE, ErrMsg)
+                        strCoordText = arrWebPage(i)
+                        GetLatLonFromText(strCoordText, strLat, strLon, bFoundNE, ErrMsg)
                     End If
-                    If strLat = "" Then strPhotoData = ""
+                    If strLat = "" Then strCoordText = ""
 
                     If ErrMsg <> "" Then
                         strLat = ""
